@@ -1,0 +1,6 @@
+''' <summary>
+''' Rows need StartDate &lt;= TransactionDate &lt; ToDate, so ToDate itself is excluded.
+''' </summary>
+Public Class PaymentReport
+
+End Class

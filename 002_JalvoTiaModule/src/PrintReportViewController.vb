@@ -1,0 +1,92 @@
+Imports System
+Imports System.ComponentModel
+Imports System.Diagnostics
+Imports DevExpress.ExpressApp
+Imports DevExpress.ExpressApp.Actions
+Imports DevExpress.ExpressApp.Win.Editors
+Imports DevExpress.ExpressApp.ReportsV2
+Imports DevExpress.Persistent.BaseImpl
+Imports DevExpress.XtraReports.UI
+Imports DevExpress.XtraReports.UI.PivotGrid
+Imports DevExpress.ExpressApp.Model.DomainLogics
+Imports DevExpress.ExpressApp.Model.NodeGenerators
+Imports DevExpress.Data.Filtering
+Imports DevExpress.Persistent.Base
+Imports DevExpress.Xpo
+
+''' <summary>
+''' Base for SellInvoice detail views that print the invoice after every save. Subclasses supply
+''' PrintReport.
+''' </summary>
+Public MustInherit Class PrintReportViewController
+    Inherits ObjectViewController(Of DetailView, SellInvoice)
+
+    Private components As System.ComponentModel.IContainer
+
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Public Sub New(ByVal Container As System.ComponentModel.IContainer)
+        MyClass.New()
+
+        Container.Add(Me)
+
+    End Sub
+
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        components = New System.ComponentModel.Container()
+    End Sub
+
+    Public Sub New()
+        InitializeComponent()
+        ' Target required Views (via the TargetXXX properties) and create their Actions.
+        TargetObjectType = GetType(SellInvoice)
+
+
+    End Sub
+    ''' <summary>
+    ''' Subscribed on activation and removed in OnDeactivated. Dropping either side would print the
+    ''' invoice more than once per save.
+    ''' </summary>
+    Protected Overrides Sub OnActivated()
+        MyBase.OnActivated()
+        ' Perform various tasks depending on the target View.
+        AddHandler ObjectSpace.Committed, AddressOf OnObjectSpaceCommitted
+
+
+    End Sub
+    Protected Overrides Sub OnViewControlsCreated()
+        MyBase.OnViewControlsCreated()
+        ' Access and customize the target View control.
+    End Sub
+
+    Protected Overrides Sub OnDeactivated()
+        ' Unsubscribe from previously subscribed events and release other references and resources.
+        MyBase.OnDeactivated()
+        RemoveHandler ObjectSpace.Committed, AddressOf OnObjectSpaceCommitted
+    End Sub
+
+    ''' <summary>
+    ''' Each commit of the view's object space prints the current invoice again. Nothing is printed
+    ''' when there is no current object.
+    ''' </summary>
+    Private Sub OnObjectSpaceCommitted(sender As Object, [e] As EventArgs)
+        Dim os2 = ReportDataProvider.ReportObjectSpaceProvider.CreateObjectSpace(GetType(ReportDataV2))
+
+        Dim sellinvoice = CType(Me.View.CurrentObject, SellInvoice)
+        If sellinvoice IsNot Nothing Then
+            PrintReport(sellinvoice)
+        End If
+
+    End Sub
+
+
+    Protected MustOverride Sub PrintReport(osellinvoice As SellInvoice)
+End Class

@@ -1,0 +1,35 @@
+Partial Class SearchByGenericFilterController
+    Inherits DevExpress.ExpressApp.ObjectViewController(Of DevExpress.ExpressApp.ListView, Products)
+
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Public Sub New(ByVal Container As System.ComponentModel.IContainer)
+        MyClass.New()
+        Container.Add(Me)
+    End Sub
+
+    '''<summary>
+    ''' Required designer variable.
+    '''</summary>
+    Private components As System.ComponentModel.IContainer = Nothing
+
+    '''<summary>
+    ''' Clean up any resources being used.
+    '''</summary>
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso (components IsNot Nothing) Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    '''<summary>
+    ''' Required method for Designer support - do not modify
+    ''' the contents of this method with the code editor.
+    '''</summary>
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+    End Sub
+
+End Class

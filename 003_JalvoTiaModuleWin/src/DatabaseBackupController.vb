@@ -1,0 +1,142 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports DevExpress.ExpressApp
+Imports DevExpress.ExpressApp.Actions
+
+''' <summary>
+''' Handles backup operations.
+''' </summary>
+Public Class DatabaseBackupController
+    Inherits WindowController
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+    Protected Overrides Sub OnActivated()
+        MyBase.OnActivated()
+    End Sub
+
+    Protected Overrides Sub OnDeactivated()
+        MyBase.OnDeactivated()
+    End Sub
+
+#Region "Backup"
+    ''' <summary>
+    ''' Both actions stop before any dialog opens when the licence check fails.
+    ''' </summary>
+    Private Sub Action_BackupNow_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles Action_BackupNow.Execute
+        Try
+
+            If Not CheckLicense.Checklicense() Then
+                MsgBox("You must subscribe to database backup service. Contact 555-0100 for more details.")
+                Return
+            End If
+
+
+            Dim objSpace As IObjectSpace = Application.CreateObjectSpace()
+            ' Backup reads the server and credentials from ProgramSettings.LocalServerString. The
+            ' copy action uses the application's connection string instead, so the two can target
+            ' different databases.
+            Dim sett As ProgramSettings = objSpace.FindObject(Of ProgramSettings)(Nothing)
+            Dim dlg As New FolderBrowserDialog()
+
+            dlg.ShowNewFolderButton = True
+
+            Dim result As DialogResult = dlg.ShowDialog()
+
+            ' Closing the dialog also returns Cancel, so a path is used only after OK.
+            If result = DialogResult.Cancel Then
+
+                Return
+            End If
+
+            Dim path As String = dlg.SelectedPath
+            ' Every argument is wrapped in double quotes so paths and values with spaces reach the
+            ' utility as single arguments.
+            Dim folder As String = """" + path + """"
+
+            Dim connstring As New Data.SqlClient.SqlConnectionStringBuilder(sett.LocalServerString)
+            Dim databasename As String = """" + connstring.InitialCatalog + """"
+            Dim ip As String = """" + connstring.DataSource + """"
+            Dim mypdw As String = """" + connstring.UserID + """"
+            Dim mypw As String = """" + connstring.Password + """"
+            Dim lic As String = My.Settings.lickey
+
+            ' An empty key is sent as NoLicense so this position always carries a non-empty value.
+            If lic = "" Then
+                lic = "NoLicense"
+            End If
+
+            lic = """" + lic + """"
+            Dim arg5 As String = """" + "YOUR_AWS_ACCESS_KEY_ID" + """"
+            Dim arg99 As String = """" + "YOUR_AWS_SECRET_ACCESS_KEY" + """"
+            Dim arg6 As String = """" + "ap-southeast-1" + """"
+            Dim backupfilePathExe As String = AppDomain.CurrentDomain.BaseDirectory() & "BelmeLix.exe"
+            ' Arguments are positional: folder, database, server, user, password, licence, flag,
+            ' two keys, region. Keep this order identical to the copied string, which differs only
+            ' in the flag, False instead of True.
+            Process.Start(backupfilePathExe, folder + " " + databasename + " " + ip + " " + mypdw + " " + mypw + " " + lic + " " + "True" + " " + arg5 + " " + arg99 + " " + arg6)
+            ' Process.Start does not wait, so this confirms only the launch, not the finished
+            ' backup.
+            Application.ShowViewStrategy.ShowMessage("Backup process started.", InformationType.Success, 3000, InformationPosition.Top)
+        Catch ex As Exception
+            Application.ShowViewStrategy.ShowMessage(ex.Message, InformationType.Success, 3000, InformationPosition.Top)
+        End Try
+
+
+    End Sub
+#End Region
+
+#Region "Restore"
+
+#End Region
+
+#Region "CopyKeys"
+    Private Sub CopyBackupArgumentsAction_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles CopyBackupArgumentsAction.Execute
+        Try
+            If Not CheckLicense.Checklicense() Then
+                MsgBox("You must subscribe to database backup service. Contact 555-0100 for more details.")
+                Return
+            End If
+
+            Dim objSpace As IObjectSpace = Application.CreateObjectSpace()
+            Dim dlg As New FolderBrowserDialog()
+
+            dlg.ShowNewFolderButton = True
+
+            Dim result As DialogResult = dlg.ShowDialog()
+
+            If result = DialogResult.Cancel Then
+
+                Return
+            End If
+
+            Dim path As String = dlg.SelectedPath
+            Dim folder As String = """" + path + """"
+
+            Dim connstring As New Data.SqlClient.SqlConnectionStringBuilder(Application.ConnectionString)
+            Dim databasename As String = """" + connstring.InitialCatalog + """"
+            Dim ip As String = """" + connstring.DataSource + """"
+            Dim mypdw As String = """" + connstring.UserID + """"
+            Dim mypw As String = """" + connstring.Password + """"
+            Dim lic As String = My.Settings.lickey
+
+            If lic = "" Then
+                lic = "NoLicense"
+            End If
+
+            lic = """" + lic + """"
+            Dim arg5 As String = """" + "YOUR_AWS_ACCESS_KEY_ID" + """"
+            Dim arg99 As String = """" + "YOUR_AWS_SECRET_ACCESS_KEY" + """"
+            Dim arg6 As String = """" + "ap-southeast-1" + """"
+            Dim backupfilePathExe As String = folder + " " + databasename + " " + ip + " " + mypdw + " " + mypw + " " + lic + " " + "False" + " " + arg5 + " " + arg99 + " " + arg6
+            ' Only the argument list is copied, quoted the same way, without the executable path.
+            Clipboard.SetText(backupfilePathExe)
+            Application.ShowViewStrategy.ShowMessage("Backup arguments has been copied to clipboard.", InformationType.Success, 3000, InformationPosition.Top)
+        Catch ex As Exception
+
+        End Try
+    End Sub
+#End Region
+End Class

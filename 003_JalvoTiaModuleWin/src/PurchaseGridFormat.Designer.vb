@@ -1,0 +1,33 @@
+Partial Class PurchaseGridFormat
+    Inherits DevExpress.ExpressApp.ViewController
+
+    <System.Diagnostics.DebuggerNonUserCode()>
+    Public Sub New(ByVal Container As System.ComponentModel.IContainer)
+        MyClass.New()
+        Container.Add(Me)
+    End Sub
+
+    <System.Diagnostics.DebuggerNonUserCode()>
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    Private components As System.ComponentModel.IContainer
+
+    ''' <summary>
+    '''  Required method for Designer support - do not modify
+    '''  the contents of this method with the code editor.
+    ''' </summary>
+    <System.Diagnostics.DebuggerStepThrough()>
+    Private Sub InitializeComponent()
+        '
+        'PurchaseGridFormat
+        '
+        Me.TargetViewId = "PurchaseMemo_BuyRecords_ListView;PurchaseMemo_BuyRecords_ListView_Pending"
+        Me.TargetViewType = DevExpress.ExpressApp.ViewType.ListView
+    End Sub
+
+End Class

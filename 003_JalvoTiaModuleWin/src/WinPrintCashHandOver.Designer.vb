@@ -1,0 +1,29 @@
+Partial Class WinPrintCashHandOver
+    Inherits PrintCashHandOverController
+
+    <System.Diagnostics.DebuggerNonUserCode()>
+    Public Sub New(ByVal Container As System.ComponentModel.IContainer)
+        MyClass.New()
+        Container.Add(Me)
+    End Sub
+
+    <System.Diagnostics.DebuggerNonUserCode()>
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    Private components As System.ComponentModel.IContainer
+
+    ''' <summary>
+    '''  Required method for Designer support - do not modify
+    '''  the contents of this method with the code editor.
+    ''' </summary>
+    <System.Diagnostics.DebuggerStepThrough()>
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+    End Sub
+
+End Class

@@ -1,0 +1,132 @@
+Imports DevExpress.ExpressApp
+Imports DevExpress.ExpressApp.ReportsV2
+Imports DevExpress.Persistent.BaseImpl
+Imports DevExpress.XtraReports.UI
+Imports System.ComponentModel
+Imports System.Windows.Forms
+Imports DevExpress.XtraEditors
+
+''' <summary>
+''' Prints a receipt for a customer payment under the same invoice print option, then, if
+''' enabled, texts the customer the payment and balance. The SMS step runs even when printing is
+''' turned off.
+''' </summary>
+Public Class WinPrintReceiptViewController
+    Inherits PrintReceiptViewController
+
+    'Required by the Component Designer
+    Private components As System.ComponentModel.IContainer
+    Private printtool As ReportPrintTool
+
+    <System.Diagnostics.DebuggerNonUserCode()>
+    Public Sub New(ByVal Container As IContainer)
+        MyClass.New()
+
+        'Required for Windows.Forms Class Composition Designer support
+        Container.Add(Me)
+    End Sub
+
+    <System.Diagnostics.DebuggerNonUserCode()>
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'NOTE: The following procedure is required by the Component Designer
+    'It can be modified using the Component Designer.
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()>
+    Private Sub InitializeComponent()
+        components = New System.ComponentModel.Container()
+    End Sub
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+    Protected Overrides Sub OnActivated()
+        MyBase.OnActivated()
+    End Sub
+
+
+    Protected Overrides Sub OnViewControlsCreated()
+        MyBase.OnViewControlsCreated()
+    End Sub
+
+
+    Protected Overrides Sub OnDeactivated()
+        MyBase.OnDeactivated()
+    End Sub
+
+
+    Protected Overrides Sub PrintReceipt(ByVal otransaction As Transaction)
+        ' Uses the first ProgramSettings record found. One must exist, or reading the print
+        ' option fails on Nothing.
+        Dim osettings As ProgramSettings = Me.ObjectSpace.FindObject(Of ProgramSettings)(Nothing)
+        If osettings.PrintInvoiceOption <> ProgramSettings.invoiceprintoption.DontPrintInvoice Then
+
+            Dim os As IReportDataV2 = ObjectSpace.FindObject(Of ReportDataV2)(DevExpress.Data.Filtering.CriteriaOperator.Parse("[DisplayName] = ?", osettings.ReceiptDisplayName))
+            Dim report As XtraReport = ReportDataProvider.ReportsStorage.LoadReport(os)
+
+            ' The report's data source must implement ISupportCriteria, or this cast throws.
+            ' The criteria limits the report to this one transaction.
+            Dim criteriabl = CType(report.DataSource, DevExpress.Persistent.Base.ReportsV2.ISupportCriteria)
+            criteriabl.Criteria = DevExpress.Data.Filtering.CriteriaOperator.Parse("Oid =?", otransaction.Oid)
+
+            Dim rep As ReportsModuleV2 = ReportsModuleV2.FindReportsModule(Me.Application.Modules)
+            If rep IsNot Nothing AndAlso rep.ReportsDataSourceHelper IsNot Nothing Then
+                rep.ReportsDataSourceHelper.SetupBeforePrint(report)
+
+                If osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.PrintInvoicePreview Then
+                    ' Kept in a field so the Enter handlers below can print through it.
+                    printtool = New ReportPrintTool(report, False)
+                    ' KeyPreview lets the form see KeyDown before the focused control, so
+                    ' Enter prints wherever the focus is. Both preview forms are hooked
+                    ' because either one may be displayed.
+                    CType(printtool.PreviewForm, Form).KeyPreview = True
+                    CType(printtool.PreviewRibbonForm, Form).KeyPreview = True
+                    AddHandler CType(printtool.PreviewForm, Control).KeyDown, AddressOf printtool_keydown
+                    AddHandler CType(printtool.PreviewRibbonForm, Control).KeyDown, AddressOf printtoolribbon_keydown
+                    ' The dialog is modal, so the SMS step below waits until the preview is
+                    ' closed.
+                    printtool.ShowPreviewDialog()
+                ElseIf osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.PrintInvoiceNoPreview Then
+                    report.Print()
+                End If
+            End If
+        End If
+        If osettings.EnableSMSOnCustomerPayment Then
+            ' No SMS is sent when the number is missing, empty or "0000".
+            If otransaction.Customer.MobileNumber IsNot Nothing AndAlso otransaction.Customer.MobileNumber <> "0000" AndAlso otransaction.Customer.MobileNumber <> "" Then
+
+                Dim textsms As String = osettings.SMSTextForCustomerPayment
+                ' "##.##" rounds to two decimals and drops trailing zeros: 1234.567 gives
+                ' "1234.57" and 12.5 gives "12.5".
+                textsms = textsms.Replace("{TodayPayment}", Format(otransaction.Deposit, "##.##"))
+                textsms = textsms.Replace("{CustomerBalance}", Format(otransaction.Customer.FinalBalance, "##.##"))
+
+                Dim objsendsms As New SendSMS
+                Dim smsresult As String = objsendsms.StartSending(osettings.SMSApiConnectionString, otransaction.Customer.MobileNumber, textsms)
+                ' Any result other than exactly "Success" is shown to the user as it is.
+                If smsresult <> "Success" Then
+                    MsgBox(smsresult)
+                End If
+            End If
+        End If
+    End Sub
+    Private Sub printtoolribbon_keydown(ByVal sender As Object, ByVal e As KeyEventArgs)
+        If e.KeyCode = Keys.Enter Then
+            printtool.Print()
+        End If
+    End Sub
+    Private Sub printtool_keydown(ByVal sender As Object, ByVal e As KeyEventArgs)
+        If e.KeyCode = Keys.Enter Then
+            printtool.Print()
+        End If
+    End Sub
+
+End Class
