@@ -393,6 +393,7 @@ Public Class PurchaseMemo
     Public Enum MemoStatus
         Pending
         Completed
+        Received = 2
     End Enum
 
 End Class
