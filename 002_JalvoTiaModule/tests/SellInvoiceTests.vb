@@ -1,4 +1,5 @@
 Imports DevExpress.Data.Filtering
+Imports DevExpress.Persistent.BaseImpl
 Imports DevExpress.Xpo
 Imports Xunit
 
@@ -33,5 +34,48 @@ Public Class SellInvoiceTests
         Assert.Equal("Cash", booked.AccountLedger.AccountName)
         Assert.Equal(150D, booked.Amount)
         Assert.Equal(-50D, saved.Customer.FinalBalance)
+    End Sub
+
+    <Fact>
+    Public Sub InvoiceReactsToCustomerDiscountTemplateAndRewardPoints()
+        Dim store As New TestStore()
+        Dim uow = store.NewUnitOfWork()
+        Dim customer As New Customer(uow) With {.BuyerName = "Karim", .MobileNumber = "017", .DefaultDiscountPercent = 10, .InitialDeposit = 100}
+        uow.CommitChanges()
+        Dim invoice As New SellInvoice(uow)
+        invoice.SellRecords.Add(New SellRecord(uow) With {.Products = TestStore.NewProduct(uow, "Rice", 250), .Quantity = 2})
+        invoice.Customer = customer
+        Assert.Equal(10.0, invoice.SpecialCustomerDiscount)
+        Assert.Equal(50D, invoice.Discount)
+        Assert.Equal(350.0, invoice.Deposit)
+        invoice.SpecialDiscountTemplate = SellInvoice.scdvalue.Medium
+        Assert.Equal(25D, invoice.Discount)
+        Assert.Equal(375.0, invoice.Deposit)
+        invoice.UsedRewardPoint = 20
+        Assert.Equal(355.0, invoice.Deposit)
+        invoice.SpecialCustomerDiscount = 0.5
+        Assert.Equal(2D, invoice.Discount) ' 2.5 rounds to even
+        Assert.Equal(0, invoice.UsedRewardPoint)
+        uow.CommitChanges()
+
+        ' loading a saved invoice sets its members without these reactions
+        Dim saved = store.NewUnitOfWork().GetObjectByKey(Of SellInvoice)(invoice.Oid)
+        Assert.Equal(100D, saved.CustomerPreviousBalance)
+        Assert.Equal(invoice.Deposit, saved.Deposit)
+    End Sub
+
+    <Fact>
+    Public Sub InvoiceSerialRestartsForEachDayKey()
+        Dim store As New TestStore()
+        Dim uow = store.NewUnitOfWork()
+        Dim first As New SellInvoice(uow)
+        uow.CommitChanges()
+        Dim second As New SellInvoice(uow)
+        uow.CommitChanges()
+        Dim day = "N" & Today.Year & Today.Month & Today.Day
+        Assert.Equal(day & "0001", first.MemoID)
+        Assert.Equal(day & "0002", second.MemoID)
+        Assert.Equal(2, second.SerialNo)
+        Assert.Equal(1, DistributedIdGeneratorHelper.Generate(store.DataLayer, "Invoice-" & Today.AddDays(1).ToShortDateString(), "RALLARIXShopManagement"))
     End Sub
 End Class

@@ -11,10 +11,12 @@ Imports DevExpress.Xpo.DB
 Public Class TestStore
     Implements ISecurityStrategyBase
 
-    Public ReadOnly DataLayer As IDataLayer = XpoDefault.GetDataLayer(":memory:" & Guid.NewGuid().ToString(), AutoCreateOption.DatabaseAndSchema)
+    Public ReadOnly DataLayer As IDataLayer
     Private _userId As Object
 
-    Public Sub New()
+    ''' <param name="connectionString">A file path keeps the store on disk; by default the store is in memory.</param>
+    Public Sub New(Optional connectionString As String = Nothing)
+        DataLayer = XpoDefault.GetDataLayer(If(connectionString, ":memory:" & Guid.NewGuid().ToString()), AutoCreateOption.DatabaseAndSchema)
         SecuritySystem.SetInstance(Me)
         Dim uow = NewUnitOfWork()
         Dim settings As New ProgramSettings(uow)

@@ -3,7 +3,10 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Linq;
+using System.ComponentModel;
 using DevExpress.Data.Filtering;
+using DevExpress.ExpressApp.DC;
+using DevExpress.Xpo;
 
 namespace DevExpress.ExpressApp {
     public interface IObjectSpace : IDisposable {
@@ -27,7 +30,23 @@ namespace DevExpress.ExpressApp {
         void Delete(object obj);
         void Refresh();
         bool IsModified { get; }
+        /// <summary>The new, changed and deleted objects that a commit would write.</summary>
+        IList ModifiedObjects { get; }
+        bool IsNewObject(object obj);
+        bool IsDeletedObject(object obj);
+        ITypesInfo TypesInfo { get; }
+        bool IsKnownType(Type type);
+        string GetKeyValueAsString(object obj);
+        object CreateCollection(Type objectType, CriteriaOperator criteria);
+        void SetTopReturnedObjectsCount(object collection, int topReturnedObjects);
+        object CreateDataView(Type objectType, IList<DataViewExpression> expressions, CriteriaOperator criteria, IList<SortProperty> sorting);
+        /// <summary>Raised before a commit; a handler may cancel it or throw (validation).</summary>
+        event EventHandler<CancelEventArgs> Committing;
         event EventHandler Committed;
+    }
+    public class DataViewExpression {
+        public DataViewExpression(string expression, string name) { Expression = expression; Name = name; }
+        public string Expression { get; } public string Name { get; }
     }
     public interface IObjectSpaceLink { IObjectSpace ObjectSpace { get; set; } }
     public interface IXafEntityObject { void OnCreated(); void OnLoaded(); void OnSaving(); }
