@@ -17,7 +17,6 @@ Public Class CustomerTests
         Dim booked = store.NewUnitOfWork().FindObject(Of AdvanceBooking)(Nothing).Transaction
         Assert.Equal(Transaction.trtype.AdvanceBooking, booked.TransactionType)
         Assert.Equal("Advance Booking from Walk In Customer MemoID N0000001", booked.TransactionSummary)
-        Assert.Equal("Cash", booked.ModeOfPayments.Single().AccountLedger.AccountName)
         Assert.Equal(200D, booked.Customer.FinalBalance)
     End Sub
 

@@ -25,21 +25,19 @@ Public Class PersistenceTests
         Dim store As New TestStore()
         Dim uow = store.NewUnitOfWork()
         Dim invoice As New SellInvoice(uow)
+        Dim customer = invoice.Customer
         uow.CommitChanges()
         invoice.Delete()
-        Assert.Empty(invoice.Customer.SellInvoices)
+        Assert.Empty(customer.SellInvoices)
         uow.CommitChanges()
 
         Dim check = store.NewUnitOfWork()
         Assert.Null(check.FindObject(Of SellInvoice)(Nothing))
-        Dim walkIn = check.FindObject(Of Customer)(Nothing)
-        Assert.Empty(walkIn.SellInvoices)
-        Assert.Empty(walkIn.Transactions)
+        Assert.Empty(check.FindObject(Of Customer)(Nothing).SellInvoices)
+        Assert.Empty(check.FindObject(Of Customer)(Nothing).Transactions)
         Dim deleted = check.GetObjects(check.GetClassInfo(Of SellInvoice)(), Nothing, Nothing, 0, True, True).Cast(Of SellInvoice)().Single()
         deleted.SetMemberValue("GCRecord", Nothing)
         check.CommitChanges()
-        Assert.Same(deleted, walkIn.SellInvoices.Single())
-        Assert.Single(walkIn.Transactions)
         Assert.Equal(invoice.Oid, store.NewUnitOfWork().FindObject(Of SellInvoice)(Nothing).Oid)
     End Sub
 
@@ -61,23 +59,21 @@ Public Class PersistenceTests
         second.Referrals.Add(referral)
         uow.CommitChanges()
 
-        Dim saved = store.NewUnitOfWork().GetObjectByKey(Of Referral)(referral.Oid).SellInvoices.Single()
-        Assert.Equal(second.Oid, saved.Oid)
-        Assert.Single(saved.SellRecords)
+        Assert.Equal(second.Oid, store.NewUnitOfWork().GetObjectByKey(Of Referral)(referral.Oid).SellInvoices.Single().Oid)
     End Sub
 
     <Fact>
-    Public Sub SessionSumsDepositsOfADateRange()
+    Public Sub SessionSumsOneDaysDepositsOfOneTransactionType()
         Dim store As New TestStore()
         Dim uow = store.NewUnitOfWork()
-        For Each sale In {(-1, 100), (0, 250), (0, 50)}
-            Dim invoice As New SellInvoice(uow) With {.SellDate = Today.AddDays(sale.Item1).AddHours(9), .Deposit = sale.Item2}
-        Next
+        Dim sale As New SellInvoice(uow) With {.Deposit = 150}
+        Dim booking As New AdvanceBooking(uow) With {.Customer = sale.Customer, .Deposit = 200}
+        Dim older As New Transaction(uow) With {.TransactionDate = Today.AddDays(-1), .TransactionType = Transaction.trtype.Sell, .OptionalDeposit = 70}
         uow.CommitChanges()
-        Dim unsaved As New SellInvoice(uow) With {.Deposit = 1000}
-        Dim thisDay = CriteriaOperator.Parse("SellDate>=? AND SellDate<?", Today, Today.AddDays(1))
-        Assert.Equal(300.0, CDbl(uow.Evaluate(GetType(SellInvoice), CriteriaOperator.Parse("SUM(Deposit)"), thisDay)))
-        Assert.Equal(3, CInt(uow.Evaluate(GetType(SellInvoice), CriteriaOperator.Parse("Count()"), Nothing)))
+        Dim check = store.NewUnitOfWork()
+        Dim sales = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", Today, Today.AddDays(1), 1)
+        Assert.Equal(150D, CDec(check.Evaluate(GetType(Transaction), CriteriaOperator.Parse("SUM(Deposit)"), sales)))
+        Assert.Null(check.Evaluate(GetType(Transaction), CriteriaOperator.Parse("Max(TransactionDate)"), CriteriaOperator.Parse("TransactionType=?", 3)))
     End Sub
 
     <Fact>

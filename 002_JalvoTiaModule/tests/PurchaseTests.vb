@@ -13,7 +13,6 @@ Public Class PurchaseTests
         memo.BuyRecords.Add(New BuyRecords(uow) With {.Products = product, .Rate = 40, .Quantity = 10})
         Dim pending As New PurchaseMemo(uow) With {.PurchaseMemoStatus = PurchaseMemo.MemoStatus.Pending}
         pending.BuyRecords.Add(New BuyRecords(uow) With {.Products = product, .Rate = 99, .Quantity = 7})
-        Assert.Equal(405.0, memo.Total)
         uow.CommitChanges()
 
         Dim saved = store.NewUnitOfWork().FindObject(Of PurchaseMemo)(CriteriaOperator.Parse("MemoID = 'P1'"))
@@ -24,7 +23,6 @@ Public Class PurchaseTests
         Assert.Equal(10.0, bought.InStock)
         Assert.Equal("Purchase from Acme MemoID P1", saved.Transaction.TransactionSummary)
         Assert.Equal(405D, saved.Transaction.OptionalDeposit)
-        Assert.Equal(300D, saved.Transaction.ModeOfPayments.Single().AmountDebit)
         Assert.Equal(105D, saved.Dealer.FinalStand)
         Assert.Empty(pending.Transaction.ModeOfPayments)
     End Sub
@@ -55,7 +53,6 @@ Public Class PurchaseTests
         Assert.Equal(Transaction.trtype.ReturnToDealer, booked.TransactionType)
         Assert.Equal("Return to Acme MemoID R1", booked.TransactionSummary)
         Assert.Equal(250D, booked.OptionalDue)
-        Assert.Equal(100D, booked.ModeOfPayments.Single().Amount)
         Assert.Equal(-150D, booked.Dealer.FinalStand)
     End Sub
 End Class

@@ -54,7 +54,11 @@ namespace DevExpress.XtraReports.UI {
         public void BeginInit() { }
         public void EndInit() { }
 
-        /// <summary>The bands printed by the last CreateDocument (made on first use).</summary>
+        /// <summary>Binding errors of the last CreateDocument ("control: message"), such as a member the row lacks;
+        /// those controls print empty.</summary>
+        public List<string> Errors { get; } = new List<string>();
+        /// <summary>The bands printed by the last CreateDocument (made on first use; call it again after changing
+        /// parameters or data).</summary>
         public IReadOnlyList<PrintedBand> PrintedBands => document ?? CreateDocumentCore();
         /// <summary>The printed lines of all bands, in order.</summary>
         public IReadOnlyList<string> PrintedLines => PrintedBands.SelectMany(b => b.Lines).ToList();
@@ -83,6 +87,8 @@ namespace DevExpress.XtraReports.UI {
             if (!parsed.TryGetValue(expression, out var op)) parsed[expression] = op = Inline(CriteriaOperator.Parse(expression), 0);
             return op;
         }
+        // Sums over no rows are 0 in a report, as in the framework's client-side evaluation.
+        static CriteriaOperator ZeroIfNull(CriteriaOperator op) => new FunctionOperator("IsNull", op, new OperandValue(0));
         // Calculated fields are replaced by their expressions.
         CriteriaOperator Inline(CriteriaOperator op, int depth) {
             Func<CriteriaOperator, CriteriaOperator> I = o => Inline(o, depth);
@@ -95,8 +101,12 @@ namespace DevExpress.XtraReports.UI {
                 case BinaryOperator b: return new BinaryOperator(I(b.LeftOperand), I(b.RightOperand), b.OperatorType);
                 case UnaryOperator u: return new UnaryOperator(u.OperatorType, I(u.Operand));
                 case GroupOperator g: return new GroupOperator(g.OperatorType, g.Operands.Select(I));
-                case FunctionOperator fn: return new FunctionOperator(fn.Name, fn.Operands.Select(I));
-                case AggregateOperand a: return new AggregateOperand(a.CollectionProperty, I(a.AggregatedExpression), a.AggregateType, I(a.Condition));
+                case FunctionOperator fn:
+                    var nf = new FunctionOperator(fn.Name, fn.Operands.Select(I));
+                    return string.Equals(fn.Name, "sumSum", StringComparison.OrdinalIgnoreCase) ? ZeroIfNull(nf) : nf;
+                case AggregateOperand a:
+                    var na = new AggregateOperand(a.CollectionProperty, I(a.AggregatedExpression), a.AggregateType, I(a.Condition));
+                    return a.AggregateType == Aggregate.Sum ? ZeroIfNull(na) : na;
                 default: return op;
             }
         }
@@ -106,7 +116,7 @@ namespace DevExpress.XtraReports.UI {
 
         List<PrintedBand> CreateDocumentCore() {
             var doc = new List<PrintedBand>();
-            document = doc;
+            document = doc; Errors.Clear(); parsed.Clear();
             if (!RaiseBeforePrint()) return doc;
             var rows = Rows(this, DataSource, DataMember, null, false);
             var s = new Scope(rows, rows);
@@ -178,7 +188,7 @@ namespace DevExpress.XtraReports.UI {
 
         void DetailReport(List<PrintedBand> doc, XtraReportBase parent, DetailReportBand dr, object parentRow) {
             if (!dr.Visible || !dr.RaiseBeforePrint()) return;
-            bool relative = dr.DataSource == null || ReferenceEquals(dr.DataSource, parent.DataSource) || parent is DetailReportBand && dr.DataSource == null;
+            bool relative = dr.DataSource == null || ReferenceEquals(dr.DataSource, parent.DataSource);
             var member = dr.DataMember;
             if (relative && !string.IsNullOrEmpty(parent.DataMember) && member != null && member.StartsWith(parent.DataMember + ".", StringComparison.Ordinal))
                 member = member.Substring(parent.DataMember.Length + 1);
@@ -246,12 +256,13 @@ namespace DevExpress.XtraReports.UI {
             var running = sum != null && sum.Running != SummaryRunning.None;
             var rows = running && sum.Running == SummaryRunning.Group ? s.Group : s.All;
             var eb = c.ExpressionBindings.FirstOrDefault(b => string.Equals(b.PropertyName, "Text", StringComparison.OrdinalIgnoreCase));
-            if (eb != null) return Format(Evaluate(eb.Expression, row, rows), fmt);
+            Func<string, object> value = e => {
+                try { return Evaluate(e, row, rows); } catch (InvalidOperationException x) { Errors.Add(c.Name + ": " + x.Message); return null; }
+            };
+            if (eb != null) return Format(value(eb.Expression), fmt);
             var db = c.DataBindings.FirstOrDefault(b => string.Equals(b.PropertyName, "Text", StringComparison.OrdinalIgnoreCase));
-            if (db != null) {
-                var e = running ? "sum" + sum.Func + "([" + db.DataMember + "])" : "[" + db.DataMember + "]";
-                return Format(Evaluate(e, row, rows), (running ? sum.FormatString : null) ?? db.FormatString ?? fmt);
-            }
+            if (db != null)
+                return Format(value(running ? "sum" + sum.Func + "([" + db.DataMember + "])" : "[" + db.DataMember + "]"), (running ? sum.FormatString : null) ?? db.FormatString ?? fmt);
             var text = c.Text ?? "";
             bool whole = Placeholder.Match(text) is Match m && m.Success && m.Length == text.Length;
             return Placeholder.Replace(text, p => {

@@ -1,0 +1,95 @@
+Imports System.ComponentModel
+Imports DevExpress.Persistent.Base.ReportsV2
+Imports DevExpress.Utils
+Imports DevExpress.XtraReports.UI
+
+Partial Public Class StoreTransferChallan
+    Inherits DevExpress.XtraReports.UI.XtraReport
+
+    Private components As IContainer
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    Private Sub InitializeComponent()
+        Dim XrSummary1 As XRSummary = New XRSummary()
+        Me.CollectionDataSource1 = New CollectionDataSource()
+        Me.label1 = New XRLabel()
+        Me.ReportHeader = New ReportHeaderBand()
+        Me.label2 = New XRLabel()
+        Me.Detail = New DetailBand()
+        Me.table1 = New XRTable()
+        Me.row1 = New XRTableRow()
+        Me.cell1 = New XRTableCell()
+        Me.cell2 = New XRTableCell()
+        Me.Detail1 = New DetailBand()
+        Me.label3 = New XRLabel()
+        Me.ReportFooter1 = New ReportFooterBand()
+        Me.DetailReport = New DetailReportBand()
+        CType(Me.CollectionDataSource1, ISupportInitialize).BeginInit()
+        CType(Me, ISupportInitialize).BeginInit()
+        Me.CollectionDataSource1.Name = "CollectionDataSource1"
+        Me.CollectionDataSource1.ObjectTypeName = "JalvoTia.Module.StoreTransfer"
+        Me.label1.LocationFloat = New PointFloat(0!, 0!)
+        Me.label1.Name = "label1"
+        Me.label1.SizeF = New SizeF(650!, 25!)
+        Me.label1.Text = "Store Transfer Challan"
+        Me.ReportHeader.Controls.AddRange(New XRControl() {Me.label1})
+        Me.ReportHeader.HeightF = 30!
+        Me.ReportHeader.Name = "ReportHeader"
+        Me.label2.LocationFloat = New PointFloat(0!, 0!)
+        Me.label2.Multiline = True
+        Me.label2.Name = "label2"
+        Me.label2.SizeF = New SizeF(650!, 36!)
+        Me.label2.Text = "Challan: [ChallanID]   From: [TransferFrom.StoreHouseName]   To: [TransferTo.StoreHouseName]" & vbCrLf & "Date: [TransferDate!dd/MM/yyyy]"
+        Me.Detail.Controls.AddRange(New XRControl() {Me.label2})
+        Me.Detail.HeightF = 41!
+        Me.Detail.Name = "Detail"
+        Me.table1.Name = "table1"
+        Me.table1.Rows.AddRange(New XRTableRow() {Me.row1})
+        Me.table1.SizeF = New SizeF(650!, 20!)
+        Me.row1.Cells.AddRange(New XRTableCell() {Me.cell1, Me.cell2})
+        Me.cell1.Text = "[ProductName.Name]"
+        Me.cell2.Text = "[Quantity]"
+        Me.Detail1.Controls.AddRange(New XRControl() {Me.table1})
+        Me.Detail1.HeightF = 20!
+        Me.Detail1.Name = "Detail1"
+        Me.label3.ExpressionBindings.AddRange(New ExpressionBinding() {New ExpressionBinding("BeforePrint", "Text", "sumSum([Quantity])")})
+        Me.label3.LocationFloat = New PointFloat(325!, 0!)
+        Me.label3.Name = "label3"
+        Me.label3.SizeF = New SizeF(325!, 20!)
+        XrSummary1.Running = SummaryRunning.Report
+        Me.label3.Summary = XrSummary1
+        Me.ReportFooter1.Controls.AddRange(New XRControl() {Me.label3})
+        Me.ReportFooter1.HeightF = 25!
+        Me.ReportFooter1.Name = "ReportFooter1"
+        Me.DetailReport.Bands.AddRange(New Band() {Me.Detail1, Me.ReportFooter1})
+        Me.DetailReport.DataMember = "ProductsTransferred"
+        Me.DetailReport.DataSource = Me.CollectionDataSource1
+        Me.DetailReport.Level = 0
+        Me.DetailReport.Name = "DetailReport"
+        Me.Bands.AddRange(New Band() {Me.ReportHeader, Me.Detail, Me.DetailReport})
+        Me.ComponentStorage.AddRange(New IComponent() {Me.CollectionDataSource1})
+        Me.DataSource = Me.CollectionDataSource1
+        CType(Me.CollectionDataSource1, ISupportInitialize).EndInit()
+        CType(Me, ISupportInitialize).EndInit()
+    End Sub
+
+    Friend WithEvents CollectionDataSource1 As CollectionDataSource
+    Friend WithEvents label1 As XRLabel
+    Friend WithEvents ReportHeader As ReportHeaderBand
+    Friend WithEvents label2 As XRLabel
+    Friend WithEvents Detail As DetailBand
+    Friend WithEvents table1 As XRTable
+    Friend WithEvents row1 As XRTableRow
+    Friend WithEvents cell1 As XRTableCell
+    Friend WithEvents cell2 As XRTableCell
+    Friend WithEvents Detail1 As DetailBand
+    Friend WithEvents label3 As XRLabel
+    Friend WithEvents ReportFooter1 As ReportFooterBand
+    Friend WithEvents DetailReport As DetailReportBand
+End Class
