@@ -107,7 +107,7 @@ Partial Class IOUCoupon
         '
         Me.XrLabel10.BorderDashStyle = DevExpress.XtraPrinting.BorderDashStyle.Dash
         Me.XrLabel10.Borders = CType((DevExpress.XtraPrinting.BorderSide.Bottom Or DevExpress.XtraPrinting.BorderSide.Top), DevExpress.XtraPrinting.BorderSide)
-        Me.XrLabel10.DataBindings.AddRange(New DevExpress.XtraReports.UI.XRBinding() {New DevExpress.XtraReports.UI.XRBinding("Text", Nothing, "FinalStand", "{0:C}")})
+        Me.XrLabel10.DataBindings.AddRange(New DevExpress.XtraReports.UI.XRBinding() {New DevExpress.XtraReports.UI.XRBinding("Text", Nothing, "FinalBalance", "{0:C}")})
         Me.XrLabel10.Dpi = 100.0!
         Me.XrLabel10.Font = New DevExpress.Drawing.DXFont("Garamond", 12.0!, DevExpress.Drawing.DXFontStyle.Bold)
         Me.XrLabel10.LocationFloat = New DevExpress.Utils.PointFloat(68.3333!, 107.7708!)

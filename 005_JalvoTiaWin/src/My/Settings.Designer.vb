@@ -42,6 +42,66 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public Property lickey() As String
+            Get
+                Return CType(Me("lickey"),String)
+            End Get
+            Set
+                Me("lickey") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public Property mainllkey() As String
+            Get
+                Return CType(Me("mainllkey"),String)
+            End Get
+            Set
+                Me("mainllkey") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public Property FullVersion() As String
+            Get
+                Return CType(Me("FullVersion"),String)
+            End Get
+            Set
+                Me("FullVersion") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("0")>  _
+        Public Property internetfailed() As Integer
+            Get
+                Return CType(Me("internetfailed"),Integer)
+            End Get
+            Set
+                Me("internetfailed") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("0")>  _
+        Public Property usedtime() As Integer
+            Get
+                Return CType(Me("usedtime"),Integer)
+            End Get
+            Set
+                Me("usedtime") = value
+            End Set
+        End Property
     End Class
 End Namespace
 

@@ -105,6 +105,8 @@ namespace DevExpress.ExpressApp {
                 if (t != null && !exportedTypes.Contains(t)) { exportedTypes.Add(t); TypesInfo.RegisterEntity(t); }
             foreach (var m in Modules) m.CustomizeTypesInfo(TypesInfo);
             foreach (var t in Modules.SelectMany(m => m.GetControllerTypes())) if (!controllerTypes.Contains(t)) controllerTypes.Add(t);
+            // A framework controller that a platform module's descendant replaces (ReportServiceController by WinReportServiceController) is not made twice.
+            controllerTypes.RemoveAll(t => t.Assembly == typeof(XafApplication).Assembly && controllerTypes.Any(d => d != t && d.Assembly == t.Assembly && t.IsAssignableFrom(d)));
             var updaters = new ModelNodesGeneratorUpdaters();
             foreach (var m in Modules) { m.AddGeneratorUpdaters(updaters); m.ExtendModelInterfaces(new ModelInterfaceExtenders()); }
             Model = ApplicationModelBuilder.Build(this, exportedTypes, updaters);
@@ -263,6 +265,8 @@ namespace DevExpress.ExpressApp {
         }
         /// <summary>Called with a popup window made by a PopupWindowShowAction; a window layer shows it as a dialog.</summary>
         public virtual void ShowPopupWindow(Window popupWindow) { }
+        /// <summary>The control of a view (View.CreateControlsCore); headless there is none.</summary>
+        public virtual object CreateViewControls(View view) => null;
         /// <summary>An action's ConfirmationMessage; headless, the answer is yes.</summary>
         public virtual bool AskConfirmation(string message) => true;
     }

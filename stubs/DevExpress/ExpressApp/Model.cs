@@ -14,6 +14,7 @@ using DevExpress.ExpressApp.Utils;
 using DevExpress.Persistent.Base;
 
 namespace DevExpress.ExpressApp.Model {
+    public static class ModelXmlReader { public static bool UseXmlReader { get; set; } }
     public interface IModelNode {
         string Id { get; } IModelNode Parent { get; } IModelApplication Application { get; } int? Index { get; set; } int NodeCount { get; }
         T GetValue<T>(string name); void SetValue<T>(string name, T value);
@@ -149,7 +150,6 @@ namespace DevExpress.ExpressApp.Model.Core {
     public class ModelInterfaceExtenders : List<(Type, Type)> { public void Add<TTarget, TExtension>() => Add((typeof(TTarget), typeof(TExtension))); }
     public static class ModelValuePersistentPathCalculator { public static string GetHelperValueName(string name) => name; }
     public static class ModelMemberReadOnlyCalculator { public static bool AllowPersistentCustomProperties { get; set; } }
-    public static class ModelXmlReader { public static bool UseXmlReader { get; set; } }
 
     /// <summary>Builds an application's model: default views and navigation for the exported classes, generator updaters, then the .xafml differences.</summary>
     public static class ApplicationModelBuilder {

@@ -38,7 +38,8 @@ namespace DevExpress.ExpressApp {
         protected void OnCurrentObjectChanged() { CurrentObjectChanged?.Invoke(this, EventArgs.Empty); OnSelectionChanged(); }
         protected void OnSelectionChanged() => SelectionChanged?.Invoke(this, EventArgs.Empty);
         public void CreateControls() { if (IsControlCreated) return; Control = CreateControlsCore(); IsControlCreated = true; ControlsCreated?.Invoke(this, EventArgs.Empty); }
-        protected virtual object CreateControlsCore() => null;
+        /// <summary>The view's control, made by the window layer (ShowViewStrategy.CreateViewControls; null headless).</summary>
+        protected virtual object CreateControlsCore() => Application?.ShowViewStrategy?.CreateViewControls(this);
         public virtual void Refresh() { }
         /// <summary>Closes the window that shows the view (or just raises Closing and Closed).</summary>
         public bool Close() {
@@ -86,8 +87,9 @@ namespace DevExpress.ExpressApp {
         }
         public new IModelListView Model => (IModelListView)base.Model;
         public CollectionSourceBase CollectionSource { get; }
-        /// <summary>The list editor a window layer sets (null headless).</summary>
-        public ListEditor Editor { get; set; }
+        ListEditor editor;
+        /// <summary>The list editor: a GridListEditor over the collection (its grid view answers headless; the window layer makes its control).</summary>
+        public ListEditor Editor { get => editor ?? (editor = new Win.Editors.GridListEditor(this)); set => editor = value; }
         public override IList SelectedObjects { get => selected; set { selected = value ?? new object[0]; base.CurrentObject = selected.Count > 0 ? selected[0] : null; OnSelectionChanged(); } }
         public override object CurrentObject { get => base.CurrentObject; set => SelectedObjects = value == null ? new object[0] : new[] { value }; }
         protected override void OnObjectSpaceReloaded() => CollectionSource.Reload();

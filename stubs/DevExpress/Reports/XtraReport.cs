@@ -31,7 +31,8 @@ namespace DevExpress.XtraReports.UI {
     /// detail reports of the row, and its footer; then report footer, page footer and bottom margin (with the last
     /// row). Everything lies on one page. A control's text is its "Text" expression binding, else its legacy Text
     /// binding, else Text with [Member] / [?Parameter!format] placeholders; TextFormatString formats the value.
-    /// Summary labels (sumSum(..), XRSummary) run over the rows of their group or of the report.
+    /// Summary labels (sumSum(..), XRSummary) run over the rows of their group or of the report printed up to the
+    /// band's row: a running total in the detail band and group footers, the total in the report footer.
     /// </summary>
     public class XtraReport : XtraReportBase, ISupportInitialize {
         readonly Dictionary<string, CriteriaOperator> parsed = new Dictionary<string, CriteriaOperator>();
@@ -112,7 +113,12 @@ namespace DevExpress.XtraReports.UI {
         }
 
         // ---- the document ----
-        sealed class Scope { public IList All, Group; public Scope(IList all, IList group) { All = all; Group = group; } }
+        // All and Group rows, and how many of each are printed up to the band's row (for running summaries).
+        sealed class Scope {
+            public IList All, Group; int allEnd, groupEnd;
+            public Scope(IList all, IList group, int allEnd = int.MaxValue, int groupEnd = int.MaxValue) { All = all; Group = group; this.allEnd = allEnd; this.groupEnd = groupEnd; }
+            public IList Run(bool group) => (group ? Group : All).Cast<object>().Take(group ? groupEnd : allEnd).ToList();
+        }
 
         List<PrintedBand> CreateDocumentCore() {
             var doc = new List<PrintedBand>();
@@ -156,17 +162,18 @@ namespace DevExpress.XtraReports.UI {
                 }
                 rows = o.ToList();
             }
-            Groups(doc, r, heads, 0, rows, rows);
+            Groups(doc, r, heads, 0, rows, rows, 0);
         }
         static readonly IComparer<object> Cmp = Comparer<object>.Create((a, b) => a == null ? (b == null ? 0 : -1) : b == null ? 1
             : a.GetType() == b.GetType() && a is IComparable c ? c.CompareTo(b) : string.CompareOrdinal(a.ToString(), b.ToString()));
 
-        void Groups(List<PrintedBand> doc, XtraReportBase r, List<GroupHeaderBand> heads, int i, IList all, IList rows) {
+        // rows are all[at..]: the groups are consecutive runs of the sorted rows.
+        void Groups(List<PrintedBand> doc, XtraReportBase r, List<GroupHeaderBand> heads, int i, IList all, IList rows, int at) {
             if (i == heads.Count) {
                 var detail = r.Bands.OfType<DetailBand>().FirstOrDefault();
-                foreach (var row in rows) {
-                    Emit(doc, detail, row, new Scope(all, rows));
-                    foreach (var dr in r.Bands.OfType<DetailReportBand>().OrderBy(d => d.Level)) DetailReport(doc, r, dr, row);
+                for (int j = 0; j < rows.Count; j++) {
+                    Emit(doc, detail, rows[j], new Scope(all, rows, at + j + 1, j + 1));
+                    foreach (var dr in r.Bands.OfType<DetailReportBand>().OrderBy(d => d.Level)) DetailReport(doc, r, dr, rows[j]);
                 }
                 return;
             }
@@ -179,10 +186,9 @@ namespace DevExpress.XtraReports.UI {
                 runs[runs.Count - 1].Add(row); prev = key;
             }
             foreach (var run in runs) {
-                var s = new Scope(all, run);
-                Emit(doc, h, run[0], s);
-                Groups(doc, r, heads, i + 1, all, run);
-                Emit(doc, foot, run[run.Count - 1], s);
+                Emit(doc, h, run[0], new Scope(all, run));
+                Groups(doc, r, heads, i + 1, all, run, at);
+                Emit(doc, foot, run[run.Count - 1], new Scope(all, run, at += run.Count));
             }
         }
 
@@ -254,7 +260,7 @@ namespace DevExpress.XtraReports.UI {
             }
             var sum = (c as XRLabel)?.Summary;
             var running = sum != null && sum.Running != SummaryRunning.None;
-            var rows = running && sum.Running == SummaryRunning.Group ? s.Group : s.All;
+            var rows = running ? s.Run(sum.Running == SummaryRunning.Group) : s.All;
             var eb = c.ExpressionBindings.FirstOrDefault(b => string.Equals(b.PropertyName, "Text", StringComparison.OrdinalIgnoreCase));
             Func<string, object> value = e => {
                 try { return Evaluate(e, row, rows); } catch (InvalidOperationException x) { Errors.Add(c.Name + ": " + x.Message); return null; }

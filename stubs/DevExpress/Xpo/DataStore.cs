@@ -49,7 +49,7 @@ namespace DevExpress.Xpo.DB {
                 return s;
             }
         }
-        /// <summary>The file a connection string names ("Data Source=" value, or the whole string without '='); null for memory.</summary>
+        /// <summary>The file a connection string names ("Data Source=" value, or the whole string without '='), relative to the program's folder; null for memory.</summary>
         public static string GetPath(string connectionString) {
             var path = connectionString?.Trim();
             if (path != null && path.Contains("=")) {
@@ -59,7 +59,7 @@ namespace DevExpress.Xpo.DB {
                     if (i > 0 && part.Substring(0, i).Replace(" ", "").Equals("datasource", StringComparison.OrdinalIgnoreCase)) path = part.Substring(i + 1).Trim().Trim('"');
                 }
             }
-            return string.IsNullOrEmpty(path) || path.StartsWith(":memory:") ? null : Path.GetFullPath(path);
+            return string.IsNullOrEmpty(path) || path.StartsWith(":memory:") ? null : Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, path));
         }
 
         internal StoredObject Find(string type, string key) {

@@ -1,0 +1,196 @@
+// Stand-in for XAF's WinForms property editors and layouts: a detail view as labelled editors, a dashboard view as its items.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Drawing;
+using System.Globalization;
+using System.Linq;
+using System.Windows.Forms;
+using DevExpress.ExpressApp.DC;
+using DevExpress.ExpressApp.Editors;
+using DevExpress.ExpressApp.Win.Templates;
+using DevExpress.XtraEditors;
+using DevExpress.XtraGrid.Views.Grid;
+
+namespace DevExpress.ExpressApp.Win {
+    /// <summary>
+    /// A detail view: a label and an editor per property editor (a TextEdit for text and numbers, a DateTimePicker, a CheckBox, a
+    /// ComboBox of the enum's values or of the referenced type's objects in the view's object space), and for a collection its nested
+    /// list view's grid under the nested frame's toolbar. An edit is written to the object at once (text when the field is left),
+    /// and every editor shows the object's values again after each change.
+    /// </summary>
+    public class DetailViewControl : Panel {
+        sealed class Row { public PropertyEditor Editor; public Label Label; public Control Control; public Action Read, Flush; public bool Wide; public int Height; }
+        readonly DetailView view; readonly List<Row> rows = new List<Row>();
+        INotifyPropertyChanged watched; bool updating, writing;
+        const int LabelWidth = 180, Gap = 8;
+        public DetailViewControl(DetailView view) {
+            this.view = view; AutoScroll = true; BackColor = SystemColors.Window;
+            SuspendLayout();
+            foreach (var item in view.Items) {
+                if (item is ListPropertyEditor lpe) AddCollection(lpe);
+                else if (item is PropertyEditor pe) AddEditor(pe);
+            }
+            ResumeLayout();
+            view.CurrentObjectChanged += OnCurrentObjectChanged;
+            Watch(); ReadAll(null);
+        }
+        public DetailView View => view;
+        /// <summary>Writes the text being typed in a field (it is written when the field is left otherwise).</summary>
+        public void Flush() { foreach (var r in rows.ToList()) r.Flush?.Invoke(); }
+        WinShowViewStrategy Strategy => (WinShowViewStrategy)view.Application.ShowViewStrategy;
+        void OnCurrentObjectChanged(object sender, EventArgs e) { Watch(); ReadAll(null); }
+        void Watch() {
+            if (watched != null) watched.PropertyChanged -= OnPropertyChanged;
+            watched = view.CurrentObject as INotifyPropertyChanged;
+            if (watched != null) watched.PropertyChanged += OnPropertyChanged;
+        }
+        void OnPropertyChanged(object sender, PropertyChangedEventArgs e) { if (!writing && !IsDisposed) ReadAll(rows.FirstOrDefault(r => r.Control.ContainsFocus)); }
+        protected override void Dispose(bool disposing) {
+            if (disposing) { if (watched != null) watched.PropertyChanged -= OnPropertyChanged; view.CurrentObjectChanged -= OnCurrentObjectChanged; }
+            base.Dispose(disposing);
+        }
+        void ReadAll(Row except) {
+            updating = true;
+            try { foreach (var r in rows) if (r != except) r.Read?.Invoke(); }
+            finally { updating = false; }
+        }
+        object Value(PropertyEditor pe) { try { return pe.CurrentObject == null ? null : pe.PropertyValue; } catch (Exception) { return null; } }
+        void Write(Row r, object value) {
+            if (updating || view.CurrentObject == null) return;
+            writing = true;
+            try { r.Editor.PropertyValue = value; }
+            catch (Exception x) { Strategy.Handle(x); }
+            finally { writing = false; }
+            ReadAll(null);
+        }
+        static bool IsReference(Type t) => !t.IsValueType && t != typeof(string) && XafTypesInfo.Instance.FindTypeInfo(t).IsDomainComponent;
+        static bool IsNumber(Type t) => t.IsPrimitive && t != typeof(bool) && t != typeof(char) || t == typeof(decimal);
+        static string Edit(object v) {
+            switch (v) {
+                case null: return "";
+                case decimal m: return m.ToString("0.############", CultureInfo.CurrentCulture);
+                case double d: return d.ToString("R", CultureInfo.CurrentCulture);
+                case float f: return f.ToString("R", CultureInfo.CurrentCulture);
+                case IConvertible c when IsNumber(v.GetType()) || v is string: return c.ToString(CultureInfo.CurrentCulture);
+                default: return GridView.Display(v);
+            }
+        }
+        void AddEditor(PropertyEditor pe) {
+            var t = Nullable.GetUnderlyingType(pe.MemberInfo.MemberType) ?? pe.MemberInfo.MemberType;
+            var readOnly = !pe.AllowEdit || !view.AllowEdit;
+            var r = new Row { Editor = pe, Label = new Label { Text = pe.Caption + ":", AutoSize = false, TextAlign = ContentAlignment.MiddleRight }, Height = 24 };
+            if (t == typeof(bool)) {
+                var cb = new CheckBox { Enabled = !readOnly };
+                cb.CheckedChanged += (s, e) => Write(r, cb.Checked);
+                r.Control = cb; r.Read = () => cb.Checked = Value(pe) is true;
+            }
+            else if (t.IsEnum && !readOnly) {
+                var combo = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList };
+                combo.Items.AddRange(Enum.GetValues(t).Cast<object>().Select(v => new Choice(v, GridView.Display(v))).ToArray());
+                combo.SelectionChangeCommitted += (s, e) => Write(r, (combo.SelectedItem as Choice)?.Value);
+                r.Control = combo; r.Read = () => combo.SelectedItem = combo.Items.Cast<Choice>().FirstOrDefault(c => Equals(c.Value, Value(pe)));
+            }
+            else if (t == typeof(DateTime) && !readOnly) {
+                var date = new DateTimePicker { Format = DateTimePickerFormat.Custom, CustomFormat = CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern + " HH:mm", ShowCheckBox = true };
+                date.ValueChanged += (s, e) => Write(r, date.Checked ? date.Value : pe.MemberInfo.MemberType == typeof(DateTime) ? DateTime.MinValue : (object)null);
+                r.Control = date;
+                r.Read = () => { if (Value(pe) is DateTime d && d > DateTimePicker.MinimumDateTime && d < DateTimePicker.MaximumDateTime) { date.Value = d; date.Checked = true; } else date.Checked = false; };
+            }
+            else if (IsReference(t) && !readOnly) {
+                var combo = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, MaxDropDownItems = 20 };
+                var filled = false;
+                void Fill() {
+                    if (filled || view.ObjectSpace == null) return;
+                    var current = Value(pe);
+                    var all = view.ObjectSpace.GetObjects(t, null).Cast<object>().Select(o => new Choice(o, GridView.Display(o))).OrderBy(c => c.Text, StringComparer.CurrentCultureIgnoreCase).ToList();
+                    combo.BeginUpdate(); combo.Items.Clear(); combo.Items.Add(new Choice(null, "(none)")); combo.Items.AddRange(all.ToArray()); combo.EndUpdate();
+                    combo.SelectedItem = combo.Items.Cast<Choice>().FirstOrDefault(c => ReferenceEquals(c.Value, current)) ?? combo.Items[0];
+                    filled = true;
+                }
+                combo.Enter += (s, e) => Fill(); combo.DropDown += (s, e) => Fill();
+                combo.SelectionChangeCommitted += (s, e) => Write(r, (combo.SelectedItem as Choice)?.Value);
+                r.Control = combo;
+                r.Read = () => {
+                    var v = Value(pe);
+                    var c = combo.Items.Cast<Choice>().FirstOrDefault(x => ReferenceEquals(x.Value, v));
+                    if (c == null) { filled = false; combo.Items.Clear(); combo.Items.Add(c = new Choice(v, v == null ? "(none)" : GridView.Display(v))); }
+                    combo.SelectedItem = c;
+                };
+            }
+            else {
+                var text = new TextEdit { ReadOnly = readOnly || !(t == typeof(string) || IsNumber(t)) };
+                if (IsNumber(t)) text.TextAlign = HorizontalAlignment.Right;
+                if (text.ReadOnly) text.BackColor = SystemColors.Control;
+                r.Flush = () => {
+                    if (text.ReadOnly || updating || text.Text == Edit(Value(pe))) return;
+                    object v;
+                    try { v = t == typeof(string) ? text.Text : string.IsNullOrWhiteSpace(text.Text) ? null : Convert.ChangeType(text.Text.Trim(), t, CultureInfo.CurrentCulture); }
+                    catch (Exception x) when (x is FormatException || x is OverflowException || x is InvalidCastException) {
+                        MessageBox.Show(FindForm(), "'" + text.Text + "' is not a valid " + pe.Caption + ".", "Invalid value", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                        r.Read(); return;
+                    }
+                    Write(r, v);
+                };
+                text.Leave += (s, e) => r.Flush();
+                text.KeyDown += (s, e) => { if (e.KeyCode == Keys.Enter) { e.SuppressKeyPress = true; SelectNextControl(text, true, true, true, true); } };
+                r.Control = text; r.Read = () => text.Text = Edit(Value(pe));
+            }
+            pe.Control = r.Control;
+            rows.Add(r); Controls.Add(r.Label); Controls.Add(r.Control);
+        }
+        void AddCollection(ListPropertyEditor lpe) {
+            var box = new GroupBox { Text = lpe.Caption };
+            var r = new Row { Editor = lpe, Control = box, Wide = true, Height = 240 };
+            try {
+                var frame = lpe.Frame;
+                var bar = new ActionBar(Strategy);
+                bar.Bind(frame);
+                if (lpe.ListView.Control is Control grid) { grid.Dock = DockStyle.Fill; box.Controls.Add(grid); }
+                box.Controls.Add(bar);
+            }
+            catch (Exception x) { box.Controls.Add(new Label { Text = x.GetBaseException().Message, Dock = DockStyle.Fill, ForeColor = Color.Firebrick }); }
+            lpe.Control = box;
+            rows.Add(r); Controls.Add(box);
+        }
+        protected override void OnLayout(LayoutEventArgs e) {
+            base.OnLayout(e);
+            if (rows == null) return;
+            int y = Gap + AutoScrollPosition.Y, x = Gap + AutoScrollPosition.X, width = Math.Max(300, ClientSize.Width - 2 * Gap - (VerticalScroll.Visible ? 0 : SystemInformation.VerticalScrollBarWidth));
+            foreach (var r in rows) {
+                if (r.Wide) r.Control.SetBounds(x, y, width, r.Height);
+                else {
+                    r.Label.SetBounds(x, y, LabelWidth, r.Height);
+                    r.Control.SetBounds(x + LabelWidth + Gap, y, Math.Min(480, width - LabelWidth - Gap), r.Height);
+                }
+                y += r.Height + (r.Wide ? Gap * 2 : 6);
+            }
+            AutoScrollMinSize = new Size(0, y - AutoScrollPosition.Y);
+        }
+        sealed class Choice { public Choice(object value, string text) { Value = value; Text = text; } public object Value { get; } public string Text { get; } public override string ToString() => Text; }
+    }
+
+    /// <summary>A dashboard view: each item's view, with its frame's toolbar, in a box of its own, one under the other.</summary>
+    public class DashboardViewControl : TableLayoutPanel {
+        public DashboardViewControl(DashboardView view) {
+            var items = view.Items.OfType<DashboardViewItem>().ToList();
+            ColumnCount = 1; RowCount = Math.Max(1, items.Count); Dock = DockStyle.Fill;
+            ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 100));
+            foreach (var item in items) {
+                RowStyles.Add(new RowStyle(SizeType.Percent, 100f / items.Count));
+                var box = new GroupBox { Text = item.Caption ?? item.Id, Dock = DockStyle.Fill };
+                try {
+                    var frame = item.Frame;
+                    var bar = new ActionBar((WinShowViewStrategy)view.Application.ShowViewStrategy);
+                    bar.Bind(frame);
+                    if (item.InnerView?.Control is Control c) { c.Dock = DockStyle.Fill; box.Controls.Add(c); }
+                    box.Controls.Add(bar);
+                }
+                catch (Exception x) { box.Controls.Add(new Label { Text = x.GetBaseException().Message, Dock = DockStyle.Fill, ForeColor = Color.Firebrick }); }
+                item.Control = box;
+                Controls.Add(box);
+            }
+        }
+    }
+}
