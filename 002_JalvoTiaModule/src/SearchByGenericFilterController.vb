@@ -15,7 +15,7 @@ Public Class SearchByGenericFilterController
         SearchByGenericAction = New Actions.SimpleAction(Me, "SearchByGenericAction", "View")
 
         SearchByGenericAction.Caption = "Search By Generic"
-        SearchByGenericAction.SelectionDependencyType = Actions.SelectionDependencyType.RequireSingleObject
+        SearchByGenericAction.SelectionDependencyType = DevExpress.ExpressApp.Actions.SelectionDependencyType.RequireSingleObject
 
         AddHandler SearchByGenericAction.Execute, AddressOf SearchByGenericAction_Execute
 

@@ -49,6 +49,20 @@ namespace DevExpress.Data.Filtering {
         }
     }
     /// <summary>A named parameter (?Name); its Value is used unless the evaluation is given a parameter resolver.</summary>
+    public static class CriteriaParameters {
+        /// <summary>Sets the value of every named ?parameter in the tree from the resolver.</summary>
+        public static CriteriaOperator Bind(CriteriaOperator op, Func<string, object> parameters) {
+            switch (op) {
+                case OperandParameter p when parameters != null && !string.IsNullOrEmpty(p.Name): p.Value = parameters(p.Name); break;
+                case BinaryOperator b: Bind(b.LeftOperand, parameters); Bind(b.RightOperand, parameters); break;
+                case UnaryOperator u: Bind(u.Operand, parameters); break;
+                case GroupOperator g: foreach (var o in g.Operands) Bind(o, parameters); break;
+                case FunctionOperator f: foreach (var o in f.Operands) Bind(o, parameters); break;
+                case AggregateOperand a: Bind(a.Condition, parameters); Bind(a.AggregatedExpression, parameters); break;
+            }
+            return op;
+        }
+    }
     public class OperandParameter : OperandValue {
         public OperandParameter() { }
         public OperandParameter(string name, object value = null) : base(value) { Name = name; }

@@ -108,7 +108,7 @@ namespace DevExpress.ExpressApp.ReportsV2 {
     public class ReportsDataSourceHelper {
         readonly XafApplication app;
         public ReportsDataSourceHelper(XafApplication application) { app = application; }
-        public virtual void SetupBeforePrint(XtraReport report) { if (app != null) CollectionDataSource.ObjectSource = t => app.CreateObjectSpace(t).GetObjects(t, null); }
+        public virtual void SetupBeforePrint(XtraReport report) { if (app != null) CollectionDataSource.ObjectSource = (t, c) => app.CreateObjectSpace(t).GetObjects(t, c); }
     }
     public sealed class ReportsModuleV2 : ModuleBase {
         public Type ReportDataType { get; set; } = typeof(ReportDataV2);

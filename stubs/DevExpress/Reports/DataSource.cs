@@ -14,13 +14,13 @@ namespace DevExpress.Persistent.Base.ReportsV2 {
     /// <summary>
     /// The objects of ObjectTypeName (a full class name, found over the loaded assemblies) that fit CriteriaString
     /// (with ?report parameters) and Criteria, at most TopReturnedRecords of them. The objects of a type come from
-    /// ObjectSource, which the application (or a test) sets.
+    /// ObjectSource, which the application (or a test) sets: it gets the criteria with the parameter values in it.
     /// </summary>
     public class CollectionDataSource : Component, ISupportInitialize, ISupportCriteria, IListSource {
-        /// <summary>All objects of a type; set by the application, or by UseSession.</summary>
-        public static Func<Type, IList> ObjectSource;
+        /// <summary>The objects of a type that fit a criteria; set by the application, or by UseSession.</summary>
+        public static Func<Type, CriteriaOperator, IList> ObjectSource;
         /// <summary>Loads every data source's objects from an XPO session.</summary>
-        public static void UseSession(Session session) => ObjectSource = t => new XPCollection(session, t);
+        public static void UseSession(Session session) => ObjectSource = (t, c) => new XPCollection(session, t, c);
 
         string typeName; Type type;
         public CollectionDataSource() { }
@@ -41,8 +41,8 @@ namespace DevExpress.Persistent.Base.ReportsV2 {
         public IList GetObjects(Func<string, object> parameters = null) {
             var t = ObjectType ?? throw new InvalidOperationException("CollectionDataSource " + Name + " has no ObjectTypeName");
             var src = ObjectSource ?? throw new InvalidOperationException("CollectionDataSource.ObjectSource is not set: the application or the test must say where objects come from");
-            var crit = CriteriaOperator.And(string.IsNullOrWhiteSpace(CriteriaString) ? null : CriteriaOperator.Parse(CriteriaString), Criteria);
-            var r = src(t).Cast<object>().Where(o => CriteriaEvaluator.Fit(crit, o, parameters));
+            var crit = CriteriaParameters.Bind(CriteriaOperator.And(string.IsNullOrWhiteSpace(CriteriaString) ? null : CriteriaOperator.Parse(CriteriaString), Criteria), parameters);
+            var r = src(t, crit).Cast<object>();
             return (TopReturnedRecords > 0 ? r.Take(TopReturnedRecords) : r).ToList();
         }
         bool IListSource.ContainsListCollection => false;

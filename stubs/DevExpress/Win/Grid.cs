@@ -100,7 +100,7 @@ namespace DevExpress.XtraGrid.Views.Grid {
         public void SelectRow(int rowHandle) { if (GridControl != null && rowHandle >= 0 && rowHandle < GridControl.RowCount) GridControl.Rows[rowHandle].Selected = true; }
         public void ShowEditor() { if (GridControl?.CurrentCell != null && !GridControl.CurrentCell.ReadOnly) GridControl.BeginEdit(true); }
         public void CloseEditor() => GridControl?.EndEdit();
-        public void RefreshData() { rows = null; Bind(); }
+        public void RefreshData() { rows = null; Bind(); DataChanged?.Invoke(this, EventArgs.Empty); }
         public void RefreshRow(int rowHandle) { if (GridControl != null && rowHandle >= 0 && rowHandle < GridControl.RowCount) GridControl.InvalidateRow(rowHandle); }
 
         IEnumerable<object> Sorted(IEnumerable<object> list) {
@@ -156,7 +156,9 @@ namespace DevExpress.XtraGrid.Views.Grid {
             foreach (var r in Rows.OfType<INotifyPropertyChanged>()) { r.PropertyChanged += RowChanged; watched.Add(r); }
             g.Invalidate();
         }
-        void RowChanged(object sender, PropertyChangedEventArgs e) { var i = Rows.IndexOf(sender); if (i >= 0) RefreshRow(i); }
+        void RowChanged(object sender, PropertyChangedEventArgs e) { var i = Rows.IndexOf(sender); if (i >= 0) RefreshRow(i); DataChanged?.Invoke(this, EventArgs.Empty); }
+        /// <summary>A row object changed, or the rows were loaded again.</summary>
+        public event EventHandler DataChanged;
         internal static string Display(object v) {
             switch (v) {
                 case null: return "";

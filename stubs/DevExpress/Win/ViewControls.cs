@@ -34,7 +34,14 @@ namespace DevExpress.ExpressApp.Win {
             }
             ResumeLayout();
             view.CurrentObjectChanged += OnCurrentObjectChanged;
+            if (view.ObjectSpace != null) view.ObjectSpace.Committed += OnCommitted;
             Watch(); ReadAll(null);
+        }
+        /// <summary>A save may change what the object and its lines show (numbers given on saving).</summary>
+        void OnCommitted(object sender, EventArgs e) {
+            if (IsDisposed) return;
+            ReadAll(null);
+            foreach (var r in rows) if (r.Editor is ListPropertyEditor l && l.ListView.Control is Control g) g.Invalidate();
         }
         public DetailView View => view;
         /// <summary>Writes the text being typed in a field (it is written when the field is left otherwise).</summary>
@@ -48,7 +55,11 @@ namespace DevExpress.ExpressApp.Win {
         }
         void OnPropertyChanged(object sender, PropertyChangedEventArgs e) { if (!writing && !IsDisposed) ReadAll(rows.FirstOrDefault(r => r.Control.ContainsFocus)); }
         protected override void Dispose(bool disposing) {
-            if (disposing) { if (watched != null) watched.PropertyChanged -= OnPropertyChanged; view.CurrentObjectChanged -= OnCurrentObjectChanged; }
+            if (disposing) {
+                if (watched != null) watched.PropertyChanged -= OnPropertyChanged;
+                view.CurrentObjectChanged -= OnCurrentObjectChanged;
+                if (view.ObjectSpace != null) view.ObjectSpace.Committed -= OnCommitted;
+            }
             base.Dispose(disposing);
         }
         void ReadAll(Row except) {
@@ -140,6 +151,12 @@ namespace DevExpress.ExpressApp.Win {
             pe.Control = r.Control;
             rows.Add(r); Controls.Add(r.Label); Controls.Add(r.Control);
         }
+        bool pending;
+        void LinesChanged() {
+            if (pending || writing || !IsHandleCreated || IsDisposed) return;
+            pending = true;
+            BeginInvoke((Action)(() => { pending = false; if (!IsDisposed) ReadAll(rows.FirstOrDefault(r => r.Control.ContainsFocus && !r.Wide)); }));
+        }
         void AddCollection(ListPropertyEditor lpe) {
             var box = new GroupBox { Text = lpe.Caption };
             var r = new Row { Editor = lpe, Control = box, Wide = true, Height = 240 };
@@ -148,6 +165,8 @@ namespace DevExpress.ExpressApp.Win {
                 var bar = new ActionBar(Strategy);
                 bar.Bind(frame);
                 if (lpe.ListView.Control is Control grid) { grid.Dock = DockStyle.Fill; box.Controls.Add(grid); }
+                // The master's totals over its lines are shown again when a line changes.
+                if (lpe.ListView.Editor is Editors.GridListEditor g) g.GridView.DataChanged += (s, e) => LinesChanged();
                 box.Controls.Add(bar);
             }
             catch (Exception x) { box.Controls.Add(new Label { Text = x.GetBaseException().Message, Dock = DockStyle.Fill, ForeColor = Color.Firebrick }); }
@@ -157,7 +176,7 @@ namespace DevExpress.ExpressApp.Win {
         protected override void OnLayout(LayoutEventArgs e) {
             base.OnLayout(e);
             if (rows == null) return;
-            int y = Gap + AutoScrollPosition.Y, x = Gap + AutoScrollPosition.X, width = Math.Max(300, ClientSize.Width - 2 * Gap - (VerticalScroll.Visible ? 0 : SystemInformation.VerticalScrollBarWidth));
+            int y = Gap + AutoScrollPosition.Y, x = Gap + AutoScrollPosition.X, width = Math.Max(300, ClientSize.Width - 2 * Gap - SystemInformation.VerticalScrollBarWidth);
             foreach (var r in rows) {
                 if (r.Wide) r.Control.SetBounds(x, y, width, r.Height);
                 else {

@@ -158,7 +158,8 @@ namespace DevExpress.ExpressApp.Win.Templates {
                 error.Text = message; password.Text = ""; password.Focus();
             };
             Controls.AddRange(new Control[] { caption, l1, user, l2, password, error, ok, cancel });
-            AcceptButton = ok; CancelButton = cancel;
+            CancelButton = cancel; KeyPreview = true;
+            KeyDown += (s, e) => { if (e.KeyCode == Keys.Enter) { e.SuppressKeyPress = true; ok.PerformClick(); } };
             Shown += (s, e) => user.Focus();
         }
         public string UserName => user.Text;
