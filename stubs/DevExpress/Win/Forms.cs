@@ -56,6 +56,7 @@ namespace DevExpress.ExpressApp.Win.Templates {
             switch (a) {
                 case ParametrizedAction p:
                     var box = new ToolStripTextBox { AutoSize = false, Width = 160, ToolTipText = p.ToolTip ?? p.Caption };
+                    GC.SuppressFinalize(box); // Mono's control host disposes its text box from the finalizer, after the box's parents are gone; the toolbar disposes it.
                     var go = new ToolStripButton(p.ShortCaption ?? p.Caption) { ToolTipText = p.ToolTip };
                     go.Click += (s, e) => Run(() => p.DoExecute(box.Text));
                     box.KeyDown += (s, e) => { if (e.KeyCode == Keys.Enter) { e.SuppressKeyPress = true; Run(() => p.DoExecute(box.Text)); } };

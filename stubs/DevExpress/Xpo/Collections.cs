@@ -117,11 +117,16 @@ namespace DevExpress.Xpo {
         bool ICollection<T>.IsReadOnly => false;
     }
 
-    /// <summary>LINQ to objects over the session's objects of T (stored and new, not deleted; or stored only).</summary>
+    /// <summary>LINQ to objects over the session's objects of T (stored and new, not deleted; or stored only). As in a
+    /// database query, a member read through a null reference gives null (or the default) instead of throwing.</summary>
     public class XPQuery<T> : IQueryable<T> {
         readonly IQueryable<T> inner;
         public XPQuery(Session session) : this(session, true) { }
-        public XPQuery(Session session, bool inTransaction) { Session = session; inner = new Source(session, inTransaction).AsQueryable(); }
+        public XPQuery(Session session, bool inTransaction) {
+            Session = session;
+            var src = new Source(session, inTransaction).AsQueryable();
+            inner = new NullSafeQuery<T>(new NullSafeProvider(src.Provider), src.Expression);
+        }
         sealed class Source : IEnumerable<T> {
             readonly Session s; readonly bool tx;
             public Source(Session s, bool tx) { this.s = s; this.tx = tx; }
@@ -136,6 +141,29 @@ namespace DevExpress.Xpo {
         IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
     }
 
+    sealed class NullSafeProvider : ExpressionVisitor, IQueryProvider {
+        readonly IQueryProvider inner;
+        public NullSafeProvider(IQueryProvider inner) { this.inner = inner; }
+        public IQueryable CreateQuery(Expression e) => (IQueryable)Activator.CreateInstance(typeof(NullSafeQuery<>).MakeGenericType(e.Type.GetGenericArguments()[0]), this, e);
+        public IQueryable<TE> CreateQuery<TE>(Expression e) => new NullSafeQuery<TE>(this, e);
+        public object Execute(Expression e) => inner.Execute(Visit(e));
+        public TR Execute<TR>(Expression e) => inner.Execute<TR>(Visit(e));
+        internal IEnumerator<TE> Enumerate<TE>(Expression e) => inner.CreateQuery<TE>(Visit(e)).GetEnumerator();
+        protected override Expression VisitMember(MemberExpression m) {
+            var obj = Visit(m.Expression);
+            if (obj == null || obj.Type.IsValueType || obj is ConstantExpression) return m.Update(obj);
+            return Expression.Condition(Expression.Equal(obj, Expression.Constant(null, obj.Type)), Expression.Default(m.Type), m.Update(obj));
+        }
+    }
+    sealed class NullSafeQuery<TE> : IOrderedQueryable<TE> {
+        readonly NullSafeProvider provider;
+        public NullSafeQuery(NullSafeProvider provider, Expression e) { this.provider = provider; Expression = e; }
+        public Type ElementType => typeof(TE);
+        public Expression Expression { get; }
+        public IQueryProvider Provider => provider;
+        public IEnumerator<TE> GetEnumerator() => provider.Enumerate<TE>(Expression);
+        IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
+    }
     public class SortProperty {
         public SortProperty() { }
         public SortProperty(string propertyName, SortingDirection direction) { PropertyName = propertyName; Direction = direction; }
