@@ -43,9 +43,9 @@ Partial Class AddProductsByTag
         Me.AddProductByTag.Id = "ProductByTag"
         Me.AddProductByTag.TargetViewId = "SellInvoice_SellRecords_ListView;PurchaseMemo_BuyRecords_ListView;AdvanceBooking_AdvanceBooking" & _
             "Lines_ListView;ProductReturn_ProductReturnLines_ListView;ReturntoDealer_ReturnToDealerLines_ListView"
-        Me.AddProductByTag.TargetViewType = DevExpress.ExpressApp.ViewType.DashboardView
+        Me.AddProductByTag.TargetViewType = DevExpress.ExpressApp.ViewType.ListView
         Me.AddProductByTag.ToolTip = Nothing
-        Me.AddProductByTag.TypeOfView = GetType(DevExpress.ExpressApp.DashboardView)
+        Me.AddProductByTag.TypeOfView = GetType(DevExpress.ExpressApp.ListView)
         '
         'AddProductsByTag
         '

@@ -39,13 +39,13 @@ Partial Class ChangeInvoiceStatus
         Me.SingleChoiceAction1.ConfirmationMessage = "Are you sure to change the selected invoice status?"
         Me.SingleChoiceAction1.Id = "ChangeInvoiceStatus"
         ChoiceActionItem1.Caption = "Processing"
-        ChoiceActionItem1.Data = "0"
+        ChoiceActionItem1.Data = "1"
         ChoiceActionItem1.Id = "Processing"
         ChoiceActionItem1.ImageName = Nothing
         ChoiceActionItem1.Shortcut = Nothing
         ChoiceActionItem1.ToolTip = Nothing
         ChoiceActionItem2.Caption = "Pending"
-        ChoiceActionItem2.Data = "1"
+        ChoiceActionItem2.Data = "0"
         ChoiceActionItem2.Id = "Pending"
         ChoiceActionItem2.ImageName = Nothing
         ChoiceActionItem2.Shortcut = Nothing

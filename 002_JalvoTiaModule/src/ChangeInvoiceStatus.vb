@@ -24,8 +24,8 @@ Partial Public Class ChangeInvoiceStatus
     End Sub
 
     ''' <summary>
-    ''' Runs once per chosen item. Every selected invoice gets that item's Data ("0" Processing, "1"
-    ''' Pending, "2" Completed, "3" Refunded) as its status, and one commit then saves them all
+    ''' Runs once per chosen item. Every selected invoice gets that item's Data ("0" Pending, "1"
+    ''' Processing, "2" Completed, "3" Refunded) as its status, and one commit then saves them all
     ''' together.
     ''' </summary>
     Private Sub SingleChoiceAction1_Execute(sender As Object, e As SingleChoiceActionExecuteEventArgs) Handles SingleChoiceAction1.Execute

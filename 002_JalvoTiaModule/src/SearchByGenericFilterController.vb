@@ -25,7 +25,7 @@ Public Class SearchByGenericFilterController
         Dim obj As Products = CType(e.SelectedObjects(0), Products)
         ' Runs the standard full-text search with the selected product's generic name. The list
         ' then filters to products matching that text.
-        existingfiltercontroller.FullTextFilterAction.DoExecute(obj.GenericName)
+        existingfiltercontroller.FullTextFilterAction.DoExecute(obj.GenericName?.dp)
 
     End Sub
 

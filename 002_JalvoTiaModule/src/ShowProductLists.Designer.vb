@@ -41,9 +41,9 @@ Partial Class ShowProductLists
         Me.ShowProductList.TargetViewId = "SellInvoice_SellRecords_ListView;PurchaseMemo_BuyRecords_ListView;AdvanceBooking_Ad" & _
             "vanceBookingLines_ListView;ProductReturn_ProductReturnLines_ListView;ReturntoDea" & _
             "ler_ReturnToDealerLines_ListView"
-        Me.ShowProductList.TargetViewType = DevExpress.ExpressApp.ViewType.DashboardView
+        Me.ShowProductList.TargetViewType = DevExpress.ExpressApp.ViewType.ListView
         Me.ShowProductList.ToolTip = Nothing
-        Me.ShowProductList.TypeOfView = GetType(DevExpress.ExpressApp.DashboardView)
+        Me.ShowProductList.TypeOfView = GetType(DevExpress.ExpressApp.ListView)
         '
         'ShowProductLists
         '

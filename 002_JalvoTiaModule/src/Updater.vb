@@ -88,6 +88,7 @@ Public Class Updater
             MWDBProgramSettings.CustomerLedgerDisplayName = "Customer Ledger History"
             MWDBProgramSettings.DealerLedgerDisplayName = "Dealer Ledger History"
             MWDBProgramSettings.SaleReturnReportDisplayName = "Product Return Small"
+            MWDBProgramSettings.CashHandOverReportName = "Cash Hand Over Report"
             MWDBProgramSettings.ServerString = ""
             MWDBProgramSettings.AutoProductID = False
             MWDBProgramSettings.AutoBarcodeIDForProducts = True

@@ -1,5 +1,5 @@
 Partial Class FindLookupController
-    Inherits DevExpress.ExpressApp.ObjectViewController(Of DevExpress.ExpressApp.ListView, JalvoTia.Products)
+    Inherits DevExpress.ExpressApp.ObjectViewController(Of DevExpress.ExpressApp.ListView, JalvoTia.Module.Products)
 
     <System.Diagnostics.DebuggerNonUserCode()> _
     Public Sub New(ByVal Container As System.ComponentModel.IContainer)

@@ -53,7 +53,7 @@ Partial Class QuickPurchaseController
         Me.Action_QuickPurchase.Items.Add(ChoiceActionItem2)
         Me.Action_QuickPurchase.ItemType = DevExpress.ExpressApp.Actions.SingleChoiceActionItemType.ItemIsOperation
         Me.Action_QuickPurchase.ShowItemsOnClick = True
-        Me.Action_QuickPurchase.TargetObjectType = GetType(JalvoTia.SellRecord)
+        Me.Action_QuickPurchase.TargetObjectType = GetType(JalvoTia.Module.SellRecord)
         Me.Action_QuickPurchase.TargetViewId = "SellInvoice_SellRecords_ListView"
         Me.Action_QuickPurchase.ToolTip = Nothing
         '

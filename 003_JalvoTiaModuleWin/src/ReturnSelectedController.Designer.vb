@@ -53,14 +53,14 @@ Partial Class ReturnSelectedController
         Me.Action_QuickReturn.Items.Add(ChoiceActionItem2)
         Me.Action_QuickReturn.ItemType = DevExpress.ExpressApp.Actions.SingleChoiceActionItemType.ItemIsOperation
         Me.Action_QuickReturn.ShowItemsOnClick = True
-        Me.Action_QuickReturn.TargetObjectType = GetType(JalvoTia.SellRecord)
+        Me.Action_QuickReturn.TargetObjectType = GetType(JalvoTia.Module.SellRecord)
         Me.Action_QuickReturn.TargetViewId = "SellInvoice_SellRecords_ListView"
         Me.Action_QuickReturn.ToolTip = Nothing
         '
         'ReturnSelectedController
         '
         Me.Actions.Add(Me.Action_QuickReturn)
-        Me.TargetObjectType = GetType(JalvoTia.SellRecord)
+        Me.TargetObjectType = GetType(JalvoTia.Module.SellRecord)
         Me.TargetViewId = "SellInvoice_SellRecords_ListView"
         Me.TargetViewType = DevExpress.ExpressApp.ViewType.ListView
 

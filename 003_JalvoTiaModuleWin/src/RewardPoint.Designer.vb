@@ -36,7 +36,7 @@ Partial Class RewardPoint
         Me.ApplyRewardPointAction.Caption = "Apply Reward Point"
         Me.ApplyRewardPointAction.ConfirmationMessage = Nothing
         Me.ApplyRewardPointAction.Id = "ApplyRewardPoint"
-        Me.ApplyRewardPointAction.TargetObjectType = GetType(JalvoTia.SellInvoice)
+        Me.ApplyRewardPointAction.TargetObjectType = GetType(JalvoTia.Module.SellInvoice)
         Me.ApplyRewardPointAction.TargetViewId = "SellInvoice_DetailView"
         Me.ApplyRewardPointAction.TargetViewType = DevExpress.ExpressApp.ViewType.DetailView
         Me.ApplyRewardPointAction.ToolTip = Nothing
@@ -45,7 +45,7 @@ Partial Class RewardPoint
         'RewardPoint
         '
         Me.Actions.Add(Me.ApplyRewardPointAction)
-        Me.TargetObjectType = GetType(JalvoTia.SellInvoice)
+        Me.TargetObjectType = GetType(JalvoTia.Module.SellInvoice)
         Me.TargetViewType = DevExpress.ExpressApp.ViewType.DetailView
 
     End Sub

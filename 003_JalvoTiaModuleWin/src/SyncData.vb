@@ -460,7 +460,7 @@ Partial Public Class SyncData
                     newSrd.SellDate = srd.SellDate
                     newSrd.SellRate = srd.SellRate
                     newSrd.Discount = srd.Discount
-                    newSrd.MeasurementUnit = srd.MeasurementUnit
+                    newSrd.MeasurementUnit = session.FindObject(Of MeasurementUnit)(CriteriaOperator.Parse("MeasurementUnitName=?", srd.MeasurementUnit?.MeasurementUnitName))
                     newSrd.VAT = srd.VAT
 
                     newInv.SellRecords.Add(newSrd)

@@ -7,7 +7,7 @@ Imports DevExpress.Persistent.BaseImpl
 Imports DevExpress.XtraReports.UI
 
 ''' <summary>
-''' Prints the booking report for an advance booking. Every print option except DontPrintInvoice
+''' Prints the booking report for an advance booking. Every print option except DoNotPrint
 ''' leads to the preview dialog.
 ''' </summary>
 Public Class WinPrintBookingViewController
@@ -65,7 +65,7 @@ Public Class WinPrintBookingViewController
         ' Uses the first ProgramSettings record found. One must exist, or reading the print
         ' option fails on Nothing.
         Dim osettings As ProgramSettings = Me.ObjectSpace.FindObject(Of ProgramSettings)(Nothing)
-        If osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.DontPrintInvoice Then
+        If osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.DoNotPrint Then
             Return
         End If
         ' The report template is chosen by the display name stored in settings.

@@ -44,7 +44,7 @@ Public Class WinPrintCashHandOver
         If (module_ IsNot Nothing) AndAlso (module_.ReportsDataSourceHelper IsNot Nothing) Then
             module_.ReportsDataSourceHelper.SetupBeforePrint(report)
             ' Any other print option falls through both branches and prints nothing.
-            If osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.printdirectlyandpreview Then
+            If osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.OnlyShow Then
                 ' Kept in a field so the key handlers can print the same report.
                 printtool = New DevExpress.XtraReports.UI.ReportPrintTool(report)
                 ' KeyPreview lets the form see Enter before the focused control does.
@@ -54,7 +54,7 @@ Public Class WinPrintCashHandOver
                 ' Both preview forms get a handler because either may be the one shown.
                 AddHandler printtool.PreviewRibbonForm.KeyDown, AddressOf printtoolribbon_keydown
                 printtool.ShowPreviewDialog()
-            ElseIf osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.printdirectly Then
+            ElseIf osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.SilentPrint Then
                 report.Print("")
             End If
         End If

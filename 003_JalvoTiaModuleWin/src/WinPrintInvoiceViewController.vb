@@ -65,7 +65,7 @@ Public Class WinPrintInvoiceViewController
         ' Uses the first ProgramSettings record found. One must exist, or reading the print
         ' option fails on Nothing.
         Dim osettings As ProgramSettings = Me.ObjectSpace.FindObject(Of ProgramSettings)(Nothing)
-        If osettings.PrintInvoiceOption <> ProgramSettings.invoiceprintoption.DontPrintInvoice Then
+        If osettings.PrintInvoiceOption <> ProgramSettings.invoiceprintoption.DoNotPrint Then
             Dim os As IReportDataV2 = ObjectSpace.FindObject(Of ReportDataV2)(DevExpress.Data.Filtering.CriteriaOperator.Parse("[DisplayName] = ?", osettings.InvoiceDisplayName))
             Dim report As XtraReport = ReportDataProvider.ReportsStorage.LoadReport(os)
 
@@ -79,7 +79,7 @@ Public Class WinPrintInvoiceViewController
                 ' Prepares the report's data sources before it is previewed or printed.
                 rep.ReportsDataSourceHelper.SetupBeforePrint(report)
 
-                If osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.PrintInvoicePreview Then
+                If osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.OnlyShow Then
                     ' Kept in a field so the Enter handlers below can print through it.
                     printtool = New ReportPrintTool(report, False)
                     ' KeyPreview lets the form see KeyDown before the focused control, so
@@ -92,7 +92,7 @@ Public Class WinPrintInvoiceViewController
                     ' The dialog is modal, so the SMS step below waits until the preview is
                     ' closed.
                     printtool.ShowPreviewDialog()
-                ElseIf osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.PrintInvoiceNoPreview Then
+                ElseIf osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.SilentPrint Then
                     report.Print()
                 End If
             End If

@@ -32,7 +32,7 @@ Public Class WinPrintSaleReturnViewController
     Protected Overrides Sub PrintReport(oreturn As ProductReturn)
         Dim osettings As ProgramSettings = Me.ObjectSpace.FindObject(Of ProgramSettings)(Nothing)
         ' Leave before loading the report when printing is switched off.
-        If osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.dontprint Then
+        If osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.DoNotPrint Then
             Exit Sub
         End If
         ' The report is picked by the display name stored in settings.
@@ -47,7 +47,7 @@ Public Class WinPrintSaleReturnViewController
         If (module_ IsNot Nothing) AndAlso (module_.ReportsDataSourceHelper IsNot Nothing) Then
             module_.ReportsDataSourceHelper.SetupBeforePrint(report)
             ' Any other print option falls through both branches and prints nothing.
-            If osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.printdirectlyandpreview Then
+            If osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.OnlyShow Then
                 ' Kept in a field so the key handlers can print the same report.
                 printtool = New DevExpress.XtraReports.UI.ReportPrintTool(report)
                 ' KeyPreview lets the form see Enter before the focused control does.
@@ -57,7 +57,7 @@ Public Class WinPrintSaleReturnViewController
                 ' Both preview forms get a handler because either may be the one shown.
                 AddHandler printtool.PreviewRibbonForm.KeyDown, AddressOf printtoolribbon_keydown
                 printtool.ShowPreviewDialog()
-            ElseIf osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.printdirectly Then
+            ElseIf osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.SilentPrint Then
                 report.Print("")
             End If
         End If

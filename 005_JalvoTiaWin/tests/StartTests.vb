@@ -13,6 +13,9 @@ Public Class StartTests
     ''' </summary>
     Friend Shared Function StartApplication(Optional connectionString As String = Nothing) As JalvoTiaWindowsFormsApplication
         Dim app As New JalvoTiaWindowsFormsApplication()
+        ' The free-version check that the application makes 10 s after it is made (FreeTrialTests
+        ' runs it) is stopped, so that it does not come up in the middle of a later test's dialogs.
+        CType(app.GetType().GetProperty("Timer1", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(app), Timer).Enabled = False
         app.ConnectionString = If(connectionString, ":memory:" & Guid.NewGuid().ToString())
         app.DatabaseUpdateMode = DatabaseUpdateMode.UpdateDatabaseAlways
         app.Setup()

@@ -437,6 +437,8 @@ namespace DevExpress.Data.Filtering {
                 if (l == null || r == null) return l == null && r == null;
                 if (Kind(l) >= 0 && Kind(r) >= 0) return Cmp(l, r) == 0;
                 if (l is Enum && r is string || l is string && r is Enum) return l.ToString() == r.ToString();
+                // Persistent objects of two sessions are the same record when their keys are (as in the query XPO sends).
+                if (l is Xpo.PersistentBase a && r is Xpo.PersistentBase b && a.Session != b.Session) return a.GetType() == b.GetType() && Equals(a.Session.GetKeyValue(a), b.Session.GetKeyValue(b));
                 return l.Equals(r);
             }
             static int? Cmp(object l, object r) {

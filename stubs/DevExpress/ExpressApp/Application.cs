@@ -173,8 +173,9 @@ namespace DevExpress.ExpressApp {
         public bool IsGranted(object obj, string operation) => !(Security is SecurityStrategy s) || s.IsGranted(obj, operation);
 
         // ---- frames and controllers
+        /// <summary>A window with every controller (the main window shows navigation views in the SDI UI types).</summary>
         public Window CreateWindow(string context, IEnumerable<Controller> controllers, bool isMain) =>
-            new Window(this, context, CreateControllers(c => c is WindowController || !isMain).Concat(controllers ?? Enumerable.Empty<Controller>()), isMain);
+            new Window(this, context, CreateControllers(c => true).Concat(controllers ?? Enumerable.Empty<Controller>()), isMain);
         public NestedFrame CreateNestedFrame(ViewItem viewItem, string context) => new NestedFrame(this, context, viewItem, CreateControllers(c => !(c is WindowController)));
         IEnumerable<Controller> CreateControllers(Func<Controller, bool> fit) =>
             controllerTypes.Select(t => (Controller)Activator.CreateInstance(t)).Where(c => { if (!fit(c)) { c.Dispose(); return false; } c.Application = this; return true; }).ToList();
@@ -252,8 +253,17 @@ namespace DevExpress.ExpressApp {
             ShowMessage(new MessageOptions { Message = message, Type = type, Duration = displayInterval, Position = position });
         public virtual void ShowMessage(MessageOptions options) { Messages.Add(options); MessageShown?.Invoke(this, new MessageShownEventArgs(options)); }
         public void ShowView(ShowViewParameters parameters, ShowViewSource showViewSource) { if (parameters?.CreatedView != null) ShowViewCore(parameters, showViewSource); }
+        /// <summary>The model's Options UIType: SingleWindowSDI and MultipleWindowSDI show a navigation item's view in the main window, the MDI types in a window of its own.</summary>
+        public bool NavigationInMainWindow => ((Application.Model as ModelNode)?.GetNode("Options") as ModelNode)?.GetValue<string>("UIType")?.EndsWith("SDI") == true;
+        /// <summary>The main window's navigation view in the SDI UI types; the view shown before closes.</summary>
+        protected bool ShowInMainWindow(View view, ShowViewSource source) {
+            if (!NavigationInMainWindow || !(source?.SourceAction?.Controller is SystemModule.ShowNavigationItemController) || !(source.SourceFrame is Window m && m.IsMain)) return false;
+            var old = m.View; old?.RaiseClosing(); m.SetView(view, m); old?.RaiseClosed(); old?.Dispose();
+            return true;
+        }
         /// <summary>The view replaces the source frame's one for TargetWindow.Current, else it opens in a new window.</summary>
         protected virtual Window ShowViewCore(ShowViewParameters parameters, ShowViewSource source) {
+            if (ShowInMainWindow(parameters.CreatedView, source)) return (Window)source.SourceFrame;
             if (parameters.TargetWindow == TargetWindow.Current && source?.SourceFrame != null && !(source.SourceFrame is Window m && m.IsMain)) {
                 source.SourceFrame.SetView(parameters.CreatedView, source.SourceFrame); return source.SourceFrame as Window;
             }

@@ -80,9 +80,10 @@ namespace DevExpress.ExpressApp {
         internal void RaiseViewChanging(View view) { OnViewChanging(view); ViewChanging?.Invoke(this, new ViewChangingEventArgs(view)); }
         internal void SetView(View view) {
             Deactivate();
-            if (View != null) { View.ControlsCreated -= OnControlsCreated; View.SelectionChanged -= OnSelection; }
+            if (View != null) { View.ControlsCreated -= OnControlsCreated; View.SelectionChanged -= OnSelection; if (View.ObjectSpace != null) View.ObjectSpace.Committed -= OnSelection; }
             View = view;
-            if (view != null) { view.ControlsCreated += OnControlsCreated; view.SelectionChanged += OnSelection; }
+            // The selection and each commit update the actions' state (their TargetObjectsCriteria), as XAF's ActionsCriteriaViewController does.
+            if (view != null) { view.ControlsCreated += OnControlsCreated; view.SelectionChanged += OnSelection; if (view.ObjectSpace != null) view.ObjectSpace.Committed += OnSelection; }
             UpdateActive();
         }
         void OnControlsCreated(object sender, EventArgs e) { if (IsActivated) { OnViewControlsCreated(); ViewControlsCreated?.Invoke(this, EventArgs.Empty); } }
@@ -282,8 +283,9 @@ namespace DevExpress.ExpressApp.Actions {
         public string NullValuePrompt { get; set; }
         public string ShortCaption { get; set; }
         public event EventHandler<ParametrizedActionExecuteEventArgs> Execute;
+        /// <summary>Runs with a value; typed text is read in the current culture, as the toolbar's editor reads it.</summary>
         public bool DoExecute(object value) {
-            Value = value is string s && ValueType != typeof(string) && ValueType != null ? (s.Length == 0 ? null : DevExpress.Xpo.Helpers.XpoValues.Parse(s, ValueType)) : value;
+            Value = value is string s && ValueType != typeof(string) && ValueType != null ? (s.Length == 0 ? null : TypeDescriptor.GetConverter(ValueType).ConvertFromString(null, System.Globalization.CultureInfo.CurrentCulture, s)) : value;
             if (!CanExecute(false)) return false;
             var a = new ParametrizedActionExecuteEventArgs(this, SelectedObjects, View?.CurrentObject, Value);
             Run(a, () => Execute?.Invoke(this, a)); return true;

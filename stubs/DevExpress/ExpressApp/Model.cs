@@ -23,7 +23,7 @@ namespace DevExpress.ExpressApp.Model {
     public interface IModelApplication : IModelNode { string Title { get; set; } IModelBOModel BOModel { get; } IModelViews Views { get; } IModelRootNavigationItems NavigationItems { get; } }
     public interface IModelBOModel : IModelNode, IEnumerable<IModelClass> { IModelClass GetClass(Type type); IModelClass this[string id] { get; } }
     public interface IModelClass : IModelNode {
-        string Name { get; } string Caption { get; set; } string ImageName { get; set; } ITypeInfo TypeInfo { get; }
+        string Name { get; } string Caption { get; set; } string ImageName { get; set; } ITypeInfo TypeInfo { get; } string DefaultProperty { get; set; }
         IModelListView DefaultListView { get; set; } IModelDetailView DefaultDetailView { get; set; } IModelListView DefaultLookupListView { get; set; }
     }
     public interface IModelClassDashboardsVisibility { bool IsVisibleInDashboards { get; set; } }
@@ -100,6 +100,8 @@ namespace DevExpress.ExpressApp.Model.Core {
                 : ModelClass?.Caption ?? CaptionHelper.ConvertCompoundName(Id));
             set => SetValue("Caption", value);
         }
+        /// <summary>The member that shows an object of the class (in lookups and the full-text search of its references).</summary>
+        public string DefaultProperty { get => Str("DefaultProperty") ?? TypeInfo?.DefaultMember?.Name; set => SetValue("DefaultProperty", value); }
         public string ImageName { get => Str("ImageName") ?? (Kind == "Class" ? TypeInfo?.FindAttribute<ImageNameAttribute>()?.ImageName : null); set => SetValue("ImageName", value); }
         public IModelListView DefaultListView { get => ViewById(Str("DefaultListView") ?? Name + "_ListView"); set => SetValue("DefaultListView", value?.Id); }
         public IModelDetailView DefaultDetailView { get => ViewById(Str("DefaultDetailView") ?? Name + "_DetailView"); set => SetValue("DefaultDetailView", value?.Id); }
@@ -134,11 +136,11 @@ namespace DevExpress.ExpressApp.Model.Core {
         public string ObjectKey { get => Str("ObjectKey"); set => SetValue("ObjectKey", value); }
         IEnumerator IEnumerable.GetEnumerator() => nodes.GetEnumerator();
 
-        /// <summary>Merges an .xafml difference: elements are matched by Id (or by name when they have none), attributes become values.</summary>
+        /// <summary>Merges an .xafml difference: elements are matched by Id (a class by its Name; by element name when they have none), attributes become values.</summary>
         public void Merge(XElement element) {
             foreach (var a in element.Attributes().Where(a => a.Name != "Id")) values[a.Name.LocalName] = a.Value;
             foreach (var e in element.Elements()) {
-                var id = (string)e.Attribute("Id") ?? e.Name.LocalName;
+                var id = (string)e.Attribute("Id") ?? (e.Name == "Class" ? (string)e.Attribute("Name") : null) ?? e.Name.LocalName;
                 var child = (ModelNode)GetNode(id) ?? new ModelNode(e.Name.LocalName, id, this);
                 if ((string)e.Attribute("Removed") == "True") child.Remove(); else child.Merge(e);
             }

@@ -66,6 +66,12 @@ namespace DevExpress.ExpressApp.SystemModule {
 }
 namespace DevExpress.ExpressApp.Chart { public sealed class ChartModule : ModuleBase { } }
 namespace DevExpress.ExpressApp.CloneObject { public sealed class CloneObjectModule : ModuleBase { public Type ClonerType { get; set; } } }
+namespace DevExpress.Persistent.Base {
+    /// <summary>The clone module's member copier: a member's value goes from the source object to the target.</summary>
+    public class Cloner {
+        public virtual void CopyMemberValue(Xpo.Metadata.XPMemberInfo memberInfo, Xpo.IXPSimpleObject sourceObject, Xpo.IXPSimpleObject targetObject) => memberInfo.SetValue(targetObject, memberInfo.GetValue(sourceObject));
+    }
+}
 namespace DevExpress.ExpressApp.ConditionalAppearance { public sealed class ConditionalAppearanceModule : ModuleBase { } }
 namespace DevExpress.ExpressApp.PivotGrid { public sealed class PivotGridModule : ModuleBase { } }
 namespace DevExpress.ExpressApp.ViewVariantsModule { public sealed class ViewVariantsModule : ModuleBase { } }

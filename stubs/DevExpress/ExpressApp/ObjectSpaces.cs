@@ -19,7 +19,7 @@ namespace DevExpress.ExpressApp {
         /// <summary>Raised after Refresh has re-read the objects (views then take their objects from the object space again).</summary>
         public event EventHandler Reloaded;
         protected void OnReloaded() => Reloaded?.Invoke(this, EventArgs.Empty);
-        public DevExpress.ExpressApp.DC.ITypesInfo TypesInfo => DevExpress.ExpressApp.DC.XafTypesInfo.Instance;
+        public DevExpress.ExpressApp.DC.ITypesInfo TypesInfo => XafTypesInfo.Instance;
         public virtual IList ModifiedObjects => new object[0];
         public virtual bool IsNewObject(object obj) => false;
         public virtual bool IsDeletedObject(object obj) => obj is PersistentBase p && p.IsDeleted;
@@ -80,7 +80,8 @@ namespace DevExpress.ExpressApp {
         public override bool IsKnownType(Type type) => typeof(PersistentBase).IsAssignableFrom(type);
         protected override void DoCommit() => Session.CommitChanges();
         public override void Rollback() => Session.RollbackTransaction();
-        public override void Delete(object obj) => Session.Delete(obj);
+        /// <summary>Deletes an object, or each object of a list.</summary>
+        public override void Delete(object obj) { if (obj is ICollection list) Session.Delete(list); else Session.Delete(obj); }
         public override void Refresh() { var layer = Session.DataLayer; Session.Dispose(); Session = new UnitOfWork(layer); OnReloaded(); }
         public override bool IsModified => Session.GetObjectsToSave().Count > 0;
         public override IList ModifiedObjects => Session.GetObjectsToSave().Cast<object>().ToList();

@@ -56,8 +56,8 @@ namespace DevExpress.Persistent.BaseImpl {
         public bool IsInplaceReport { get => isInplaceReport; set => SetPropertyValue(nameof(IsInplaceReport), ref isInplaceReport, value); }
         public string PredefinedReportTypeName { get => predefinedReportTypeName; set => SetPropertyValue(nameof(PredefinedReportTypeName), ref predefinedReportTypeName, value); }
         public byte[] Content { get => content; set => SetPropertyValue(nameof(Content), ref content, value); }
-        public Type DataType { get => dataTypeName == null ? null : XafTypesInfo.Instance.FindTypeInfo(dataTypeName)?.Type; set => DataTypeName = value?.FullName; }
-        public Type PredefinedReportType { get => predefinedReportTypeName == null ? null : XafTypesInfo.Instance.FindTypeInfo(predefinedReportTypeName)?.Type; set => PredefinedReportTypeName = value?.FullName; }
+        public Type DataType { get => dataTypeName == null ? null : ExpressApp.XafTypesInfo.Instance.FindTypeInfo(dataTypeName)?.Type; set => DataTypeName = value?.FullName; }
+        public Type PredefinedReportType { get => predefinedReportTypeName == null ? null : ExpressApp.XafTypesInfo.Instance.FindTypeInfo(predefinedReportTypeName)?.Type; set => PredefinedReportTypeName = value?.FullName; }
         public bool IsPredefined => predefinedReportTypeName != null;
     }
     public class DashboardData : BaseObject, IDashboardData {

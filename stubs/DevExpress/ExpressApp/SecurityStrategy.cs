@@ -175,7 +175,7 @@ namespace DevExpress.Persistent.BaseImpl.PermissionPolicy {
         public PermissionPolicyTypePermissionObject(Session session) : base(session) { }
         public PermissionPolicyRole Role { get => role; set => SetPropertyValue(nameof(Role), ref role, value); }
         public string TargetTypeFullName { get => targetTypeFullName; set => SetPropertyValue(nameof(TargetTypeFullName), ref targetTypeFullName, value); }
-        public Type TargetType { get => targetTypeFullName == null ? null : XafTypesInfo.Instance.FindTypeInfo(targetTypeFullName)?.Type; set => TargetTypeFullName = value?.FullName; }
+        public Type TargetType { get => targetTypeFullName == null ? null : ExpressApp.XafTypesInfo.Instance.FindTypeInfo(targetTypeFullName)?.Type; set => TargetTypeFullName = value?.FullName; }
     }
     public class PermissionPolicyObjectPermissionsObject : PermissionPolicyStatesObject {
         PermissionPolicyTypePermissionObject typePermission; string criteria;

@@ -122,7 +122,7 @@ namespace DevExpress.ExpressApp.SystemModule {
         public CustomBuildCriteriaEventArgs(string searchText) { SearchText = searchText; }
         public string SearchText { get; } public CriteriaOperator Criteria { get; set; }
     }
-    /// <summary>Full-text search of a list view: the text in any visible string member (or the CustomBuildCriteria result) filters the collection source.</summary>
+    /// <summary>Full-text search of a list view: the text in any visible string member, or in the default property of a visible reference (or the CustomBuildCriteria result), filters the collection source.</summary>
     public class FilterController : ViewController<ListView> {
         public const string FullTextSearchCriteriaName = "FullTextSearchCriteria";
         public FilterController() {
@@ -132,8 +132,9 @@ namespace DevExpress.ExpressApp.SystemModule {
                 CriteriaOperator c = null;
                 if (!string.IsNullOrEmpty(text)) {
                     var args = new CustomBuildCriteriaEventArgs(text); CustomBuildCriteria?.Invoke(this, args);
-                    c = args.Handled ? args.Criteria : CriteriaOperator.Or(View.ObjectTypeInfo.Members.Where(m => m.IsVisible && m.MemberType == typeof(string))
-                        .Select(m => (CriteriaOperator)new FunctionOperator("Contains", new OperandProperty(m.Name), new OperandValue(text))).ToArray());
+                    string Searched(DC.IMemberInfo m) => m.MemberType == typeof(string) ? m.Name : m.IsList || !(Application.Model?.BOModel.GetClass(m.MemberType)?.DefaultProperty is string d) ? null : m.Name + "." + d;
+                    c = args.Handled ? args.Criteria : CriteriaOperator.Or(View.ObjectTypeInfo.Members.Where(m => m.IsVisible).Select(Searched).Where(n => n != null)
+                        .Select(n => (CriteriaOperator)new FunctionOperator("Contains", new OperandProperty(n), new OperandValue(text))).ToArray());
                 }
                 View.CollectionSource.Criteria[FullTextSearchCriteriaName] = c;
             };

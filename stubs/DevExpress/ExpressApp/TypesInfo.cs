@@ -125,8 +125,10 @@ namespace DevExpress.ExpressApp.DC {
         public IEnumerable<ITypeInfo> RegisteredTypes { get { lock (registered) return registered.Select(FindTypeInfo).ToList(); } }
         public IEnumerable<ITypeInfo> PersistentTypes => RegisteredTypes.Where(t => t.IsPersistent);
     }
+}
+namespace DevExpress.ExpressApp {
     public static class XafTypesInfo {
-        public static ITypesInfo Instance { get; } = new TypesInfo();
+        public static DC.ITypesInfo Instance { get; } = new DC.TypesInfo();
     }
 }
 namespace DevExpress.ExpressApp.Utils {
@@ -136,6 +138,6 @@ namespace DevExpress.ExpressApp.Utils {
             string.IsNullOrEmpty(name) ? name : System.Text.RegularExpressions.Regex.Replace(name.Replace('_', ' '), "(?<=[a-z0-9])(?=[A-Z])|(?<=[A-Z])(?=[A-Z][a-z])", " ").Trim();
         public static string GetClassCaption(Type type) => type == null ? null : type.GetCustomAttribute<DevExpress.ExpressApp.DC.XafDisplayNameAttribute>()?.DisplayName
             ?? type.GetCustomAttribute<System.ComponentModel.DisplayNameAttribute>()?.DisplayName ?? type.GetCustomAttribute<DevExpress.Xpo.DisplayNameAttribute>()?.DisplayName ?? ConvertCompoundName(type.Name);
-        public static string GetMemberCaption(Type type, string member) => DevExpress.ExpressApp.DC.XafTypesInfo.Instance.FindTypeInfo(type)?.FindMember(member)?.DisplayName ?? ConvertCompoundName(member);
+        public static string GetMemberCaption(Type type, string member) => XafTypesInfo.Instance.FindTypeInfo(type)?.FindMember(member)?.DisplayName ?? ConvertCompoundName(member);
     }
 }

@@ -41,9 +41,9 @@ namespace DevExpress.ExpressApp {
         /// <summary>The view's control, made by the window layer (ShowViewStrategy.CreateViewControls; null headless).</summary>
         protected virtual object CreateControlsCore() => Application?.ShowViewStrategy?.CreateViewControls(this);
         public virtual void Refresh() { }
-        /// <summary>Closes the window that shows the view (or just raises Closing and Closed).</summary>
+        /// <summary>Closes the window that shows the view (the main window only lets it go), or just raises Closing and Closed.</summary>
         public bool Close() {
-            if (Frame is Window w && w.View == this) return w.Close();
+            if (Frame is Window w && w.View == this) { if (!w.IsMain) return w.Close(); RaiseClosing(); w.SetView(null); RaiseClosed(); Dispose(); return true; }
             RaiseClosing(); RaiseClosed(); return true;
         }
         internal void RaiseClosing() => Closing?.Invoke(this, EventArgs.Empty);
@@ -74,7 +74,8 @@ namespace DevExpress.ExpressApp {
             .Select(m => m.IsList ? new ListPropertyEditor(this, m) : new PropertyEditor(this, m)).Cast<ViewItem>().ToList());
         public ViewItem FindItem(string id) => Items.FirstOrDefault(i => i.Id == id);
         public IEnumerable<T> GetItems<T>() => Items.OfType<T>();
-        public override object CurrentObject { get => base.CurrentObject; set { base.CurrentObject = value; foreach (var i in items ?? new List<ViewItem>()) i.Refresh(); } }
+        /// <summary>An object of another type is not taken (the view keeps its object).</summary>
+        public override object CurrentObject { get => base.CurrentObject; set { if (value != null && ObjectTypeInfo?.Type.IsInstanceOfType(value) == false) return; base.CurrentObject = value; foreach (var i in items ?? new List<ViewItem>()) i.Refresh(); } }
         protected override void OnObjectSpaceReloaded() => CurrentObject = CurrentObject == null ? null : ObjectSpace.GetObject(CurrentObject);
         public override void Refresh() { foreach (var i in Items) i.Refresh(); }
     }
@@ -91,7 +92,8 @@ namespace DevExpress.ExpressApp {
         /// <summary>The list editor: a GridListEditor over the collection (its grid view answers headless; the window layer makes its control).</summary>
         public ListEditor Editor { get => editor ?? (editor = new Win.Editors.GridListEditor(this)); set => editor = value; }
         public override IList SelectedObjects { get => selected; set { selected = value ?? new object[0]; base.CurrentObject = selected.Count > 0 ? selected[0] : null; OnSelectionChanged(); } }
-        public override object CurrentObject { get => base.CurrentObject; set => SelectedObjects = value == null ? new object[0] : new[] { value }; }
+        /// <summary>Focuses an object of the list (any other object is not taken).</summary>
+        public override object CurrentObject { get => base.CurrentObject; set { if (value == null || CollectionSource.List.Contains(value)) SelectedObjects = value == null ? new object[0] : new[] { value }; } }
         protected override void OnObjectSpaceReloaded() => CollectionSource.Reload();
         public override void Refresh() { CollectionSource.Reload(); Editor?.Refresh(); }
     }

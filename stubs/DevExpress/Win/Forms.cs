@@ -175,11 +175,12 @@ namespace DevExpress.ExpressApp.Win.Templates {
             if (nav != null) nav.ItemsInitialized += (s, e) => FillNavigation();
             FillNavigation();
             navigation.AfterSelect += (s, e) => { if (!filling && e.Action != TreeViewAction.Unknown) Navigate(e.Node?.Tag as ChoiceActionItem); };
-            navigation.NodeMouseClick += (s, e) => { if (e.Node == navigation.SelectedNode && e.Node.Tag is ChoiceActionItem i && i.Data != null && hosted == null) Navigate(i); };
-            bar.Bind(main);
+            navigation.NodeMouseClick += (s, e) => { if (e.Node == navigation.SelectedNode && e.Node.Tag is ChoiceActionItem i && i.Data != null && (hosted ?? main).View == null) Navigate(i); };
+            bar.Bind(main); host.Bind(main);
+            main.ViewChanged += (s, e) => { if (hosted == null) { bar.Bind(main); Text = Caption(main); } };
             FormClosing += (s, e) => {
                 IsClosing = true;
-                if (!WindowHelper.ConfirmClose(strategy, hosted)) { e.Cancel = true; IsClosing = false; return; }
+                if (!WindowHelper.ConfirmClose(strategy, hosted ?? main)) { e.Cancel = true; IsClosing = false; return; }
                 foreach (var w in strategy.Windows.ToList()) if (w != hosted) w.Close();
                 hosted?.Close(); main.Close();
             };
@@ -202,7 +203,7 @@ namespace DevExpress.ExpressApp.Win.Templates {
         /// <summary>Shows a navigation item's view here, once the shown view may be left.</summary>
         public void Navigate(ChoiceActionItem item) {
             if (item?.Data == null || nav == null) return;
-            if (!WindowHelper.ConfirmClose(strategy, hosted)) return;
+            if (!WindowHelper.ConfirmClose(strategy, hosted ?? main)) return;
             try { ActionBar.FlushEdits(this); nav.ShowNavigationItemAction.DoExecute(item); } catch (Exception x) { strategy.Handle(x); }
             filling = true; navigation.SelectedNode = AllNodes(navigation.Nodes).FirstOrDefault(n => n.Tag == item); filling = false;
         }
@@ -218,7 +219,7 @@ namespace DevExpress.ExpressApp.Win.Templates {
             var old = hosted; hosted = w;
             host.Bind(w); bar.Bind(w, main);
             w.ViewChanged += (s, e) => { if (hosted == w) Text = Caption(w); };
-            w.Closed += (s, e) => { if (hosted == w) { hosted = null; host.Release()?.Dispose(); bar.Bind(main); Text = Caption(null); } };
+            w.Closed += (s, e) => { if (hosted == w) { hosted = null; host.Release()?.Dispose(); bar.Bind(main); host.Bind(main); Text = Caption(main); } };
             var oldView = old?.View;
             if (old != null) { old.Close(); WindowHelper.DisposeControl(oldView); }
             Text = Caption(w);

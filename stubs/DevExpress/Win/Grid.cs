@@ -212,7 +212,7 @@ namespace DevExpress.XtraGrid.Views.Grid {
         }
         void ApplyAppearance() {
             var g = GridControl; if (g == null) return;
-            if (Appearance.Row.Font != null) { g.RowsDefaultCellStyle.Font = Appearance.Row.Font; g.RowTemplate.Height = Appearance.Row.Font.Height + 8; }
+            if (Appearance.Row.Font != null) { g.RowsDefaultCellStyle.Font = Appearance.Row.Font; g.RowTemplate.Height = Appearance.Row.Font.Height + 8; foreach (DataGridViewRow r in g.Rows) r.Height = g.RowTemplate.Height; }
             if (Appearance.HeaderPanel.Font != null) g.ColumnHeadersDefaultCellStyle.Font = Appearance.HeaderPanel.Font;
             if (OptionsView.EnableAppearanceOddRow && !Appearance.OddRow.BackColor.IsEmpty) g.AlternatingRowsDefaultCellStyle.BackColor = Appearance.OddRow.BackColor;
             if (!Appearance.FocusedCell.BackColor.IsEmpty) { g.DefaultCellStyle.SelectionBackColor = Appearance.FocusedCell.BackColor; g.DefaultCellStyle.SelectionForeColor = SystemColors.ControlText; }

@@ -105,7 +105,10 @@ namespace DevExpress.ExpressApp.Win {
             }
             else if (t == typeof(DateTime) && !readOnly) {
                 var date = new DateTimePicker { Format = DateTimePickerFormat.Custom, CustomFormat = CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern + " HH:mm", ShowCheckBox = true };
-                date.ValueChanged += (s, e) => Write(r, date.Checked ? date.Value : pe.MemberInfo.MemberType == typeof(DateTime) ? DateTime.MinValue : (object)null);
+                object Picked() => date.Checked ? date.Value : pe.MemberInfo.MemberType == typeof(DateTime) ? DateTime.MinValue : (object)null;
+                date.ValueChanged += (s, e) => Write(r, Picked());
+                // Mono's picker raises no ValueChanged when its check box is ticked: the flush before an action writes it.
+                r.Flush = () => { if (!Equals(Picked(), Value(pe))) Write(r, Picked()); };
                 r.Control = date;
                 r.Read = () => { if (Value(pe) is DateTime d && d > DateTimePicker.MinimumDateTime && d < DateTimePicker.MaximumDateTime) { date.Value = d; date.Checked = true; } else date.Checked = false; };
             }

@@ -76,6 +76,8 @@ namespace DevExpress.ExpressApp.Win {
             if (parameters.TargetWindow == TargetWindow.Current && source?.SourceFrame != null && !(source.SourceFrame is Window m && m.IsMain)) {
                 source.SourceFrame.SetView(view, source.SourceFrame); return source.SourceFrame as Window;
             }
+            var shown = source?.SourceFrame?.View;
+            if (ShowInMainWindow(view, source)) { WindowHelper.DisposeControl(shown); return (Window)source.SourceFrame; }
             var fromNavigation = source?.SourceAction?.Controller is ShowNavigationItemController && Main != null;
             var w = Application.CreateWindow(parameters.Context ?? TemplateContext.View, parameters.Controllers, false);
             ViewForm form = null;
@@ -90,7 +92,7 @@ namespace DevExpress.ExpressApp.Win {
         }
         /// <summary>After a commit, the root list views of the other windows whose object spaces hold no changes show the stored data again.</summary>
         void RefreshOtherLists(Window source) {
-            var views = Windows.Where(w => w != source).Select(w => w.View).SelectMany(v => v is DashboardView d ? d.Items.OfType<DashboardViewItem>().Select(i => i.InnerView) : new[] { v });
+            var views = Windows.Append(Application.MainWindow).Where(w => w != null && w != source).Select(w => w.View).SelectMany(v => v is DashboardView d ? d.Items.OfType<DashboardViewItem>().Select(i => i.InnerView) : new[] { v });
             foreach (var lv in views.OfType<ListView>().ToList())
                 if (lv.IsRoot && lv.ObjectSpace != null && !lv.ObjectSpace.IsModified && lv.ObjectSpace != source.View?.ObjectSpace) lv.ObjectSpace.Refresh();
         }

@@ -20,7 +20,8 @@ namespace DevExpress.Xpo.DB {
     }
 
     /// <summary>
-    /// The objects of one connection string. A file store is read at first use and rewritten at each commit:
+    /// The objects of one connection string. A file store is read at first use, read again when another process has
+    /// written it (a shared central store), and rewritten at each commit:
     /// &lt;XpoStore&gt; with &lt;Sequence Type Prefix Value/&gt; and &lt;Object Type Key [Deleted="true"]&gt; holding
     /// &lt;Member Name="..."&gt;text&lt;/Member&gt; (references "TypeFullName|key", many-to-many lists one such per line).
     /// </summary>
@@ -31,15 +32,28 @@ namespace DevExpress.Xpo.DB {
         Timer flushTimer;
         readonly Dictionary<string, long> maxKeys = new Dictionary<string, long>();
         readonly Dictionary<string, (long, Dictionary<string, List<StoredObject>>)> referrers = new Dictionary<string, (long, Dictionary<string, List<StoredObject>>)>();
+        DateTime written; int checkedAt;
+        long version;
 
         public InMemoryDataStore() { }
         public InMemoryDataStore(string fileName) {
             FileName = fileName;
             if (File.Exists(fileName)) Read();
-            AppDomain.CurrentDomain.ProcessExit += (s, e) => { if (flushTimer != null) Write(); };
+            AppDomain.CurrentDomain.ProcessExit += (s, e) => { if (flushTimer != null) Flush(); };
         }
         public string FileName { get; }
-        public long Version { get; private set; }
+        /// <summary>Raised by each commit and each reading of what another process wrote.</summary>
+        public long Version { get { Reload(false); return version; } }
+        /// <summary>Reads the file again if another process wrote it since this one last read or wrote it (checked at most every 250 ms, and before each commit).</summary>
+        void Reload(bool now) {
+            if (FileName == null || !now && unchecked(Environment.TickCount - checkedAt) < 250) return;
+            lock (this) {
+                checkedAt = Environment.TickCount;
+                if (!File.Exists(FileName) || File.GetLastWriteTimeUtc(FileName) == written) return;
+                byType.Clear(); maxKeys.Clear(); referrers.Clear(); version++;
+                Read();
+            }
+        }
 
         public static InMemoryDataStore Get(string connectionString) {
             var path = GetPath(connectionString);
@@ -86,23 +100,26 @@ namespace DevExpress.Xpo.DB {
             }
         }
         internal long NextKey(string type) {
+            Reload(true);
             if (!maxKeys.TryGetValue(type, out var max))
                 max = byType.TryGetValue(type, out var d) ? d.Keys.Select(k => long.TryParse(k, out var n) ? n : 0).DefaultIfEmpty(0).Max() : 0;
             return maxKeys[type] = max + 1;
         }
         public int NextSequence(string type, string prefix) {
             lock (this) {
+                Reload(true);
                 sequences.TryGetValue((type, prefix), out var n);
                 sequences[(type, prefix)] = ++n;
                 // written within a moment (or by the next commit), not once per number
-                if (FileName != null && flushTimer == null) flushTimer = new Timer(_ => Write(), null, 300, Timeout.Infinite);
+                if (FileName != null && flushTimer == null) flushTimer = new Timer(_ => Flush(), null, 300, Timeout.Infinite);
                 return n;
             }
         }
         internal void Apply(IEnumerable<StoredObject> rows) {
-            Version++;
+            Reload(true);
+            version++;
             foreach (var r in rows) {
-                r.Version = Version;
+                r.Version = version;
                 if (!byType.TryGetValue(r.Type, out var d)) byType[r.Type] = d = new Dictionary<string, StoredObject>();
                 d[r.Key] = r;
                 if (maxKeys.TryGetValue(r.Type, out var m) && long.TryParse(r.Key, out var n) && n > m) maxKeys[r.Type] = n;
@@ -114,14 +131,16 @@ namespace DevExpress.Xpo.DB {
             var doc = new XmlDocument { PreserveWhitespace = true };
             doc.Load(FileName);
             foreach (var e in doc.DocumentElement.ChildNodes.OfType<XmlElement>()) {
-                if (e.Name == "Sequence") sequences[(e.GetAttribute("Type"), e.GetAttribute("Prefix"))] = int.Parse(e.GetAttribute("Value"));
+                if (e.Name == "Sequence") { var k = (e.GetAttribute("Type"), e.GetAttribute("Prefix")); sequences.TryGetValue(k, out var n); sequences[k] = Math.Max(n, int.Parse(e.GetAttribute("Value"))); }
                 if (e.Name != "Object") continue;
-                var r = new StoredObject { Type = e.GetAttribute("Type"), Key = e.GetAttribute("Key"), Deleted = e.GetAttribute("Deleted") == "true" };
+                var r = new StoredObject { Type = e.GetAttribute("Type"), Key = e.GetAttribute("Key"), Deleted = e.GetAttribute("Deleted") == "true", Version = version };
                 foreach (var m in e.ChildNodes.OfType<XmlElement>()) r.Values[m.GetAttribute("Name")] = m.InnerText;
                 if (!byType.TryGetValue(r.Type, out var d)) byType[r.Type] = d = new Dictionary<string, StoredObject>();
                 d[r.Key] = r;
             }
+            written = File.GetLastWriteTimeUtc(FileName);
         }
+        void Flush() { lock (this) { Reload(true); Write(); } }
         /// <summary>Writes the whole store to a temporary file, then moves it over the store's file.</summary>
         public void Write() {
             if (FileName == null) return;
@@ -146,6 +165,7 @@ namespace DevExpress.Xpo.DB {
                     w.WriteEndElement();
                 }
                 if (File.Exists(FileName)) File.Replace(tmp, FileName, null); else File.Move(tmp, FileName);
+                written = File.GetLastWriteTimeUtc(FileName);
             }
         }
     }

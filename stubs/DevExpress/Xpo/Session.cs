@@ -9,6 +9,13 @@ using DevExpress.Xpo.DB;
 using DevExpress.Xpo.Helpers;
 using DevExpress.Xpo.Metadata;
 
+namespace DevExpress.Xpo.Exceptions {
+    public class SessionMixingException : Exception {
+        public SessionMixingException(Session session, object obj) : base($"The '{obj}' object belongs to a different session.") { Session = session; Object = obj; }
+        public Session Session { get; }
+        public object Object { get; }
+    }
+}
 namespace DevExpress.Xpo {
     public enum PersistentCriteriaEvaluationBehavior { BeforeTransaction, InTransaction }
     public interface IObjectLayer { }
@@ -248,6 +255,7 @@ namespace DevExpress.Xpo {
                     foreach (var o in st.dirty.ToList()) if (done.Add(o)) { more = true; if (!(o.isNew && o.isDeleted)) o.Fire(1); }
                 }
                 list = st.dirty.Where(o => !(o.isNew && o.isDeleted) && o.ClassInfo.IsPersistent).ToList();
+                foreach (var o in list) foreach (var m in o.ClassInfo.ObjectProperties) ThrowIfObjectFromDifferentSession(m.GetValue(o));
                 lock (store) {
                     foreach (var o in list.Where(o => o.isNew)) AssignKey(o);
                     var rows = list.Select(MakeRow).ToList();
@@ -298,6 +306,8 @@ namespace DevExpress.Xpo {
                 else if (m.IsManyToMany) foreach (var x in st.Links(m, o).ToList()) st.Links(m.GetAssociatedMember(), x).Remove(o);
             }
         }
+        /// <summary>An object of another session (not this one nor its nested units of work) may not be referenced here.</summary>
+        public void ThrowIfObjectFromDifferentSession(object obj) { if (obj is PersistentBase p && p.session.st != st) throw new Exceptions.SessionMixingException(this, obj); }
         public void BeginTransaction() { }
         public void CommitTransaction() => CommitChanges();
         public NestedUnitOfWork BeginNestedUnitOfWork() => new NestedUnitOfWork(this);
