@@ -29,6 +29,8 @@ Public Class FreeTrialTests
         End Try
         exited = closed
         mainWindow.Dispose()
+        ' The quit message that Application.Exit posts is taken here, so it closes no later dialog.
+        Application.DoEvents()
         Return shown
     End Function
 
