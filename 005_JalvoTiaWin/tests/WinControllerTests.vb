@@ -18,6 +18,9 @@ Public Class WinControllerTests
 
     ''' <summary>The test's windows close with their changes dropped, so that no later test meets them.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
+        For Each server In gateways
+            server.Kill()
+        Next
         For Each w In app.ShowViewStrategy.Windows.ToList()
             w.View?.ObjectSpace?.Rollback()
             w.Close()
@@ -393,5 +396,79 @@ Public Class WinControllerTests
         Assert.Contains("role.AddTypePermission(Of Category)(""Write;Delete;Navigate"", SecurityPermissionState.Deny)", code)
         Assert.Contains("role.AddObjectPermission(Of SellRecord)(""Write"", ""[SellInvoice.MemoID] = 'Auto'"", SecurityPermissionState.Allow)", code)
         Assert.Contains("role.AddMemberPermission(Of ProductReturn)(""Write"", ""Deposit"", Nothing, SecurityPermissionState.Deny)", code)
+    End Sub
+
+    ''' <summary>
+    ''' Starts the SMS gateway stand-in on a free loopback port and points the settings at it with
+    ''' the given query (its {phone} and {message} placeholders); returns the gateway's record file.
+    ''' </summary>
+    Private Function Gateway(query As String) As String
+        Dim port = New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        port.Start()
+        Dim number = CType(port.LocalEndpoint, Net.IPEndPoint).Port
+        port.Stop()
+        Dim record = IO.Path.GetTempFileName()
+        Dim exe = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/SmsGateway/bin/Debug/net48/SmsGateway.exe"))
+        Dim server = Process.Start(New ProcessStartInfo("mono", """" & exe & """ " & number & " """ & record & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        server.StandardOutput.ReadLine()
+        gateways.Add(server)
+        Settings(Sub(s)
+                     s.SMSApiConnectionString = "http://127.0.0.1:" & number & query
+                     s.PrintInvoiceOption = ProgramSettings.invoiceprintoption.DoNotPrint
+                     s.EnableSMSOnInvoice = True
+                     s.SMSTextForInvoice = "Total {InvoiceTotal}, paid {InvoiceDeposit}, due {InvoiceDue}, balance {CustomerBalance}"
+                     s.EnableSMSOnCustomerPayment = True
+                     s.SMSTextForCustomerPayment = "Paid {TodayPayment}, balance {CustomerBalance}"
+                 End Sub)
+        Return record
+    End Function
+    Private ReadOnly gateways As New List(Of Process)
+
+    <Fact>
+    Public Sub TheInvoiceAndPaymentMessagesReachTheGatewayFilled()
+        Dim record = Gateway("/send?to={phone}&text={message}")
+        Dim os = app.CreateObjectSpace()
+        Dim invoice = os.CreateObject(Of SellInvoice)()
+        invoice.Customer = NewCustomer(os, "Karim", "01711")
+        Dim line = os.CreateObject(Of SellRecord)()
+        line.Products = NewProduct(os, "Rice", 80)
+        line.Quantity = 2
+        invoice.SellRecords.Add(line)
+        Assert.Empty(Saving(invoice, os))
+        os = app.CreateObjectSpace()
+        Dim payment = os.CreateObject(Of Transaction)()
+        payment.TransactionType = Transaction.trtype.CustomerPayment
+        payment.Customer = os.GetObject(invoice.Customer)
+        payment.OptionalDeposit = 100
+        Assert.Empty(Saving(payment, os))
+        ' Send SMSNow texts the selected invoice's customer again.
+        Assert.Empty(Answering(Sub() Act(Of SimpleAction)(List(GetType(SellInvoice), invoice), "SendSMSNow").DoExecute()))
+        Assert.Equal({"01711" & vbTab & "Total 160, paid , due 160, balance -160",
+                      "01711" & vbTab & "Paid 100, balance -60",
+                      "01711" & vbTab & "Total 160, paid , due 160, balance -60"}, IO.File.ReadAllLines(record))
+    End Sub
+
+    <Fact>
+    Public Sub NoMessageGoesToTheWalkInCustomer()
+        ' A customer's number can't be empty (a rule); the walk-in customer's is "0000".
+        Dim record = Gateway("/send?to={phone}&text={message}")
+        Dim os = app.CreateObjectSpace()
+        Dim invoice = os.CreateObject(Of SellInvoice)()
+        invoice.Customer = os.FindObject(Of Customer)(New BinaryOperator("MobileNumber", "0000"))
+        Assert.Empty(Saving(invoice, os))
+        Assert.Empty(Answering(Sub() Act(Of SimpleAction)(List(GetType(SellInvoice), invoice), "SendSMSNow").DoExecute()))
+        Assert.Empty(IO.File.ReadAllLines(record))
+    End Sub
+
+    <Fact>
+    Public Sub AGatewayAnswerWithoutSuccessIsReportedAndTheUrlCopied()
+        ' The gateway refuses a message without its text parameter.
+        Gateway("/send?to={phone}&body={message}")
+        Dim os = app.CreateObjectSpace()
+        Dim invoice = os.CreateObject(Of SellInvoice)()
+        invoice.Customer = NewCustomer(os, "Karim", "01711")
+        Dim shown = Saving(invoice, os)
+        Assert.Equal("Message: Error occured. Error: {""status"":""Failed"",""error"":""number and text are required""}", shown.Last())
+        Assert.EndsWith("/send?to=01711&body=Total%20%2C%20paid%20%2C%20due%20%2C%20balance%20", WinForms.Clipboard.GetText())
     End Sub
 End Class

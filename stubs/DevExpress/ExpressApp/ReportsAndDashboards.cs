@@ -8,6 +8,7 @@ using System.Linq;
 using System.Reflection;
 using System.Xml.Linq;
 using DevExpress.Data.Filtering;
+using DevExpress.ExpressApp.Actions;
 using DevExpress.ExpressApp.DC;
 using DevExpress.ExpressApp.Model;
 using DevExpress.ExpressApp.Updating;
@@ -48,6 +49,7 @@ namespace DevExpress.Persistent.Base {
 }
 namespace DevExpress.Persistent.BaseImpl {
     /// <summary>A stored report: its display name, data type and, for a predefined report, the report class.</summary>
+    [NavigationItem("Reports")]
     public class ReportDataV2 : BaseObject, IReportDataV2 {
         string displayName, dataTypeName, predefinedReportTypeName; bool isInplaceReport; byte[] content;
         public ReportDataV2(Session session) : base(session) { }
@@ -141,6 +143,11 @@ namespace DevExpress.ExpressApp.ReportsV2 {
     }
     /// <summary>ShowPreview loads the report a handle names, sets the criteria on its ISupportCriteria data source and records them; a window layer shows it in ShowPreviewCore.</summary>
     public class ReportServiceController : ViewController {
+        /// <summary>"Show Report" previews the report selected in the report list.</summary>
+        public ReportServiceController() {
+            var show = new SimpleAction(this, "ShowReportV2", "RecordEdit") { Caption = "Show Report", TargetObjectType = typeof(IReportDataV2), TargetViewType = ViewType.ListView, SelectionDependencyType = SelectionDependencyType.RequireSingleObject };
+            show.Execute += (s, e) => ShowPreview(ReportDataProvider.ReportsStorage.GetReportContainerHandle((IReportDataV2)e.CurrentObject));
+        }
         public string LastReportContainerHandle { get; private set; }
         public CriteriaOperator LastCriteria { get; private set; }
         public XtraReport LastReport { get; private set; }
