@@ -37,6 +37,7 @@ namespace DevExpress.XtraReports.UI {
         public ReportPreviewForm(XtraReport report) {
             this.report = report; Text = report.Title; Width = 900; Height = 700; StartPosition = FormStartPosition.CenterScreen;
             Controls.Add(text);
+            KeyPreview = true; KeyDown += (s, e) => { if (e.KeyCode == Keys.Escape) Close(); };
             var ps = report.Parameters.All().Where(p => p.Visible && !(p.ValueSourceSettings is RangeParametersSettings)).ToList();
             if (ps.Count == 0) return;
             var bar = new FlowLayoutPanel { Dock = DockStyle.Top, AutoSize = true, WrapContents = true };
