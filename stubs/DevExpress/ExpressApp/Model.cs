@@ -52,6 +52,8 @@ namespace DevExpress.ExpressApp.Model.Core {
         readonly Dictionary<string, object> values = new Dictionary<string, object>();
         readonly List<ModelNode> nodes = new List<ModelNode>();
         public ModelNode(string kind, string id, ModelNode parent = null) { Kind = kind; Id = id; Parent = parent; parent?.nodes.Add(this); }
+        /// <summary>Makers of the nodes of a module's own kind (an .xafml element name, e.g. "DashboardNavigationItem"), given the id and the parent.</summary>
+        public static Dictionary<string, Func<string, ModelNode, ModelNode>> NodeKinds { get; } = new Dictionary<string, Func<string, ModelNode, ModelNode>>();
         /// <summary>The element name in the .xafml ("Class", "ListView", "Item" ...).</summary>
         public string Kind { get; set; }
         public string Id { get; set; }
@@ -141,7 +143,7 @@ namespace DevExpress.ExpressApp.Model.Core {
             foreach (var a in element.Attributes().Where(a => a.Name != "Id")) values[a.Name.LocalName] = a.Value;
             foreach (var e in element.Elements()) {
                 var id = (string)e.Attribute("Id") ?? (e.Name == "Class" ? (string)e.Attribute("Name") : null) ?? e.Name.LocalName;
-                var child = (ModelNode)GetNode(id) ?? new ModelNode(e.Name.LocalName, id, this);
+                var child = (ModelNode)GetNode(id) ?? (NodeKinds.TryGetValue(e.Name.LocalName, out var make) ? make(id, this) : new ModelNode(e.Name.LocalName, id, this));
                 if ((string)e.Attribute("Removed") == "True") child.Remove(); else child.Merge(e);
             }
         }

@@ -158,24 +158,51 @@ namespace DevExpress.ExpressApp.ReportsV2 {
 }
 namespace DevExpress.DashboardCommon {
     public class DashboardTitle { public string Text { get; set; } }
-    /// <summary>A dashboard kept as its XML (root "Dashboard" with a "Title Text=..." element).</summary>
+    /// <summary>
+    /// A dashboard kept as its XML: root "Dashboard" with a "Title Text=..." element and, under "DataSources", an
+    /// "ObjectDataSource Name= ComponentName= Filter=" element per object data source holding "DataSource Type=" (the
+    /// assembly-qualified name of the type it shows). Other elements are kept as they are.
+    /// </summary>
     public class Dashboard : IDisposable {
         XDocument xml = new XDocument(new XElement("Dashboard"));
         public DashboardTitle Title { get; } = new DashboardTitle();
+        public List<DashboardObjectDataSource> DataSources { get; } = new List<DashboardObjectDataSource>();
         public XDocument Xml => xml;
-        public void LoadFromXDocument(XDocument document) { xml = new XDocument(document); Title.Text = (string)xml.Root?.Element("Title")?.Attribute("Text"); }
+        public void LoadFromXDocument(XDocument document) {
+            xml = new XDocument(document); Title.Text = (string)xml.Root?.Element("Title")?.Attribute("Text");
+            DataSources.Clear();
+            foreach (var e in xml.Root?.Element("DataSources")?.Elements("ObjectDataSource") ?? Enumerable.Empty<XElement>()) {
+                var type = (string)e.Element("DataSource")?.Attribute("Type");
+                DataSources.Add(new DashboardObjectDataSource { Name = (string)e.Attribute("Name"), ComponentName = (string)e.Attribute("ComponentName"), Filter = (string)e.Attribute("Filter"),
+                    DataSource = type == null ? null : Type.GetType(type, false) ?? (object)type });
+            }
+        }
         public XDocument SaveToXDocument() {
             var d = new XDocument(xml);
             var t = d.Root.Element("Title") ?? new XElement("Title");
             if (t.Parent == null) d.Root.AddFirst(t);
             t.SetAttributeValue("Text", Title.Text);
+            var sources = d.Root.Element("DataSources");
+            sources?.Elements("ObjectDataSource").Remove();
+            if (sources == null && DataSources.Count > 0) t.AddAfterSelf(sources = new XElement("DataSources"));
+            foreach (var s in DataSources)
+                sources.Add(new XElement("ObjectDataSource", new XAttribute("Name", s.Name ?? ""), new XAttribute("ComponentName", s.ComponentName ?? ""), s.Filter == null ? null : new XAttribute("Filter", s.Filter),
+                    new XElement("DataSource", new XAttribute("Type", s.DataSource is Type type ? type.FullName + ", " + type.Assembly.GetName().Name : Convert.ToString(s.DataSource)))));
             return d;
         }
-        public void Dispose() { }
+        public void Dispose() { foreach (var s in DataSources) s.Dispose(); }
     }
+    /// <summary>An object data source: DataSource is the type whose objects it shows, Filter a criteria on them; Fill asks a fill service for them.</summary>
     public class DashboardObjectDataSource : IDisposable {
-        public string Name { get; set; } public object DataSource { get; set; } public string DataMember { get; set; }
+        public string Name { get; set; } public string ComponentName { get; set; } public object DataSource { get; set; } public string DataMember { get; set; } public string Filter { get; set; }
         public event EventHandler Disposed;
+        /// <summary>The service's data for this source and its filter; the service is then told that the data's storage is made.</summary>
+        public object Fill(IObjectDataSourceCustomFillService service) {
+            var parameters = new ObjectDataSourceFillParameters { FilterExpression = CriteriaOperator.Parse(Filter) };
+            var data = (service ?? throw new InvalidOperationException("No IObjectDataSourceCustomFillService fills the data source '" + Name + "'.")).GetData(this, parameters);
+            parameters.DataSourceStorageCreated?.Invoke();
+            return data;
+        }
         public void Dispose() => Disposed?.Invoke(this, EventArgs.Empty);
     }
     public class ObjectDataSourceFillParameters {

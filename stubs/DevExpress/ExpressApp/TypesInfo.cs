@@ -136,8 +136,12 @@ namespace DevExpress.ExpressApp.Utils {
         /// <summary>"MobileNumber" gives "Mobile Number".</summary>
         public static string ConvertCompoundName(string name) =>
             string.IsNullOrEmpty(name) ? name : System.Text.RegularExpressions.Regex.Replace(name.Replace('_', ' '), "(?<=[a-z0-9])(?=[A-Z])|(?<=[A-Z])(?=[A-Z][a-z])", " ").Trim();
-        public static string GetClassCaption(Type type) => type == null ? null : type.GetCustomAttribute<DevExpress.ExpressApp.DC.XafDisplayNameAttribute>()?.DisplayName
-            ?? type.GetCustomAttribute<System.ComponentModel.DisplayNameAttribute>()?.DisplayName ?? type.GetCustomAttribute<DevExpress.Xpo.DisplayNameAttribute>()?.DisplayName ?? ConvertCompoundName(type.Name);
+        /// <summary>The class's display name attribute (declared or added to its type info), else its name in words.</summary>
+        public static string GetClassCaption(Type type) {
+            var t = type == null ? null : XafTypesInfo.Instance.FindTypeInfo(type);
+            return t == null ? null : t.FindAttribute<DevExpress.ExpressApp.DC.XafDisplayNameAttribute>()?.DisplayName
+                ?? t.FindAttribute<System.ComponentModel.DisplayNameAttribute>()?.DisplayName ?? t.FindAttribute<DevExpress.Xpo.DisplayNameAttribute>()?.DisplayName ?? ConvertCompoundName(type.Name);
+        }
         public static string GetMemberCaption(Type type, string member) => XafTypesInfo.Instance.FindTypeInfo(type)?.FindMember(member)?.DisplayName ?? ConvertCompoundName(member);
     }
 }

@@ -246,6 +246,9 @@ namespace DevExpress.ExpressApp.Editors {
         public string Id { get; }
         public virtual string Caption { get; set; }
         public object Control { get; set; }
+        /// <summary>Makes the item's own control (CreateControlCore) unless it has one.</summary>
+        public void CreateControl() { if (Control == null) Control = CreateControlCore(); }
+        protected virtual object CreateControlCore() => null;
         public virtual void Refresh() { }
         public override string ToString() => Id;
     }

@@ -159,7 +159,7 @@ namespace DevExpress.XtraGrid.Views.Grid {
         void RowChanged(object sender, PropertyChangedEventArgs e) { var i = Rows.IndexOf(sender); if (i >= 0) RefreshRow(i); DataChanged?.Invoke(this, EventArgs.Empty); }
         /// <summary>A row object changed, or the rows were loaded again.</summary>
         public event EventHandler DataChanged;
-        internal static string Display(object v) {
+        public static string Display(object v) {
             switch (v) {
                 case null: return "";
                 case DateTime d: return d == DateTime.MinValue ? "" : d.TimeOfDay == TimeSpan.Zero ? d.ToShortDateString() : d.ToString("g");

@@ -17,8 +17,8 @@ namespace DevExpress.ExpressApp.Win {
     /// <summary>
     /// A detail view: a label and an editor per property editor (a TextEdit for text and numbers, a DateTimePicker, a CheckBox, a
     /// ComboBox of the enum's values or of the referenced type's objects in the view's object space), and for a collection its nested
-    /// list view's grid under the nested frame's toolbar. An edit is written to the object at once (text when the field is left),
-    /// and every editor shows the object's values again after each change.
+    /// list view's grid under the nested frame's toolbar; any other view item's own control takes the height left. An edit is written to
+    /// the object at once (text when the field is left), and every editor shows the object's values again after each change.
     /// </summary>
     public class DetailViewControl : Panel {
         sealed class Row { public PropertyEditor Editor; public Label Label; public Control Control; public Action Read, Flush; public bool Wide; public int Height; }
@@ -31,6 +31,7 @@ namespace DevExpress.ExpressApp.Win {
             foreach (var item in view.Items) {
                 if (item is ListPropertyEditor lpe) AddCollection(lpe);
                 else if (item is PropertyEditor pe) AddEditor(pe);
+                else { item.CreateControl(); if (item.Control is Control c) { rows.Add(new Row { Control = c, Wide = true }); Controls.Add(c); } }
             }
             ResumeLayout();
             view.CurrentObjectChanged += OnCurrentObjectChanged;
@@ -181,6 +182,7 @@ namespace DevExpress.ExpressApp.Win {
             if (rows == null) return;
             int y = Gap + AutoScrollPosition.Y, x = Gap + AutoScrollPosition.X, width = Math.Max(300, ClientSize.Width - 2 * Gap - SystemInformation.VerticalScrollBarWidth);
             foreach (var r in rows) {
+                if (r.Editor == null) r.Height = Math.Max(240, ClientSize.Height - y - Gap);
                 if (r.Wide) r.Control.SetBounds(x, y, width, r.Height);
                 else {
                     r.Label.SetBounds(x, y, LabelWidth, r.Height);

@@ -173,10 +173,6 @@ namespace DevExpress.ExpressApp.Chart.Win { public sealed class ChartWindowsForm
 namespace DevExpress.ExpressApp.Notifications.Win { public sealed class NotificationsWindowsFormsModule : ModuleBase { public NotificationsWindowsFormsModule() { RequiredModuleTypes.Add(typeof(NotificationsModule)); } } }
 namespace DevExpress.ExpressApp.Validation.Win { public sealed class ValidationWindowsFormsModule : ModuleBase { public ValidationWindowsFormsModule() { RequiredModuleTypes.Add(typeof(ValidationModule)); } } }
 namespace DevExpress.ExpressApp.PivotGrid.Win { public sealed class PivotGridWindowsFormsModule : ModuleBase { public PivotGridWindowsFormsModule() { RequiredModuleTypes.Add(typeof(PivotGridModule)); } } }
-namespace DevExpress.ExpressApp.Dashboards.Win {
-    public enum DashboardDesignerFormStyle { Ribbon, Bars }
-    public sealed class DashboardsWindowsFormsModule : ModuleBase { public DashboardDesignerFormStyle? DesignerFormStyle { get; set; } }
-}
 namespace DevExpress.ExpressApp.ReportsV2.Win {
     public sealed class ReportsWindowsFormsModuleV2 : ModuleBase {
         public ReportsWindowsFormsModuleV2() { RequiredModuleTypes.Add(typeof(ReportsModuleV2)); }
