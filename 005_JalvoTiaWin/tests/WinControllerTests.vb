@@ -471,4 +471,57 @@ Public Class WinControllerTests
         Assert.Equal("Message: Error occured. Error: {""status"":""Failed"",""error"":""number and text are required""}", shown.Last())
         Assert.EndsWith("/send?to=01711&body=Total%20%2C%20paid%20%2C%20due%20%2C%20balance%20", WinForms.Clipboard.GetText())
     End Sub
+
+    ''' <summary>All the controls of a form, nested ones too.</summary>
+    Private Shared Function AllControls(parent As WinForms.Control) As IEnumerable(Of WinForms.Control)
+        Return parent.Controls.Cast(Of WinForms.Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
+    End Function
+
+    ''' <summary>Opens Register from the home dashboard, types the key, presses Check and returns the messages it shows.</summary>
+    Private Function Registering(key As String) As List(Of String)
+        Dim shown As New List(Of String)
+        Dim typed = False
+        Dim answer As EventHandler =
+            Sub()
+                For Each f In WinForms.Application.OpenForms.Cast(Of WinForms.Form)().Where(Function(x) x.Modal).ToList()
+                    Dim message = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                    If message IsNot Nothing Then
+                        shown.Add(CStr(message.GetValue(f)))
+                        f.Close()
+                    ElseIf TypeOf f Is JalvoTia.Module.Win.Register AndAlso Not typed Then
+                        typed = True
+                        AllControls(f).OfType(Of DevExpress.XtraEditors.TextEdit)().Single().Text = key
+                        AllControls(f).OfType(Of WinForms.Button)().Single(Function(b) b.Text = "Check").PerformClick()
+                    ElseIf TypeOf f Is JalvoTia.Module.Win.Register AndAlso shown.Count > 0 Then
+                        f.Close()
+                    End If
+                Next
+            End Sub
+        WinForms.Application.DoEvents()
+        AddHandler WinForms.Application.Idle, answer
+        Try
+            Act(Of SimpleAction)(Show(app.CreateDashboardView(app.CreateObjectSpace(), "SalesDashboard", True)), "ActionShowRegister").DoExecute()
+        Finally
+            RemoveHandler WinForms.Application.Idle, answer
+        End Try
+        Return shown
+    End Function
+
+    <Fact>
+    Public Sub RegisterCallsAKeyOfTheWrongLengthInvalidAndRefusesA20CharacterKeyTheServerRefuses()
+        Dim invalid = "The license key you entered is invalid. Please check again."
+        Assert.Equal({invalid}, Registering("ABCD-EFGH"))
+        ' The licence server can't be reached, so the key is not bound and the program stays on the free version.
+        Assert.Equal({invalid}, Registering("ABCD-EFGH-IJKL-MNOPQ"))
+        Assert.False(JalvoTia.Module.Win.CheckLicense.Checklicense())
+    End Sub
+
+    <Fact>
+    Public Sub TheFingerprintIsThisMachinesProcessorBiosBoardAndFirstConnectedNetworkCard()
+        Dim key = JalvoTia.Win.GetComputerClass.getcomputerkey()
+        Assert.Equal(key, New JalvoTia.Module.Win.Register().getcomputerkey())
+        Dim board = If(IO.File.Exists("/sys/class/dmi/id/board_name"), IO.File.ReadAllText("/sys/class/dmi/id/board_name").Trim(), "")
+        Dim card = Net.NetworkInformation.NetworkInterface.GetAllNetworkInterfaces().Where(Function(n) n.OperationalStatus = Net.NetworkInformation.OperationalStatus.Up AndAlso n.NetworkInterfaceType <> Net.NetworkInformation.NetworkInterfaceType.Loopback).OrderBy(Function(n) n.Name).First()
+        Assert.Matches("^[0-9A-F]{16}bios" & Text.RegularExpressions.Regex.Escape(board & card.GetPhysicalAddress().ToString()) & "$", key)
+    End Sub
 End Class
