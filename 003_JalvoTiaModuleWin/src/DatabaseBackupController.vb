@@ -56,7 +56,7 @@ Public Class DatabaseBackupController
             ' utility as single arguments.
             Dim folder As String = """" + path + """"
 
-            Dim connstring As New Data.SqlClient.SqlConnectionStringBuilder(sett.LocalServerString)
+            Dim connstring As New System.Data.SqlClient.SqlConnectionStringBuilder(sett.LocalServerString)
             Dim databasename As String = """" + connstring.InitialCatalog + """"
             Dim ip As String = """" + connstring.DataSource + """"
             Dim mypdw As String = """" + connstring.UserID + """"
@@ -115,7 +115,7 @@ Public Class DatabaseBackupController
             Dim path As String = dlg.SelectedPath
             Dim folder As String = """" + path + """"
 
-            Dim connstring As New Data.SqlClient.SqlConnectionStringBuilder(Application.ConnectionString)
+            Dim connstring As New System.Data.SqlClient.SqlConnectionStringBuilder(Application.ConnectionString)
             Dim databasename As String = """" + connstring.InitialCatalog + """"
             Dim ip As String = """" + connstring.DataSource + """"
             Dim mypdw As String = """" + connstring.UserID + """"
