@@ -29,7 +29,7 @@ Public Class WinControllerTests
     ''' a popup is filled by the next answer and accepted; a message box (answered Yes if it asks) or
     ''' a report preview is recorded (its text) and closed.
     ''' </summary>
-    Private Shared Function Answering(run As Action, ParamArray answers As Object()) As List(Of String)
+    Friend Shared Function Answering(run As Action, ParamArray answers As Object()) As List(Of String)
         Dim shown As New List(Of String)
         Dim queue As New Queue(Of Object)(answers)
         Dim answer As EventHandler =
