@@ -32,7 +32,7 @@ namespace DevExpress.XtraReports.UI {
 
     public class ReportPreviewForm : Form {
         readonly XtraReport report;
-        readonly TextBox text = new TextBox { Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Both, WordWrap = false, Dock = DockStyle.Fill, Font = new Font(FontFamily.GenericMonospace, 9) };
+        readonly TextBox text = new TextBox { Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Both, WordWrap = false, Dock = DockStyle.Fill, Font = new Font("Monospace", 9) };
         readonly List<(Parameter p, TextBox box)> editors = new List<(Parameter, TextBox)>();
         public ReportPreviewForm(XtraReport report) {
             this.report = report; Text = report.Title; Width = 900; Height = 700; StartPosition = FormStartPosition.CenterScreen;
@@ -61,7 +61,7 @@ namespace DevExpress.XtraReports.UI {
     static class ReportOutput {
         public static void Print(IReadOnlyList<string> lines, string title, string printerName) {
             using (var doc = new PrintDocument { DocumentName = title })
-            using (var font = new Font(FontFamily.GenericSansSerif, 9)) {
+            using (var font = new Font("Sans", 9)) {
                 if (!string.IsNullOrEmpty(printerName)) doc.PrinterSettings.PrinterName = printerName;
                 int i = 0;
                 doc.PrintPage += (s, e) => {

@@ -238,7 +238,7 @@ namespace DevExpress.XtraGauges.Win {
                 var r = g.Bounds.IsEmpty ? ClientRectangle : g.Bounds;
                 using (var back = new SolidBrush(g.AppearanceOff.ContentBrush?.Color ?? Color.Black)) e.Graphics.FillRectangle(back, r);
                 using (var fore = new SolidBrush(g.AppearanceOn.ContentBrush?.Color ?? Color.Lime))
-                using (var font = new Font(FontFamily.GenericMonospace, Math.Max(8f, r.Height * 0.45f), FontStyle.Bold, GraphicsUnit.Pixel))
+                using (var font = new Font("Monospace", Math.Max(8f, r.Height * 0.45f), FontStyle.Bold, GraphicsUnit.Pixel))
                 using (var f = new StringFormat { Alignment = StringAlignment.Center, LineAlignment = StringAlignment.Center })
                     e.Graphics.DrawString(g.Text ?? "", font, fore, r, f);
             }
