@@ -55,7 +55,8 @@ namespace DevExpress.ExpressApp.Win.Templates {
         ToolStripItem[] Make(ActionBase a) {
             switch (a) {
                 case ParametrizedAction p:
-                    var box = new ToolStripTextBox { AutoSize = false, Width = 160, ToolTipText = p.ToolTip ?? p.Caption };
+                    // No border: Mono paints a focused box's border through its parent toolbar, which a wrapped toolbar doesn't give it (NullReferenceException).
+                    var box = new ToolStripTextBox { AutoSize = false, Width = 160, ToolTipText = p.ToolTip ?? p.Caption, BorderStyle = BorderStyle.None };
                     GC.SuppressFinalize(box); // Mono's control host disposes its text box from the finalizer, after the box's parents are gone; the toolbar disposes it.
                     var go = new ToolStripButton(p.ShortCaption ?? p.Caption) { ToolTipText = p.ToolTip };
                     go.Click += (s, e) => Run(() => p.DoExecute(box.Text));
