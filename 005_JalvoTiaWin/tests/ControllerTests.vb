@@ -113,7 +113,7 @@ Public Class ControllerTests
         Return texts
     End Function
 
-    Private Shared Function Controls(c As WinForms.Control) As List(Of WinForms.Control)
+    Friend Shared Function Controls(c As WinForms.Control) As List(Of WinForms.Control)
         Return c.Controls.Cast(Of WinForms.Control)().SelectMany(Function(x) {x}.Concat(Controls(x))).ToList()
     End Function
 

@@ -90,10 +90,7 @@ Public Class ImportTests
 
     <Fact>
     Public Sub WebImportShowsTheDownloadErrorOrImportsTheDownloadedList()
-        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        free.Start()
-        Dim port = CType(free.LocalEndpoint, Net.IPEndPoint).Port
-        free.Stop()
+        Dim port = StartTests.FreePort()
         Environment.SetEnvironmentVariable("CHILKAT_HOST_MAP", $"downloads.example=http://127.0.0.1:{port}")
         ' Nothing listens: the download's own error text is shown and nothing imported.
         Dim failed As New Chilkat.Http()

@@ -24,6 +24,14 @@ Public Class StartTests
         Return app
     End Function
 
+    ''' <summary>A loopback port that nothing listens on.</summary>
+    Friend Shared Function FreePort() As Integer
+        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        free.Start()
+        FreePort = CType(free.LocalEndpoint, Net.IPEndPoint).Port
+        free.Stop()
+    End Function
+
     Private Shared Function Count(Of T)(app As XafApplication) As Integer
         Return app.CreateObjectSpace(GetType(T)).GetObjectsCount(GetType(T), Nothing)
     End Function

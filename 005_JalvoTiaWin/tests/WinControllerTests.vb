@@ -403,10 +403,7 @@ Public Class WinControllerTests
     ''' the given query (its {phone} and {message} placeholders); returns the gateway's record file.
     ''' </summary>
     Private Function Gateway(query As String) As String
-        Dim port = New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        port.Start()
-        Dim number = CType(port.LocalEndpoint, Net.IPEndPoint).Port
-        port.Stop()
+        Dim number = StartTests.FreePort()
         Dim record = IO.Path.GetTempFileName()
         Dim exe = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/SmsGateway/bin/Debug/net48/SmsGateway.exe"))
         Dim server = Process.Start(New ProcessStartInfo("mono", """" & exe & """ " & number & " """ & record & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
@@ -472,11 +469,6 @@ Public Class WinControllerTests
         Assert.EndsWith("/send?to=01711&body=Total%20%2C%20paid%20%2C%20due%20%2C%20balance%20", WinForms.Clipboard.GetText())
     End Sub
 
-    ''' <summary>All the controls of a form, nested ones too.</summary>
-    Private Shared Function AllControls(parent As WinForms.Control) As IEnumerable(Of WinForms.Control)
-        Return parent.Controls.Cast(Of WinForms.Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
-    End Function
-
     ''' <summary>Opens Register from the home dashboard, types the key, presses Check and returns the messages it shows.</summary>
     Private Function Registering(key As String) As List(Of String)
         Dim shown As New List(Of String)
@@ -490,8 +482,8 @@ Public Class WinControllerTests
                         f.Close()
                     ElseIf TypeOf f Is JalvoTia.Module.Win.Register AndAlso Not typed Then
                         typed = True
-                        AllControls(f).OfType(Of DevExpress.XtraEditors.TextEdit)().Single().Text = key
-                        AllControls(f).OfType(Of WinForms.Button)().Single(Function(b) b.Text = "Check").PerformClick()
+                        ControllerTests.Controls(f).OfType(Of DevExpress.XtraEditors.TextEdit)().Single().Text = key
+                        ControllerTests.Controls(f).OfType(Of WinForms.Button)().Single(Function(b) b.Text = "Check").PerformClick()
                     ElseIf TypeOf f Is JalvoTia.Module.Win.Register AndAlso shown.Count > 0 Then
                         f.Close()
                     End If
