@@ -89,6 +89,7 @@ Public Class Updater
             MWDBProgramSettings.DealerLedgerDisplayName = "Dealer Ledger History"
             MWDBProgramSettings.SaleReturnReportDisplayName = "Product Return Small"
             MWDBProgramSettings.CashHandOverReportName = "Cash Hand Over Report"
+            MWDBProgramSettings.LedgerTransactionDisplayName = "Ledger Transaction Report"
             MWDBProgramSettings.ServerString = ""
             MWDBProgramSettings.AutoProductID = False
             MWDBProgramSettings.AutoBarcodeIDForProducts = True

@@ -556,7 +556,6 @@ Public Class ControllerTests
     ' ---- J34
     <Fact>
     Public Sub PrintLedgerReportListsTheRange()
-        os.FindObject(Of ProgramSettings)(Nothing).LedgerTransactionDisplayName = "Ledger Transaction Report"
         Cash().InitialBalance = 1000
         Invoice(Nothing, (Product("Rice", 70), 1)).Deposit = 70
         Dim transfer = os.CreateObject(Of AccountLedgerTransfer)()
@@ -630,12 +629,14 @@ Public Class ControllerTests
         Dim inv = Invoice(Nothing, (rice, 1))
         os.CommitChanges()
         Dim w = Detail(inv)
+        Dim shown = CType(CType(w.View, DetailView).FindItem("SellRecords"), ListPropertyEditor).ListView.CollectionSource
+        Assert.Single(shown.List)
         Dim add = Act(Of PopupWindowShowAction)(w, "Show Sales Package")
         Dim popup = add.ShowPopupWindow()
         popup.View.CurrentObject = popup.View.ObjectSpace.GetObject(pack)
         Assert.True(add.DoExecute(popup))
         Assert.Equal("Sales Package Added Successfully.", Message())
-        Assert.Equal({1.0, 3.0}, CType(w.View.CurrentObject, SellInvoice).SellRecords.Select(Function(r) r.Quantity).OrderBy(Function(q) q))
+        Assert.Equal({1.0, 3.0}, shown.List.Cast(Of SellRecord)().Select(Function(r) r.Quantity).OrderBy(Function(q) q))
         Assert.ThrowsAny(Of Exception)(Sub() add.DoExecute(add.ShowPopupWindow()))
     End Sub
 
@@ -676,20 +677,58 @@ Public Class ControllerTests
         Assert.Equal(3, app.CreateObjectSpace().GetObjectsCount(GetType(Products), Nothing))
     End Sub
 
-    ' ---- J42
+    ' ---- J42, J29: the actions follow the customer of a new invoice
     <Fact>
     Public Sub ApplyTPRateSellsAtCostPlusOne()
         Dim ann = Customer("Ann")
         ann.CanSellInTP = True
-        Dim inv = Invoice(ann, (Product("Rice", 50, 30), 2))
-        Dim walkIns = Invoice(Nothing)
+        Dim rice = Product("Rice", 50, 30)
         os.CommitChanges()
-        Dim w = Detail(inv)
+        Dim dos = app.CreateObjectSpace(GetType(SellInvoice))
+        app.ShowViewStrategy.ShowView(New ShowViewParameters(app.CreateDetailView(dos, dos.CreateObject(Of SellInvoice)())), Nothing)
+        Dim w = app.ShowViewStrategy.LastWindow
         Dim current = CType(w.View.CurrentObject, SellInvoice)
+        Dim tp = Act(Of SimpleAction)(w, "ApplyTPRate")
+        Dim returnProduct = Act(Of PopupWindowShowAction)(w, "CreateProductReturn")
+        Assert.Equal({False, False}, {tp.Enabled.ResultValue, returnProduct.Enabled.ResultValue})
+        current.Customer = dos.GetObject(ann)
+        Assert.Equal({True, True}, {tp.Enabled.ResultValue, returnProduct.Enabled.ResultValue})
+        Dim line = dos.CreateObject(Of SellRecord)()
+        line.Products = dos.GetObject(rice) : line.Quantity = 2
+        current.SellRecords.Add(line)
         current.Discount = 5
-        Assert.True(Act(Of SimpleAction)(w, "ApplyTPRate").DoExecute())
+        Assert.True(tp.DoExecute())
         Assert.Equal("TP Rate applied.", Message())
         Assert.Equal({31D, 0D}, {current.SellRecords(0).SellRate, current.Discount})
-        Assert.False(Act(Of SimpleAction)(Detail(walkIns), "ApplyTPRate").DoExecute())
+        current.Customer = dos.GetObject(WalkIn())
+        Assert.Equal({False, False}, {tp.Enabled.ResultValue, returnProduct.Enabled.ResultValue})
     End Sub
+
+    ' ---- J45, J50: lookups narrowed by their criteria, read again for the object being edited
+    <Fact>
+    Public Sub LookupsOfferWhatTheirCriteriaName()
+        Dim acme = Dealer()
+        Dim rice = Product("Rice", 50)
+        rice.LastPurchasedFrom = acme.DealerWithMobile
+        Product("Oats", 30).LastPurchasedFrom = "Other(017)"
+        Dim m = Memo((rice, 1))
+        m.LoadProductsFrom = acme
+        Dim bank = os.CreateObject(Of AccountLedger)()
+        bank.AccountName = "Bank"
+        os.CommitChanges()
+        Dim lineView = CType(Detail(m.BuyRecords(0)).View, DetailView)
+        Assert.Equal({"(none)", "Rice"}, Choices(lineView, "Products"))
+        CType(lineView.CurrentObject, BuyRecords).PurchaseMemo.LoadProductsFrom = Nothing
+        Assert.Equal({"(none)", "Oats", "Rice"}, Choices(lineView, "Products"))
+        Dim pos = app.CreateObjectSpace(GetType(ModeOfPaymentInvoice))
+        app.ShowViewStrategy.ShowView(New ShowViewParameters(app.CreateDetailView(pos, pos.CreateObject(Of ModeOfPaymentInvoice)())), Nothing)
+        Assert.Equal({"(none)", "Cash"}, Choices(CType(app.ShowViewStrategy.LastWindow.View, DetailView), "AccountLedger"))
+    End Sub
+
+    ''' <summary>The texts of a lookup's choices as the user opens it.</summary>
+    Private Shared Function Choices(view As DetailView, member As String) As String()
+        Dim combo = CType(CType(view.FindItem(member), PropertyEditor).Control, WinForms.ComboBox)
+        GetType(WinForms.Control).GetMethod("OnEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(combo, {EventArgs.Empty})
+        Return combo.Items.Cast(Of Object)().Select(Function(c) c.ToString()).ToArray()
+    End Function
 End Class

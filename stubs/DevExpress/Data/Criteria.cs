@@ -50,10 +50,11 @@ namespace DevExpress.Data.Filtering {
     }
     /// <summary>A named parameter (?Name); its Value is used unless the evaluation is given a parameter resolver.</summary>
     public static class CriteriaParameters {
-        /// <summary>Sets the value of every named ?parameter in the tree from the resolver.</summary>
+        /// <summary>Sets the value of every named ?parameter, and of every '@This.&lt;path&gt;' text of a lookup's criteria, in the tree from the resolver.</summary>
         public static CriteriaOperator Bind(CriteriaOperator op, Func<string, object> parameters) {
             switch (op) {
                 case OperandParameter p when parameters != null && !string.IsNullOrEmpty(p.Name): p.Value = parameters(p.Name); break;
+                case OperandValue v when parameters != null && !(v is OperandParameter) && v.Value is string s && s.StartsWith("@This."): v.Value = parameters(s); break;
                 case BinaryOperator b: Bind(b.LeftOperand, parameters); Bind(b.RightOperand, parameters); break;
                 case UnaryOperator u: Bind(u.Operand, parameters); break;
                 case GroupOperator g: foreach (var o in g.Operands) Bind(o, parameters); break;

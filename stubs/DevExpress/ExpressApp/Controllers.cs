@@ -80,11 +80,18 @@ namespace DevExpress.ExpressApp {
         internal void RaiseViewChanging(View view) { OnViewChanging(view); ViewChanging?.Invoke(this, new ViewChangingEventArgs(view)); }
         internal void SetView(View view) {
             Deactivate();
-            if (View != null) { View.ControlsCreated -= OnControlsCreated; View.SelectionChanged -= OnSelection; if (View.ObjectSpace != null) View.ObjectSpace.Committed -= OnSelection; }
+            if (View != null) { View.ControlsCreated -= OnControlsCreated; View.SelectionChanged -= OnSelection; View.CurrentObjectChanged -= Watch; if (View.ObjectSpace != null) View.ObjectSpace.Committed -= OnSelection; }
             View = view;
-            // The selection and each commit update the actions' state (their TargetObjectsCriteria), as XAF's ActionsCriteriaViewController does.
-            if (view != null) { view.ControlsCreated += OnControlsCreated; view.SelectionChanged += OnSelection; if (view.ObjectSpace != null) view.ObjectSpace.Committed += OnSelection; }
+            // The selection, a change of the current object and each commit update the actions' state (their TargetObjectsCriteria), as XAF's ActionsCriteriaViewController does.
+            if (view != null) { view.ControlsCreated += OnControlsCreated; view.SelectionChanged += OnSelection; view.CurrentObjectChanged += Watch; if (view.ObjectSpace != null) view.ObjectSpace.Committed += OnSelection; }
+            Watch(null, null);
             UpdateActive();
+        }
+        INotifyPropertyChanged watched;
+        void Watch(object sender, EventArgs e) {
+            if (watched != null) watched.PropertyChanged -= OnSelection;
+            watched = View?.CurrentObject as INotifyPropertyChanged;
+            if (watched != null) watched.PropertyChanged += OnSelection;
         }
         void OnControlsCreated(object sender, EventArgs e) { if (IsActivated) { OnViewControlsCreated(); ViewControlsCreated?.Invoke(this, EventArgs.Empty); } }
         void OnSelection(object sender, EventArgs e) { foreach (var a in Actions) a.UpdateState(); }

@@ -149,12 +149,22 @@ namespace DevExpress.ExpressApp {
         public override void Add(object obj) { if (!added.Contains(obj)) added.Add(obj); base.Add(obj); }
         public override void Remove(object obj) { added.Remove(obj); base.Remove(obj); }
     }
-    /// <summary>A collection member of a master object (a nested list view): adding links the object to the master.</summary>
+    /// <summary>A collection member of a master object (a nested list view): adding links the object to the master; what the code adds to or removes from the collection reloads it.</summary>
     public class PropertyCollectionSource : CollectionSourceBase {
-        object master;
-        public PropertyCollectionSource(IObjectSpace objectSpace, Type masterObjectType, object masterObject, IMemberInfo memberInfo) : base(objectSpace, memberInfo.ListElementType) { master = masterObject; MemberInfo = memberInfo; }
+        object master; XPBaseCollection watched;
+        public PropertyCollectionSource(IObjectSpace objectSpace, Type masterObjectType, object masterObject, IMemberInfo memberInfo) : base(objectSpace, memberInfo.ListElementType) { MemberInfo = memberInfo; MasterObject = masterObject; }
         public IMemberInfo MemberInfo { get; }
-        public object MasterObject { get => master; set { master = value; Reload(); } }
+        public object MasterObject {
+            get => master;
+            set {
+                master = value;
+                if (watched != null) watched.Changed -= OnChanged;
+                watched = Collection as XPBaseCollection;
+                if (watched != null) watched.Changed += OnChanged;
+                Reload();
+            }
+        }
+        void OnChanged(object sender, EventArgs e) => Reload();
         IList Collection => MemberInfo.GetValue(master) as IList;
         protected override IList Load() => (Collection?.Cast<object>() ?? Enumerable.Empty<object>()).Where(o => Alive(o) && CriteriaEvaluator.Fit(GetTotalCriteria(), o)).ToList();
         public override void Add(object obj) { if (Collection != null && !Collection.Contains(obj)) Collection.Add(obj); Reload(); }

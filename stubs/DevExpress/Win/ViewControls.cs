@@ -6,7 +6,9 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Globalization;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
+using DevExpress.Data.Filtering;
 using DevExpress.ExpressApp.DC;
 using DevExpress.ExpressApp.Editors;
 using DevExpress.ExpressApp.Win.Templates;
@@ -119,16 +121,16 @@ namespace DevExpress.ExpressApp.Win {
                 void Fill() {
                     if (filled || view.ObjectSpace == null) return;
                     var current = Value(pe);
-                    var all = view.ObjectSpace.GetObjects(t, null).Cast<object>().Select(o => new Choice(o, GridView.Display(o))).OrderBy(c => c.Text, StringComparer.CurrentCultureIgnoreCase).ToList();
+                    var all = Lookup(pe, t).Select(o => new Choice(o, GridView.Display(o))).OrderBy(c => c.Text, StringComparer.CurrentCultureIgnoreCase).ToList();
                     combo.BeginUpdate(); combo.Items.Clear(); combo.Items.Add(new Choice(null, "(none)")); combo.Items.AddRange(all.ToArray()); combo.EndUpdate();
                     combo.SelectedItem = combo.Items.Cast<Choice>().FirstOrDefault(c => ReferenceEquals(c.Value, current)) ?? combo.Items[0];
                     filled = true;
                 }
-                combo.Enter += (s, e) => Fill(); combo.DropDown += (s, e) => Fill();
+                combo.Enter += (s, e) => { filled = false; Fill(); }; combo.DropDown += (s, e) => Fill();
                 combo.SelectionChangeCommitted += (s, e) => Write(r, (combo.SelectedItem as Choice)?.Value);
                 r.Control = combo;
                 r.Read = () => {
-                    var v = Value(pe);
+                    var v = Value(pe); filled = false;
                     var c = combo.Items.Cast<Choice>().FirstOrDefault(x => ReferenceEquals(x.Value, v));
                     if (c == null) { filled = false; combo.Items.Clear(); combo.Items.Add(c = new Choice(v, v == null ? "(none)" : GridView.Display(v))); }
                     combo.SelectedItem = c;
@@ -154,6 +156,20 @@ namespace DevExpress.ExpressApp.Win {
             }
             pe.Control = r.Control;
             rows.Add(r); Controls.Add(r.Label); Controls.Add(r.Control);
+        }
+        /// <summary>
+        /// A lookup's choices, as XAF narrows them for the object being edited: the collection that DataSourceProperty names, or the
+        /// objects that fit DataSourceCriteria or the criteria that DataSourceCriteriaProperty's member gives ('@This.&lt;path&gt;' read from the object).
+        /// </summary>
+        IEnumerable<object> Lookup(PropertyEditor pe, Type t) {
+            var obj = view.CurrentObject;
+            var path = pe.MemberInfo.FindAttribute<Persistent.Base.DataSourcePropertyAttribute>()?.DataSourceProperty;
+            if (path != null && CriteriaEvaluator.GetValue(obj, path) is IEnumerable list) return list.Cast<object>();
+            var criteria = CriteriaOperator.Parse(pe.MemberInfo.FindAttribute<Persistent.Base.DataSourceCriteriaAttribute>()?.DataSourceCriteria);
+            var property = pe.MemberInfo.FindAttribute<Persistent.Base.DataSourceCriteriaPropertyAttribute>()?.PropertyName;
+            if (property != null && obj != null) criteria = obj.GetType().GetProperty(property, BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic)?.GetValue(obj) as CriteriaOperator;
+            CriteriaParameters.Bind(criteria, s => CriteriaEvaluator.GetValue(obj, s.Substring("@This.".Length)));
+            return view.ObjectSpace.GetObjects(t, criteria).Cast<object>();
         }
         bool pending;
         void LinesChanged() {

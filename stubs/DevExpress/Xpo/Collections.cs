@@ -57,7 +57,7 @@ namespace DevExpress.Xpo {
                 if (member.IsManyToMany) Session.Link(owner, member, p, true);
                 else r.SetValue(p, owner);
             } else if (!extra.Contains(newObject)) extra.Add(newObject);
-            items = null;
+            items = null; Changed?.Invoke(this, EventArgs.Empty);
             return Items.IndexOf(newObject);
         }
         public bool BaseRemove(object theObject) {
@@ -68,9 +68,11 @@ namespace DevExpress.Xpo {
                 else if (r.GetValue(p) == owner) r.SetValue(p, null);
             }
             extra.Remove(theObject);
-            items = null;
+            items = null; Changed?.Invoke(this, EventArgs.Empty);
             return had;
         }
+        /// <summary>An object was added or removed (a nested list view shows it at once).</summary>
+        internal event EventHandler Changed;
         public IEnumerator GetEnumerator() => Items.GetEnumerator();
         object IList.this[int index] { get => Items[index]; set => throw new NotSupportedException(); }
         int IList.Add(object value) => BaseAdd(value);
