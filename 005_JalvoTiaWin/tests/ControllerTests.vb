@@ -727,8 +727,8 @@ Public Class ControllerTests
 
     ''' <summary>The texts of a lookup's choices as the user opens it.</summary>
     Private Shared Function Choices(view As DetailView, member As String) As String()
-        Dim combo = CType(CType(view.FindItem(member), PropertyEditor).Control, WinForms.ComboBox)
-        GetType(WinForms.Control).GetMethod("OnEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(combo, {EventArgs.Empty})
-        Return combo.Items.Cast(Of Object)().Select(Function(c) c.ToString()).ToArray()
+        Dim lookup = CType(CType(view.FindItem(member), PropertyEditor).Control, DevExpress.XtraEditors.LookUpEdit)
+        GetType(WinForms.Control).GetMethod("OnEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lookup, {EventArgs.Empty})
+        Return lookup.Items.Select(Function(c) c.ToString()).ToArray()
     End Function
 End Class

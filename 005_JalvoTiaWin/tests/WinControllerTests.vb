@@ -469,6 +469,9 @@ Public Class WinControllerTests
         Assert.EndsWith("/send?to=01711&body=Total%20%2C%20paid%20%2C%20due%20%2C%20balance%20", WinForms.Clipboard.GetText())
     End Sub
 
+    ''' <summary>The text that the key box holds once the key is typed.</summary>
+    Private typedKey As String
+
     ''' <summary>Opens Register from the home dashboard, types the key, presses Check and returns the messages it shows.</summary>
     Private Function Registering(key As String) As List(Of String)
         Dim shown As New List(Of String)
@@ -482,7 +485,9 @@ Public Class WinControllerTests
                         f.Close()
                     ElseIf TypeOf f Is JalvoTia.Module.Win.Register AndAlso Not typed Then
                         typed = True
-                        ControllerTests.Controls(f).OfType(Of DevExpress.XtraEditors.TextEdit)().Single().Text = key
+                        Dim box = ControllerTests.Controls(f).OfType(Of DevExpress.XtraEditors.TextEdit)().Single()
+                        box.Text = key
+                        typedKey = box.Text
                         ControllerTests.Controls(f).OfType(Of WinForms.Button)().Single(Function(b) b.Text = "Check").PerformClick()
                     ElseIf TypeOf f Is JalvoTia.Module.Win.Register AndAlso shown.Count > 0 Then
                         f.Close()
@@ -503,8 +508,10 @@ Public Class WinControllerTests
     Public Sub RegisterCallsAKeyOfTheWrongLengthInvalidAndRefusesA20CharacterKeyTheServerRefuses()
         Dim invalid = "The license key you entered is invalid. Please check again."
         Assert.Equal({invalid}, Registering("ABCD-EFGH"))
-        ' The licence server can't be reached, so the key is not bound and the program stays on the free version.
-        Assert.Equal({invalid}, Registering("ABCD-EFGH-IJKL-MNOPQ"))
+        ' The key box takes only what its mask allows: no underscores, the dashes in place, no longer than the mask. The
+        ' licence server can't be reached, so the key is not bound and the program stays on the free version.
+        Assert.Equal({invalid}, Registering("ABCD_EFGH_IJKL_MNOPQ_RSTU"))
+        Assert.Equal("ABCD-EFGH-IJKL-MNOPQ", typedKey)
         Assert.False(JalvoTia.Module.Win.CheckLicense.Checklicense())
     End Sub
 
@@ -515,5 +522,38 @@ Public Class WinControllerTests
         Dim board = If(IO.File.Exists("/sys/class/dmi/id/board_name"), IO.File.ReadAllText("/sys/class/dmi/id/board_name").Trim(), "")
         Dim card = Net.NetworkInformation.NetworkInterface.GetAllNetworkInterfaces().Where(Function(n) n.OperationalStatus = Net.NetworkInformation.OperationalStatus.Up AndAlso n.NetworkInterfaceType <> Net.NetworkInformation.NetworkInterfaceType.Loopback).OrderBy(Function(n) n.Name).First()
         Assert.Matches("^[0-9A-F]{16}bios" & Text.RegularExpressions.Regex.Escape(board & card.GetPhysicalAddress().ToString()) & "$", key)
+    End Sub
+
+    ' ---- J43: the invoice's colour rules
+    <Fact>
+    Public Sub AnInvoiceShowsAGivenDiscountInRed()
+        Dim os = app.CreateObjectSpace()
+        Dim invoice = os.CreateObject(Of SellInvoice)()
+        Dim discount = CType(CType(CType(Show(app.CreateDetailView(os, invoice)).View, DetailView).FindItem("Discount"), PropertyEditor).Control, WinForms.Control)
+        Dim plain = discount.BackColor
+        invoice.Discount = 5
+        Assert.Equal({Drawing.Color.Red, Drawing.Color.White}, {discount.BackColor, discount.ForeColor})
+        invoice.Discount = 0
+        Assert.Equal(plain, discount.BackColor)
+    End Sub
+
+    ' ---- J90
+    <Fact>
+    Public Sub AProductReturnShowsItsCustomerInLargeType()
+        Dim os = app.CreateObjectSpace()
+        Dim view = CType(Show(app.CreateDetailView(os, os.CreateObject(Of ProductReturn)())).View, DetailView)
+        Assert.Equal(16.0F, CType(CType(view.FindItem("Customer"), PropertyEditor).Control, WinForms.Control).Font.Size)
+    End Sub
+
+    ' ---- J91
+    <Fact>
+    Public Sub TheReportDesignerOpensWithCustomSqlAllowed()
+        Dim report = app.CreateObjectSpace().FindObject(Of DevExpress.Persistent.BaseImpl.ReportDataV2)(New BinaryOperator("DisplayName", "Customer List"))
+        Dim w = List(GetType(DevExpress.Persistent.BaseImpl.ReportDataV2), report)
+        Dim form As DevExpress.ExpressApp.ReportsV2.Win.XRDesignForm = Nothing
+        AddHandler w.GetController(Of DevExpress.ExpressApp.ReportsV2.Win.WinReportServiceController)().DesignFormCreated, Sub(s, e) form = e.DesignForm
+        Dim shown = Answering(Sub() Act(Of SimpleAction)(w, "ShowReportDesignerV2").DoExecute())
+        Assert.StartsWith("XRDesignForm: Report Designer - Customer List" & vbLf & "Customer List", shown.Single())
+        Assert.True(form.DesignMdiController.SqlWizardSettings.EnableCustomSql)
     End Sub
 End Class

@@ -130,10 +130,68 @@ namespace DevExpress.XtraEditors {
     public class BaseEdit : TextBoxMaskBox {
         public object EditValue { get => Text; set => Text = Convert.ToString(value); }
     }
+    /// <summary>
+    /// A text editor. With a Simple mask (MaskSettings "MaskManagerType" SimpleMaskManager and "mask") its text, typed or set, keeps
+    /// at each place only what the mask allows there ('a': a letter or digit; any other mask character is a literal, put in its place)
+    /// and is never longer than the mask.
+    /// </summary>
     public class TextEdit : BaseEdit {
         public TextEdit() { Properties = new RepositoryItemTextEdit(this); }
         public RepositoryItemTextEdit Properties { get; }
         public TextBoxMaskBox MaskBox => this;
+        protected override void OnTextChanged(EventArgs e) {
+            var masked = Properties.MaskSettings.Get("MaskManagerType") as Type == typeof(Data.Mask.SimpleMaskManager) ? Masked(Text, Properties.MaskSettings.MaskExpression ?? "") : Text;
+            if (masked == Text) base.OnTextChanged(e);
+            else { Text = masked; SelectionStart = masked.Length; }
+        }
+        static string Masked(string text, string mask) {
+            var r = new System.Text.StringBuilder(); int i = 0;
+            foreach (var m in mask) {
+                if (i >= text.Length) break;
+                if (m != 'a') { r.Append(m); if (text[i] == m) i++; continue; }
+                while (i < text.Length && !char.IsLetterOrDigit(text[i])) i++;
+                if (i < text.Length) r.Append(text[i++]);
+            }
+            return r.ToString();
+        }
+    }
+    /// <summary>
+    /// A lookup editor, a text editor with a popup as XAF's LookupEdit: it shows the chosen item's text; a click, F4 or Alt+Down raises
+    /// DropDown and lists the items, a click on one (or Up, Down and Enter) picks it; a typed item's text is picked when the editor is left.
+    /// A pick raises SelectionChangeCommitted.
+    /// </summary>
+    public class LookUpEdit : TextEdit {
+        readonly ListBox list = new ListBox { BorderStyle = BorderStyle.None, IntegralHeight = false };
+        readonly ToolStripDropDown popup = new ToolStripDropDown { Padding = Padding.Empty };
+        object selected;
+        public LookUpEdit() {
+            popup.Items.Add(new ToolStripControlHost(list) { Margin = Padding.Empty, Padding = Padding.Empty, AutoSize = false });
+            list.MouseClick += (s, e) => Pick(list.SelectedItem);
+        }
+        public List<object> Items { get; } = new List<object>();
+        public object SelectedItem { get => selected; set { selected = value; Text = value?.ToString() ?? ""; } }
+        public event EventHandler DropDown, SelectionChangeCommitted;
+        public void ShowPopup() {
+            DropDown?.Invoke(this, EventArgs.Empty);
+            list.Items.Clear(); list.Items.AddRange(Items.ToArray()); list.SelectedItem = selected; list.Font = Font;
+            popup.Items[0].Size = new Size(Width, Math.Min(20, Math.Max(1, Items.Count)) * list.ItemHeight + 4);
+            popup.Show(this, 0, Height);
+        }
+        void Pick(object item) { popup.Close(); if (item == null) return; SelectedItem = item; SelectionChangeCommitted?.Invoke(this, EventArgs.Empty); }
+        protected override void OnMouseDown(MouseEventArgs e) { base.OnMouseDown(e); if (!popup.Visible) ShowPopup(); }
+        protected override void OnKeyDown(KeyEventArgs e) {
+            if (e.KeyCode == Keys.F4 || e.Alt && e.KeyCode == Keys.Down) ShowPopup();
+            else if (popup.Visible && (e.KeyCode == Keys.Down || e.KeyCode == Keys.Up)) list.SelectedIndex = Math.Max(0, Math.Min(list.Items.Count - 1, list.SelectedIndex + (e.KeyCode == Keys.Down ? 1 : -1)));
+            else if (popup.Visible && e.KeyCode == Keys.Enter) Pick(list.SelectedItem);
+            else { base.OnKeyDown(e); return; }
+            e.Handled = e.SuppressKeyPress = true;
+        }
+        protected override void OnLeave(EventArgs e) {
+            base.OnLeave(e);
+            if (Text == (selected?.ToString() ?? "")) return;
+            var typed = Items.FirstOrDefault(i => string.Equals(i.ToString(), Text, StringComparison.CurrentCultureIgnoreCase));
+            if (typed != null) Pick(typed); else SelectedItem = selected;
+        }
     }
     public class PanelControl : Panel, ISupportInitialize {
         public PanelControl() { Appearance = new AppearanceObject(this); }

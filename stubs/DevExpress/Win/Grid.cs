@@ -123,6 +123,7 @@ namespace DevExpress.XtraGrid.Views.Grid {
             if (indicatorWidth > 4) g.RowHeadersWidth = indicatorWidth;
             g.CellValueNeeded += (s, e) => { if (e.RowIndex < Rows.Count && e.ColumnIndex < columns.Count) e.Value = CellValue(Rows[e.RowIndex], columns[e.ColumnIndex]); };
             g.CellValuePushed += (s, e) => Push(e.RowIndex, e.ColumnIndex, e.Value);
+            g.CellFormatting += (s, e) => { if (e.RowIndex >= 0 && e.RowIndex < Rows.Count && e.ColumnIndex < columns.Count) Paint(e.CellStyle, Rows[e.RowIndex], columns[e.ColumnIndex].Name); };
             g.DataError += (s, e) => { e.ThrowException = false; };
             g.ColumnHeaderMouseClick += (s, e) => SortBy(e.ColumnIndex);
             g.RowPostPaint += (s, e) => PaintIndicator(e);
@@ -159,6 +160,7 @@ namespace DevExpress.XtraGrid.Views.Grid {
         void RowChanged(object sender, PropertyChangedEventArgs e) { var i = Rows.IndexOf(sender); if (i >= 0) RefreshRow(i); DataChanged?.Invoke(this, EventArgs.Empty); }
         /// <summary>A row object changed, or the rows were loaded again.</summary>
         public event EventHandler DataChanged;
+        /// <summary>A value as a cell shows it; an object by its default member (a referenced object there by its own).</summary>
         public static string Display(object v) {
             switch (v) {
                 case null: return "";
@@ -171,7 +173,7 @@ namespace DevExpress.XtraGrid.Views.Grid {
                 case IFormattable f: return f.ToString(null, CultureInfo.CurrentCulture);
             }
             var dm = XafTypesInfo.Instance.FindTypeInfo(v.GetType()).DefaultMember;
-            return dm != null ? Convert.ToString(dm.GetValue(v), CultureInfo.CurrentCulture) : v.ToString();
+            return dm != null ? Display(dm.GetValue(v)) : v.ToString();
         }
         object CellValue(object row, IMemberInfo m) {
             object v; try { v = m.GetValue(row); } catch (Exception x) { return "#" + x.GetBaseException().Message; }
@@ -191,6 +193,16 @@ namespace DevExpress.XtraGrid.Views.Grid {
             }
             catch (Exception x) when (x is FormatException || x is InvalidCastException || x is OverflowException) { MessageBox.Show(GridControl?.FindForm(), "'" + value + "' is not a valid " + m.DisplayName + ".", "Invalid value", MessageBoxButtons.OK, MessageBoxIcon.Warning); }
             RefreshRow(row);
+        }
+        readonly Dictionary<(Font, FontStyle), Font> fonts = new Dictionary<(Font, FontStyle), Font>();
+        /// <summary>The row object's ListView appearance rules on a cell.</summary>
+        void Paint(DataGridViewCellStyle cell, object row, string member) {
+            var (back, fore, style) = ExpressApp.Win.AppearanceRules.For(row, "ListView", member);
+            if (!back.IsEmpty) cell.BackColor = back;
+            if (!fore.IsEmpty) cell.ForeColor = fore;
+            if (style == FontStyle.Regular) return;
+            var f = cell.Font ?? GridControl.Font;
+            cell.Font = fonts.TryGetValue((f, style), out var styled) ? styled : fonts[(f, style)] = new Font(f, style);
         }
         void SortBy(int col) {
             if (!OptionsCustomization.AllowSort || col < 0 || col >= columns.Count) return;

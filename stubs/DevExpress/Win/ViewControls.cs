@@ -1,6 +1,7 @@
 // Stand-in for XAF's WinForms property editors and layouts: a detail view as labelled editors, a dashboard view as its items.
 using System;
 using System.Collections;
+using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Drawing;
@@ -9,6 +10,7 @@ using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using DevExpress.Data.Filtering;
+using DevExpress.ExpressApp.ConditionalAppearance;
 using DevExpress.ExpressApp.DC;
 using DevExpress.ExpressApp.Editors;
 using DevExpress.ExpressApp.Win.Templates;
@@ -18,12 +20,12 @@ using DevExpress.XtraGrid.Views.Grid;
 namespace DevExpress.ExpressApp.Win {
     /// <summary>
     /// A detail view: a label and an editor per property editor (a TextEdit for text and numbers, a DateTimePicker, a CheckBox, a
-    /// ComboBox of the enum's values or of the referenced type's objects in the view's object space), and for a collection its nested
+    /// ComboBox of the enum's values, a LookUpEdit of the referenced type's objects in the view's object space), and for a collection its nested
     /// list view's grid under the nested frame's toolbar; any other view item's own control takes the height left. An edit is written to
     /// the object at once (text when the field is left), and every editor shows the object's values again after each change.
     /// </summary>
     public class DetailViewControl : Panel {
-        sealed class Row { public PropertyEditor Editor; public Label Label; public Control Control; public Action Read, Flush; public bool Wide; public int Height; }
+        sealed class Row { public PropertyEditor Editor; public Label Label; public Control Control; public Action Read, Flush; public bool Wide; public int Height; public Color? Back, Fore; public FontStyle Styled; }
         readonly DetailView view; readonly List<Row> rows = new List<Row>();
         INotifyPropertyChanged watched; bool updating, writing;
         const int LabelWidth = 180, Gap = 8;
@@ -67,8 +69,16 @@ namespace DevExpress.ExpressApp.Win {
         }
         void ReadAll(Row except) {
             updating = true;
-            try { foreach (var r in rows) if (r != except) r.Read?.Invoke(); }
+            try { foreach (var r in rows) { if (r != except) r.Read?.Invoke(); Paint(r); } }
             finally { updating = false; }
+        }
+        /// <summary>The object's DetailView appearance rules on the editor, or its own colours and font style again.</summary>
+        void Paint(Row r) {
+            if (r.Editor == null || r.Editor is ListPropertyEditor) return;
+            var (back, fore, style) = AppearanceRules.For(view.CurrentObject, "DetailView", r.Editor.PropertyName);
+            if (r.Back == null) { if (back.IsEmpty && fore.IsEmpty && style == FontStyle.Regular) return; r.Back = r.Control.BackColor; r.Fore = r.Control.ForeColor; }
+            r.Control.BackColor = back.IsEmpty ? r.Back.Value : back; r.Control.ForeColor = fore.IsEmpty ? r.Fore.Value : fore;
+            if (style != r.Styled) { r.Control.Font = new Font(r.Control.Font, r.Control.Font.Style & ~r.Styled | style); r.Styled = style; }
         }
         object Value(PropertyEditor pe) { try { return pe.CurrentObject == null ? null : pe.PropertyValue; } catch (Exception) { return null; } }
         void Write(Row r, object value) {
@@ -116,13 +126,13 @@ namespace DevExpress.ExpressApp.Win {
                 r.Read = () => { if (Value(pe) is DateTime d && d > DateTimePicker.MinimumDateTime && d < DateTimePicker.MaximumDateTime) { date.Value = d; date.Checked = true; } else date.Checked = false; };
             }
             else if (IsReference(t) && !readOnly) {
-                var combo = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, MaxDropDownItems = 20 };
+                var combo = new LookUpEdit();
                 var filled = false;
                 void Fill() {
                     if (filled || view.ObjectSpace == null) return;
                     var current = Value(pe);
                     var all = Lookup(pe, t).Select(o => new Choice(o, GridView.Display(o))).OrderBy(c => c.Text, StringComparer.CurrentCultureIgnoreCase).ToList();
-                    combo.BeginUpdate(); combo.Items.Clear(); combo.Items.Add(new Choice(null, "(none)")); combo.Items.AddRange(all.ToArray()); combo.EndUpdate();
+                    combo.Items.Clear(); combo.Items.Add(new Choice(null, "(none)")); combo.Items.AddRange(all);
                     combo.SelectedItem = combo.Items.Cast<Choice>().FirstOrDefault(c => ReferenceEquals(c.Value, current)) ?? combo.Items[0];
                     filled = true;
                 }
@@ -209,6 +219,28 @@ namespace DevExpress.ExpressApp.Win {
             AutoScrollMinSize = new Size(0, y - AutoScrollPosition.Y);
         }
         sealed class Choice { public Choice(object value, string text) { Value = value; Text = text; } public object Value { get; } public string Text { get; } public override string ToString() => Text; }
+    }
+
+    /// <summary>
+    /// The conditional-appearance module: an object's class declares Appearance rules; those whose Context is the view's kind
+    /// ("DetailView" or "ListView"), whose TargetItems name the member ('*': every member) and whose Criteria hold for the object give it
+    /// their BackColor, FontColor and FontStyle, a rule of higher Priority over a lower one; empty colours and Regular where none says.
+    /// </summary>
+    static class AppearanceRules {
+        static readonly ConcurrentDictionary<Type, (AppearanceAttribute rule, CriteriaOperator criteria)[]> rules = new ConcurrentDictionary<Type, (AppearanceAttribute, CriteriaOperator)[]>();
+        public static (Color back, Color fore, FontStyle style) For(object obj, string context, string member) {
+            Color back = Color.Empty, fore = Color.Empty; var style = FontStyle.Regular;
+            if (obj == null) return (back, fore, style);
+            var all = rules.GetOrAdd(obj.GetType(), t => t.GetCustomAttributes(typeof(AppearanceAttribute), true).Cast<AppearanceAttribute>().OrderBy(a => a.Priority).Select(a => (a, CriteriaOperator.Parse(a.Criteria))).ToArray());
+            foreach (var (a, c) in all) {
+                if (a.Context != context || !(a.TargetItems ?? "").Split(';').Select(i => i.Trim()).Any(i => i == "*" || i == member) || !Holds(c, obj)) continue;
+                if (!string.IsNullOrEmpty(a.BackColor)) back = Color.FromName(a.BackColor);
+                if (!string.IsNullOrEmpty(a.FontColor)) fore = Color.FromName(a.FontColor);
+                if (a.FontStyle != Drawing.DXFontStyle.Regular) style = (FontStyle)(int)a.FontStyle;
+            }
+            return (back, fore, style);
+        }
+        static bool Holds(CriteriaOperator c, object o) { try { return CriteriaEvaluator.Fit(c, o); } catch (InvalidOperationException) { return false; } }
     }
 
     /// <summary>A dashboard view: each item's view, with its frame's toolbar, in a box of its own, one under the other.</summary>

@@ -180,12 +180,34 @@ namespace DevExpress.ExpressApp.ReportsV2.Win {
     }
     public class SqlWizardSettings { public bool EnableCustomSql { get; set; } }
     public class XRDesignMdiController { public SqlWizardSettings SqlWizardSettings { get; } = new SqlWizardSettings(); }
-    public class XRDesignForm : Form { public XRDesignMdiController DesignMdiController { get; } = new XRDesignMdiController(); }
+    /// <summary>A plain design form, no designer: the report's name, its layout as the preview shows it, and whether its SQL data source wizard allows custom SQL.</summary>
+    public class XRDesignForm : Form {
+        readonly Label customSql = new Label { Dock = DockStyle.Bottom, Height = 24, TextAlign = System.Drawing.ContentAlignment.MiddleLeft };
+        public XRDesignForm() { }
+        public XRDesignForm(XtraReport report, string name) {
+            report.CreateDocument();
+            Text = "Report Designer - " + name; Width = 900; Height = 700; StartPosition = FormStartPosition.CenterScreen;
+            Controls.Add(new TextBox { Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Both, WordWrap = false, Dock = DockStyle.Fill, Font = new System.Drawing.Font("Monospace", 9), Text = string.Join(Environment.NewLine, report.PrintedLines) });
+            Controls.Add(customSql);
+            KeyPreview = true; KeyDown += (s, e) => { if (e.KeyCode == Keys.Escape) Close(); };
+        }
+        public XRDesignMdiController DesignMdiController { get; } = new XRDesignMdiController();
+        protected override void OnLoad(EventArgs e) { customSql.Text = "Custom SQL in the data source wizard: " + (DesignMdiController.SqlWizardSettings.EnableCustomSql ? "enabled" : "disabled"); base.OnLoad(e); }
+    }
     public class DesignFormEventArgs : EventArgs { public DesignFormEventArgs(XRDesignForm form) { DesignForm = form; } public XRDesignForm DesignForm { get; } }
-    /// <summary>The report service of the window shell: the preview is the report stand-in's preview dialog. There is no report designer.</summary>
+    /// <summary>The report service of the window shell: the preview is the report stand-in's preview dialog; "Show Report Designer" opens the report list's selected report in a design form, raising DesignFormCreated first.</summary>
     public class WinReportServiceController : ReportServiceController {
+        public WinReportServiceController() {
+            var design = new SimpleAction(this, "ShowReportDesignerV2", "RecordEdit") { Caption = "Show Report Designer", TargetObjectType = typeof(Persistent.Base.ReportsV2.IReportDataV2), TargetViewType = ViewType.ListView, SelectionDependencyType = SelectionDependencyType.RequireSingleObject };
+            design.Execute += (s, e) => ShowDesigner((Persistent.Base.ReportsV2.IReportDataV2)e.CurrentObject);
+        }
         public event EventHandler<DesignFormEventArgs> DesignFormCreated;
         protected override void ShowPreviewCore(XtraReport report) { using (var tool = new ReportPrintTool(report)) tool.ShowPreviewDialog(); }
         protected void OnDesignFormCreated(XRDesignForm form) => DesignFormCreated?.Invoke(this, new DesignFormEventArgs(form));
+        void ShowDesigner(Persistent.Base.ReportsV2.IReportDataV2 data) {
+            var report = ReportDataProvider.ReportsStorage.LoadReport(ReportDataProvider.ReportsStorage.GetReportContainerHandle(data));
+            ReportsModuleV2.FindReportsModule(Application.Modules)?.ReportsDataSourceHelper.SetupBeforePrint(report);
+            using (var form = new XRDesignForm(report, data.DisplayName)) { OnDesignFormCreated(form); form.ShowDialog(); }
+        }
     }
 }
