@@ -142,7 +142,7 @@ namespace DevExpress.ExpressApp.Win {
                 r.Read = () => {
                     var v = Value(pe); filled = false;
                     var c = combo.Items.Cast<Choice>().FirstOrDefault(x => ReferenceEquals(x.Value, v));
-                    if (c == null) { filled = false; combo.Items.Clear(); combo.Items.Add(c = new Choice(v, v == null ? "(none)" : GridView.Display(v))); }
+                    if (c == null) { combo.Items.Clear(); combo.Items.Add(c = new Choice(v, v == null ? "(none)" : GridView.Display(v))); }
                     combo.SelectedItem = c;
                 };
             }

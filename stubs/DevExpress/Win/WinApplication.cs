@@ -183,7 +183,6 @@ namespace DevExpress.ExpressApp.ReportsV2.Win {
     /// <summary>A plain design form, no designer: the report's name, its layout as the preview shows it, and whether its SQL data source wizard allows custom SQL.</summary>
     public class XRDesignForm : Form {
         readonly Label customSql = new Label { Dock = DockStyle.Bottom, Height = 24, TextAlign = System.Drawing.ContentAlignment.MiddleLeft };
-        public XRDesignForm() { }
         public XRDesignForm(XtraReport report, string name) {
             report.CreateDocument();
             Text = "Report Designer - " + name; Width = 900; Height = 700; StartPosition = FormStartPosition.CenterScreen;
