@@ -57,7 +57,7 @@ Partial Public Class AddProductsByTag
             ' quantity.
             For i As Integer = 0 To gridView.DataRowCount - 1
                 Dim prodID As Products = CType(gridView.GetRowCellValue(i, "Products"), Products)
-                If (prod.Oid = prodID.Oid) Then
+                If (prod.Oid = prodID?.Oid) Then
                     qty = gridView.GetRowCellValue(i, "Quantity")
                     QtyIncrement = True
                     rowNum = i

@@ -83,8 +83,8 @@ Public Class BuyRecords
                 If Not IsNothing(newValue) Then
                     ' Choosing a product replaces any rate typed earlier with the product's
                     ' default purchase rates.
-                    Me.Rate = newValue.DefaultPurchaseRate
                     Me.BoxRate = newValue.DefaultBoxPurchaseRate
+                    Me.Rate = newValue.DefaultPurchaseRate
 
 
                 End If
@@ -137,7 +137,7 @@ Public Class BuyRecords
     Private ReadOnly Property productscriteria As CriteriaOperator
         Get
 
-            If Not PurchaseMemo.LoadProductsFrom Is Nothing Then
+            If Not PurchaseMemo?.LoadProductsFrom Is Nothing Then
                 Return CriteriaOperator.Parse("LastPurchasedFrom='@This.PurchaseMemo.LoadProductsFrom.DealerWithMobile'")
             End If
             Return Nothing

@@ -144,7 +144,7 @@ Public Class Customer
             Return _address
         End Get
         Set
-            SetPropertyValue("FullAddress", _address, Value)
+            SetPropertyValue("Address", _address, Value)
         End Set
     End Property
     Private _postOffice As String

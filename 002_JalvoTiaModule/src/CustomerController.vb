@@ -71,6 +71,7 @@ Partial Public Class CustomerController
             For Each oCustomer As Customer In e.SelectedObjects
                 oCustomer.Archived = True
             Next
+            ObjectSpace.CommitChanges()
             Application.ShowViewStrategy.ShowMessage("Selected customer has been archived.", InformationType.Success, 3000, InformationPosition.Bottom)
         End If
 

@@ -375,10 +375,10 @@ Public Class DayCloseController
     ''' </summary>
     Public Sub CloseDayFunction(recorddate As Date)
         Dim ospace As IObjectSpace = Application.CreateObjectSpace()
-        Dim existingrecord As DailyRecord = ospace.FindObject(Of DailyRecord)(Nothing)
-        ' The previous day is checked only once any DailyRecord exists, so the very first close
-        ' needs no predecessor. The previous record must fall between recorddate minus one day and
-        ' recorddate.
+        Dim existingrecord As DailyRecord = ospace.FindObject(Of DailyRecord)(CriteriaOperator.Parse("Not (RecordDate>=? AND RecordDate<?)", recorddate, recorddate.AddDays(1)))
+        ' The previous day is checked only once a DailyRecord of another day exists, so the first
+        ' close needs no predecessor, also when it is closed again. The previous record must fall
+        ' between recorddate minus one day and recorddate.
         If existingrecord IsNot Nothing Then
             Dim hjg As DailyRecord = ospace.FindObject(Of DailyRecord)(CriteriaOperator.Parse("RecordDate>=? AND RecordDate<?", recorddate.AddDays(-1), recorddate))
             If hjg Is Nothing Then

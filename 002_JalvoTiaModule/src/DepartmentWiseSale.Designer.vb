@@ -326,19 +326,19 @@ Class DepartmentWiseSale
         '
         'FoodTotal
         '
-        Me.FoodTotal.Expression = "[][[Products].[Department].[DepartmentName]='Food' AND [SellDate] > ?StartDate AND" & _
+        Me.FoodTotal.Expression = "[][[Products].[Department].[DepartmentName]='Food' AND [SellDate] >= ?StartDate AND" & _
     " [SellDate] <= ?EndDate].SUM([Total])"
         Me.FoodTotal.Name = "FoodTotal"
         '
         'NonFoodTotal
         '
-        Me.NonFoodTotal.Expression = "[][[Products].[Department].[DepartmentName]='Non Food' AND [SellDate] > ?StartDat" & _
+        Me.NonFoodTotal.Expression = "[][[Products].[Department].[DepartmentName]='Non Food' AND [SellDate] >= ?StartDat" & _
     "e AND [SellDate] <= ?EndDate].SUM([Total])" & Global.Microsoft.VisualBasic.ChrW(10)
         Me.NonFoodTotal.Name = "NonFoodTotal"
         '
         'PerishableTotal
         '
-        Me.PerishableTotal.Expression = "[][[Products].[Department].[DepartmentName]='Perishable' AND [SellDate] > ?StartD" & _
+        Me.PerishableTotal.Expression = "[][[Products].[Department].[DepartmentName]='Perishable' AND [SellDate] >= ?StartD" & _
     "ate AND [SellDate] <= ?EndDate].SUM([Total])" & Global.Microsoft.VisualBasic.ChrW(10)
         Me.PerishableTotal.Name = "PerishableTotal"
         '

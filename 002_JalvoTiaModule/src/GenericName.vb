@@ -30,7 +30,7 @@ Public Class GenericName
             Return _GenericName
         End Get
         Set(ByVal value As String)
-            SetPropertyValue("GenericName", _GenericName, value)
+            SetPropertyValue("dp", _GenericName, value)
         End Set
     End Property
 

@@ -49,6 +49,7 @@ Partial Public Class InvoiceReturnController
             ProductReturn = Record.ProductReturn
         Else
             ProductReturn = os.CreateObject(Of ProductReturn)()
+            AddHandler e.DialogController.Cancelling, Sub() os.Delete(ProductReturn)
         End If
         ProductReturn.Customer = CType(Me.View.CurrentObject, SellInvoice).Customer
         Dim ProductReturnDV As DetailView = Application.CreateDetailView(os, "ProductReturnInvoice_DetailView", False, ProductReturn)

@@ -190,6 +190,7 @@ Public NotInheritable Class JalvoTiaModule
                                                 .PurchaseAmount = record.PurchaseAmount
                     })
                 Next
+                os.Dispose()
                 ' Supplying e.Objects replaces the normal fetch for this type. A new list is
                 ' built on every request.
                 e.Objects = salesPurchaseRecords
@@ -227,6 +228,7 @@ Public NotInheritable Class JalvoTiaModule
                                                 .ordertotal = record.SalesAmount
                     })
                 Next
+                os.Dispose()
                 e.Objects = CritObjects
             End If
         End If

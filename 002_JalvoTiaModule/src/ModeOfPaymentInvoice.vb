@@ -72,6 +72,9 @@ Public Class ModeOfPaymentInvoice
                         If Not ReturntoDealer Is Nothing Then
                             CType(ReturntoDealer, ReturntoDealer).updatedeposit(True)
                         End If
+                        If Not ReferralWithdrawal Is Nothing Then
+                            ReferralWithdrawal.updatedeposit(True)
+                        End If
                     End If
                 End If
             End If

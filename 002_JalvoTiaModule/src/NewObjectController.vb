@@ -167,7 +167,7 @@ Public Class NewObjectController
         Dim dv = Application.CreateDetailView(os, newItem)
         ' Detail views otherwise open read-only, which would leave the blank form locked.
         dv.ViewEditMode = Editors.ViewEditMode.Edit
-        View.CurrentObject = dv
+        View.CurrentObject = newItem
         ' XAF shows this view once the action finishes, so the handler does not display it itself.
         e.ShowViewParameters.CreatedView = dv
     End Sub
@@ -177,7 +177,7 @@ Public Class NewObjectController
         Dim newItem = os.CreateObject(Of PurchaseMemo)()
         Dim dv = Application.CreateDetailView(os, newItem)
         dv.ViewEditMode = Editors.ViewEditMode.Edit
-        View.CurrentObject = dv
+        View.CurrentObject = newItem
         e.ShowViewParameters.CreatedView = dv
     End Sub
 
@@ -189,7 +189,7 @@ Public Class NewObjectController
         newItem.TransactionType = Transaction.trtype.CustomerPayment
         Dim dv = Application.CreateDetailView(os, newItem)
         dv.ViewEditMode = Editors.ViewEditMode.Edit
-        View.CurrentObject = dv
+        View.CurrentObject = newItem
         e.ShowViewParameters.CreatedView = dv
     End Sub
 
@@ -199,7 +199,7 @@ Public Class NewObjectController
         newItem.TransactionType = Transaction.trtype.DealerPayment
         Dim dv = Application.CreateDetailView(os, newItem)
         dv.ViewEditMode = Editors.ViewEditMode.Edit
-        View.CurrentObject = dv
+        View.CurrentObject = newItem
         e.ShowViewParameters.CreatedView = dv
     End Sub
 
@@ -209,7 +209,7 @@ Public Class NewObjectController
 
         Dim dv = Application.CreateDetailView(os, newItem)
         dv.ViewEditMode = Editors.ViewEditMode.Edit
-        View.CurrentObject = dv
+        View.CurrentObject = newItem
         e.ShowViewParameters.CreatedView = dv
     End Sub
 
@@ -222,7 +222,7 @@ Public Class NewObjectController
 
         Dim dv = Application.CreateDetailView(os, newItem)
         dv.ViewEditMode = Editors.ViewEditMode.Edit
-        View.CurrentObject = dv
+        View.CurrentObject = newItem
         e.ShowViewParameters.CreatedView = dv
     End Sub
 
@@ -232,7 +232,7 @@ Public Class NewObjectController
 
         Dim dv = Application.CreateDetailView(os, newItem)
         dv.ViewEditMode = Editors.ViewEditMode.Edit
-        View.CurrentObject = dv
+        View.CurrentObject = newItem
         e.ShowViewParameters.CreatedView = dv
     End Sub
 

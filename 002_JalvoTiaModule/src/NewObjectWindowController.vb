@@ -72,6 +72,7 @@ Partial Public Class NewObjectWindowController
                 ' appears.
                 linkedItems.Add(New SubDeptSalePurchaseRec With {.SubDeptName = subd.SubDepartmentName, .SalesAmount = sum, .PurchaseAmount = sumbuy})
             Next
+            os.Dispose()
             ' Assigning e.Objects supplies these rows as the result for the non-persistent
             ' object space.
             e.Objects = linkedItems

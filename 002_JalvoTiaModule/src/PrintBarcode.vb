@@ -103,8 +103,8 @@ Partial Public Class PrintBarcode
 
     ''' <summary>
     ''' Builds the dealer ID, a dash, then day, month and year with no separators. For example, day
-    ''' 5, month 3 gives "53" followed by the year. daystr must be 1 to 31, or the DateTime
-    ''' constructor throws.
+    ''' 5, month 3 gives "53" followed by the year. Each daystr counts from its own day after
+    ''' 1 January 1970, so the codes differ.
     ''' </summary>
     Public Function generateproductid(br As BuyRecords, daystr As Integer) As String
 
@@ -112,7 +112,7 @@ Partial Public Class PrintBarcode
 
         s2 = s2 & br.PurchaseMemo.PurchaseDate.Day & br.PurchaseMemo.PurchaseDate.Month & br.PurchaseMemo.PurchaseDate.Year & "-"
         Dim rand = New Random()
-        Dim mytime As Long = DateTime.Now.Subtract(New DateTime(1970, 1, daystr)).TotalMilliseconds
+        Dim mytime As Long = DateTime.Now.Subtract(New DateTime(1970, 1, 1).AddDays(daystr - 1)).TotalMilliseconds
         mytime = mytime + daystr
         s2 = s2 & mytime
         Return s2
@@ -125,8 +125,8 @@ Partial Public Class PrintBarcode
             Return
         End If
 
-        ' Text that is not a number, or an empty reply, cannot be converted to Integer and throws.
-        Dim quantity As Integer = InputBox("Enter quantity to print.", DefaultResponse:=1)
+        ' Text that is not a number, or an empty reply, reads as 0 and is refused below.
+        Dim quantity As Integer = Val(InputBox("Enter quantity to print.", DefaultResponse:=1))
         If quantity < 1 Then
             MsgBox("Quantity must be greater than 0")
             Return
@@ -192,13 +192,13 @@ Partial Public Class PrintBarcode
     End Sub
 
     ''' <summary>
-    ''' Returns "ID-" plus the milliseconds since day daystr of January 1970, plus daystr. daystr
-    ''' must be 1 to 31.
+    ''' Returns "ID-" plus the milliseconds since day daystr counted from 1 January 1970, plus
+    ''' daystr.
     ''' </summary>
     Public Function generateproductid2(daystr As Integer) As String
 
         Dim s2 = "ID-"
-        Dim mytime As Long = DateTime.Now.Subtract(New DateTime(1970, 1, daystr)).TotalMilliseconds
+        Dim mytime As Long = DateTime.Now.Subtract(New DateTime(1970, 1, 1).AddDays(daystr - 1)).TotalMilliseconds
         mytime = mytime + daystr
         s2 = s2 & mytime
         Return s2

@@ -94,6 +94,7 @@ Public MustInherit Class PrintReceiptViewController
                 ar.Customer = obs.GetObject(Of Customer)(otransaction.Customer)
                 ar.Save()
                 obs.CommitChanges()
+                obs.Dispose()
                 PrintReceipt(otransaction)
             End If
         End If

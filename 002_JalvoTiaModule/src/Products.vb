@@ -316,7 +316,7 @@ Public Class Products
     Public ReadOnly Property InStockPcs As Integer
         Get
             If BoxToPcs > 0 Then
-                Return CInt(Math.Round(InStock Mod BoxToPcs))
+                Return CInt(Math.Round(InStock) Mod BoxToPcs)
             Else
                 Return 0
             End If

@@ -67,7 +67,7 @@ Public Class PurchaseMemo
             ' counter's default cash ledger, or else the ledger named "Cash".
             If ModeOfPaymentInvoices.Count = 0 Then
                 Dim modofpayment As ModeOfPayment = New ModeOfPayment(Session)
-                Dim aa As AccountLedger = returndefaultcash(Employee.Counter)
+                Dim aa As AccountLedger = returndefaultcash(Employee?.Counter)
                 If aa IsNot Nothing Then
                     modofpayment.AccountLedger = aa
                 Else

@@ -93,7 +93,7 @@ Public Class ReceiveStoreTransfer
         ' destination and the source warehouse. Rows are matched by product name and warehouse
         ' name. Missing rows are created; existing ones are only saved.
         For Each prod As TransferredProducts In currentTransfer.ProductsTransferred
-            Dim toProduct As WarehouseProducts = Me.ObjectSpace.FindObject(Of WarehouseProducts)(CriteriaOperator.And(New BinaryOperator("ProductName", prod.ProductName), New BinaryOperator("WareHouseName", currentTransfer.TransferTo)))
+            Dim toProduct As WarehouseProducts = Me.ObjectSpace.FindObject(Of WarehouseProducts)(CriteriaOperator.And(New BinaryOperator("ProductName", prod.ProductName), New BinaryOperator("WareHouseName", currentTransfer.TransferTo)), True)
             If (toProduct IsNot Nothing) Then
             Else
                 toProduct = Me.ObjectSpace.CreateObject(Of WarehouseProducts)()
@@ -101,7 +101,7 @@ Public Class ReceiveStoreTransfer
                 toProduct.WareHouseName = currentTransfer.TransferTo
             End If
             toProduct.Save()
-            Dim fromProduct As WarehouseProducts = Me.ObjectSpace.FindObject(Of WarehouseProducts)(CriteriaOperator.And(New BinaryOperator("ProductName", prod.ProductName), New BinaryOperator("WareHouseName", currentTransfer.TransferFrom)))
+            Dim fromProduct As WarehouseProducts = Me.ObjectSpace.FindObject(Of WarehouseProducts)(CriteriaOperator.And(New BinaryOperator("ProductName", prod.ProductName), New BinaryOperator("WareHouseName", currentTransfer.TransferFrom)), True)
             If (fromProduct IsNot Nothing) Then
             Else
                 fromProduct = Me.ObjectSpace.CreateObject(Of WarehouseProducts)()

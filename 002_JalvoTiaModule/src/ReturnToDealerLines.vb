@@ -48,6 +48,7 @@ Public Class ReturnToDealerLines
                     Rate = newProduct.SellRate
                     Discount = newProduct.Discount
                     BoxSellRate = newProduct.BoxSellRate
+                    Quantity = BoxQuantity * newProduct.BoxToPcs + PCSQuantity
                 End If
             ElseIf propertyName = "Quantity" Then
                 If Not Products Is Nothing Then
@@ -60,6 +61,8 @@ Public Class ReturnToDealerLines
                     ' its value and no division happens.
                     Rate = BoxSellRate / Products.BoxToPcs
                 End If
+                If Not Products Is Nothing Then DiscountAmountBox = IIf(Products.DiscountBase = Products.DiscountBaseOptions.Amount, Discount, (Discount / 100) * BoxSellRate)
+                If Not ReturnToDealerHead Is Nothing Then ReturnToDealerHead.EvaluateAlias("Total")
             ElseIf propertyName = "Rate" OrElse propertyName = "Discount" Then
                 If Not Products Is Nothing Then
                     ' With DiscountBase Amount, Discount is a fixed amount for both piece and box.

@@ -22,6 +22,7 @@ Partial Public Class SalesPackageController
 
     Private Sub ShowSalesPackagesAction_Execute(sender As Object, e As PopupWindowShowActionExecuteEventArgs)
         Dim os As IObjectSpace = View.ObjectSpace
+        If e.PopupWindowViewSelectedObjects.Count = 0 Then Return
         ' Only the first selected package is used.
         Dim SelectedItem As SalesPackage = DirectCast(e.PopupWindowViewSelectedObjects(0), SalesPackage)
         Dim CurrentRecord As SellInvoice = CType(Me.View.CurrentObject, SellInvoice)

@@ -102,11 +102,10 @@ Public Class SellInvoice : Inherits BaseObject
         ' OptionalDue.
         If Status <> invoicestatus.Pending Then
             ' With no payment rows, the whole Deposit is booked as one cash payment. It uses
-            ' the counter's default cash ledger, or else the ledger named "Cash". This path
-            ' needs Employee to be set.
+            ' the counter's default cash ledger, or else the ledger named "Cash".
             If ModeOfPaymentInvoices.Count = 0 Then
                 Dim insertdeposit As New ModeOfPayment(Session)
-                Dim defaultcash As AccountLedger = GetDefaultCash.returndefaultcash(Employee.Counter)
+                Dim defaultcash As AccountLedger = GetDefaultCash.returndefaultcash(Employee?.Counter)
 
                 If defaultcash IsNot Nothing Then
                     insertdeposit.AccountLedger = defaultcash
@@ -171,9 +170,9 @@ Public Class SellInvoice : Inherits BaseObject
                     ' its own counter. The key's text follows the current culture's date
                     ' format.
                     Dim serialNumber As Integer = DistributedIdGeneratorHelper.Generate(Session.DataLayer, "Invoice-" + Today.ToShortDateString, "RALLARIXShopManagement")
-                    ' Month and day are not zero-padded, so their width varies. The serial is
-                    ' padded to four digits, for example 7 becomes 0007.
-                    MemoID = "N" & Today.Year & Today.Month & Today.Day & String.Format("{0:D4}", serialNumber)
+                    ' Month, day and serial are zero-padded, for example 7 becomes 07 and
+                    ' 0007.
+                    MemoID = "N" & Today.Year & Today.Month.ToString("00") & Today.Day.ToString("00") & String.Format("{0:D4}", serialNumber)
                     _serialNo = serialNumber
                 End If
             End If
@@ -298,11 +297,10 @@ Public Class SellInvoice : Inherits BaseObject
         Set
             SetPropertyValue("Discount", _discount, Value)
             If Not IsLoading AndAlso Not IsSaving Then
-                ' The deposit is recalculated before the reward points are cleared.
-                calculatedeposit()
                 ' Discount and used reward points are kept apart; setting a discount clears
-                ' the points.
+                ' the points before the deposit is recalculated.
                 UsedRewardPoint = 0
+                calculatedeposit()
             End If
         End Set
     End Property
@@ -413,7 +411,7 @@ Public Class SellInvoice : Inherits BaseObject
                 ' modeofpaymentsum.
                 If modeofpaymentsum > 0 Then
                     Dim insertdeposit As New ModeOfPaymentInvoice(Session)
-                    Dim defaultcash As AccountLedger = GetDefaultCash.returndefaultcash(Employee.Counter)
+                    Dim defaultcash As AccountLedger = GetDefaultCash.returndefaultcash(Employee?.Counter)
 
                     If defaultcash IsNot Nothing Then
                         insertdeposit.AccountLedger = defaultcash
@@ -435,13 +433,13 @@ Public Class SellInvoice : Inherits BaseObject
                     updatedeposit(True)
                 Else
 
-                    ' With no payment rows, a short payment lowers the deposit by the
-                    ' shortfall. Example: 800 due and 700 paid gives change -100, so the
-                    ' deposit drops by 100. The field is written directly, with the change
-                    ' raised by hand.
+                    ' With no payment rows, a short payment sets the deposit to the cash
+                    ' payable less the shortfall. Example: 800 due and 700 paid gives change
+                    ' -100, so the deposit is 700. The field is written directly, with the
+                    ' change raised by hand.
                     If ChangeCalculated < 0 Then
                         Dim previousdeposit As Decimal = _deposit
-                        _deposit = previousdeposit + ChangeCalculated
+                        _deposit = cashpayable + ChangeCalculated
                         OnChanged("Deposit", previousdeposit, _deposit)
                     Else
                         calculatedeposit()
@@ -587,10 +585,12 @@ Public Class SellInvoice : Inherits BaseObject
                     ' Each change of customer resets the special discount to that customer's
                     ' default.
                     SpecialCustomerDiscount = Value.DefaultDiscountPercent
-                    ' The walk-in customer "0000" carries no balance, so balance and deposit
-                    ' are left as they were.
+                    ' The walk-in customer "0000" carries no balance.
                     If Value.MobileNumber <> "0000" Then
                         CustomerPreviousBalance = Value.FinalBalance
+                        calculatedeposit()
+                    Else
+                        CustomerPreviousBalance = 0
                         calculatedeposit()
                     End If
                 End If

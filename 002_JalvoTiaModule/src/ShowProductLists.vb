@@ -47,7 +47,7 @@ Partial Public Class ShowProductLists
             For i As Integer = 0 To View1.DataRowCount - 1
                 ' Products are compared by Oid because the popup's products live in another object
                 ' space and are never the same instances as the grid's.
-                If SelectedRecord.Oid = DirectCast(View1.GetRowCellValue(i, "Products"), Products).Oid Then
+                If SelectedRecord.Oid = DirectCast(View1.GetRowCellValue(i, "Products"), Products)?.Oid Then
                     ExistingQuantity = View1.GetRowCellValue(i, "Quantity")
                     item = True
                     RowIndex = i

@@ -45,7 +45,7 @@ Public Class ShowProgrqamSetting
         ' record.
         Dim det = Application.CreateDetailView(objects, setting)
         det.ViewEditMode = ViewEditMode.Edit
-        Me.Window.View.CurrentObject = det
+        Me.Window.View.CurrentObject = setting
         e.View = det
     End Sub
 
@@ -75,5 +75,6 @@ Public Class ShowProgrqamSetting
         ' All deletions are committed together in one call.
         obs.CommitChanges()
         obs.Refresh()
+        obs.Dispose()
     End Sub
 End Class

@@ -39,13 +39,13 @@ Public Class WastageRecord
                     ' LPR is copied at selection time; later rate changes on the product leave
                     ' this record's value alone.
                     LPR = CType(newValue, Products).LPR
+                    Quantity = (BoxQuantity * CType(newValue, Products).BoxToPcs) + PCSQuantity
                 End If
 
             ElseIf propertyName = "PCSQuantity" OrElse propertyName = "BoxQuantity" Then
 
                 If Not Product Is Nothing Then
-                    ' Pieces: 2 boxes of 12 plus 3 pieces gives 27. Changing only the product
-                    ' does not recompute this.
+                    ' Pieces: 2 boxes of 12 plus 3 pieces gives 27.
                     Quantity = (BoxQuantity * Product.BoxToPcs) + PCSQuantity
                 End If
 

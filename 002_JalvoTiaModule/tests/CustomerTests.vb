@@ -49,5 +49,9 @@ Public Class CustomerTests
         row.SellInvoice = second
         Assert.Equal(0.0, first.Deposit)
         Assert.Equal(150.0, second.Deposit)
+        Dim withdrawal As New ReferralWithdraw(uow)
+        Dim paid As New ModeOfPaymentInvoice(uow) With {.Amount = 100, .ReferralWithdrawal = withdrawal}
+        paid.Amount = 150
+        Assert.Equal(150D, withdrawal.Amount)
     End Sub
 End Class

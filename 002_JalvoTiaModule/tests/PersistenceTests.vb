@@ -21,6 +21,15 @@ Public Class PersistenceTests
     End Sub
 
     <Fact>
+    Public Sub AnEditIsAnnouncedUnderTheEditedMember()
+        Dim name As New GenericName(New TestStore().NewUnitOfWork())
+        Dim announced As New List(Of String)
+        AddHandler name.PropertyChanged, Sub(s, e) announced.Add(e.PropertyName)
+        name.dp = "Paracetamol"
+        Assert.Equal({"dp"}, announced)
+    End Sub
+
+    <Fact>
     Public Sub DeletedInvoiceIsHiddenUntilItsGCRecordIsCleared()
         Dim store As New TestStore()
         Dim uow = store.NewUnitOfWork()

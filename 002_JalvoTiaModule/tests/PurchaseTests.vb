@@ -25,6 +25,31 @@ Public Class PurchaseTests
         Assert.Equal(405D, saved.Transaction.OptionalDeposit)
         Assert.Equal(105D, saved.Dealer.FinalStand)
         Assert.Empty(pending.Transaction.ModeOfPayments)
+
+        Dim unsigned As New PurchaseMemo(uow) With {.Dealer = memo.Dealer, .Deposit = 20}
+        unsigned._employee = Nothing
+        uow.CommitChanges()
+        Assert.Equal("Cash", unsigned.Transaction.ModeOfPayments.Single().AccountLedger.AccountName)
+    End Sub
+
+    ''' <summary>A line takes the chosen product's rates, and its piece count follows the product's box size.</summary>
+    <Fact>
+    Public Sub LinesFollowTheProductChosenLast()
+        Dim uow = New TestStore().NewUnitOfWork()
+        Dim salt = TestStore.NewProduct(uow, "Salt", 5)
+        Dim soap = TestStore.NewProduct(uow, "Soap", 10)
+        soap.BoxToPcs = 12
+        soap.BoxSellRate = 120
+        soap.Discount = 5
+        soap.DefaultPurchaseRate = 8
+        Assert.Equal(8D, New BuyRecords(uow) With {.Products = soap}.Rate)
+        Dim back As New ReturnToDealerLines(uow) With {.Products = salt, .Discount = 5, .BoxQuantity = 2, .PCSQuantity = 3}
+        back.Products = soap
+        Assert.Equal(27.0, back.Quantity)
+        Assert.Equal(6D, back.DiscountAmountBox)
+        Dim waste As New WastageRecord(uow) With {.BoxQuantity = 2, .PCSQuantity = 3}
+        waste.Product = soap
+        Assert.Equal(27.0, waste.Quantity)
     End Sub
 
     <Fact>

@@ -37,7 +37,7 @@ Public Class ReportTests
         Dim more = {New HistoricalStockData(uow) With {.StockDate = Today, .ProductName = "Rice", .InStock = 7, .LPR = 40},
             New PettyCash(uow) With {.TransactionDate = Today, .Subject = "Tea", .Amount = 30, .ExpenseHead = New ExpenseHead(uow) With {.ExpenseName = "Office"}},
             New CashHandOver(uow) With {.FromAccount = cash, .Amount = 500}, New CashHandOver(uow) With {.FromAccount = cash, .Amount = 250},
-            New ModeOfPayment(uow) With {.AccountLedger = cash, .Amount = 66, .TransactionDate = Today},
+            New ModeOfPayment(uow) With {.AccountLedger = cash, .Amount = 66, .TransactionDate = Today, .Details = "Tea"},
             New ModeOfPayment(uow) With {.AccountLedger = cash, .Amount = 77, .TransactionDate = Today.AddDays(1)}}
         uow.CommitChanges()
         CollectionDataSource.UseSession(store.NewUnitOfWork())
@@ -103,11 +103,11 @@ Public Class ReportTests
             {GetType(SaleReturnSmall), "Oil | 1 | 120 | 0 | 120"}},
             Sub(r)
                 If TypeOf r Is IOUCoupon Then r.Parameters("CustomerOid").Value = karim.Oid
-                If TypeOf r Is DepartmentWiseSale Then r.Parameters("EndDate").Value = Today.AddDays(1)
+                If TypeOf r Is DepartmentWiseSale Then r.Parameters("StartDate").Value = invoice.SellDate : r.Parameters("EndDate").Value = Today.AddDays(1)
             End Sub)
         Dim payments As New PaymentReport()
         payments.Parameters("ToDate").Value = Today.AddDays(1)
-        Assert.Equal("Cash | 66 | XrTableCell3", Print(payments))
+        Assert.Equal("Cash | 66 | Tea", Print(payments))
     End Sub
 
     <Fact>

@@ -26,7 +26,7 @@ Public Class SellInvoiceTests
 
         Dim check = store.NewUnitOfWork()
         Dim saved = check.FindObject(Of SellInvoice)(Nothing)
-        Assert.Equal("N" & Today.Year & Today.Month & Today.Day & "0001", saved.MemoID)
+        Assert.Equal("N" & Today.ToString("yyyyMMdd") & "0001", saved.MemoID)
         Assert.Equal(SellInvoice.invoicestatus.Completed, saved.Status)
         Assert.Equal(Transaction.trtype.Sell, saved.Transaction.TransactionType)
         Assert.Equal(200D, saved.Transaction.OptionalDue)
@@ -72,10 +72,31 @@ Public Class SellInvoiceTests
         uow.CommitChanges()
         Dim second As New SellInvoice(uow)
         uow.CommitChanges()
-        Dim day = "N" & Today.Year & Today.Month & Today.Day
+        Dim day = "N" & Today.ToString("yyyyMMdd")
         Assert.Equal(day & "0001", first.MemoID)
         Assert.Equal(day & "0002", second.MemoID)
         Assert.Equal(2, second.SerialNo)
         Assert.Equal(1, DistributedIdGeneratorHelper.Generate(store.DataLayer, "Invoice-" & Today.AddDays(1).ToShortDateString(), "RALLARIXShopManagement"))
+    End Sub
+
+    ''' <summary>The deposit follows the customer, the cash paid and the discount as they were last set.</summary>
+    <Fact>
+    Public Sub DepositFollowsTheLastCustomerCashAndDiscount()
+        Dim uow = New TestStore().NewUnitOfWork()
+        Dim karim As New Customer(uow) With {.BuyerName = "Karim", .MobileNumber = "017", .InitialDeposit = 100}
+        uow.CommitChanges()
+        Dim invoice As New SellInvoice(uow)
+        Dim walkIn = invoice.Customer
+        invoice.SellRecords.Add(New SellRecord(uow) With {.Products = TestStore.NewProduct(uow, "Rice", 400), .Quantity = 2})
+        invoice.Customer = karim
+        Assert.Equal(700D, invoice.Deposit)
+        invoice.Customer = walkIn
+        Assert.Equal(800D, invoice.Deposit)
+        invoice.TotalCashPaid = 700
+        invoice.TotalCashPaid = 600
+        Assert.Equal(600D, invoice.Deposit)
+        invoice.UsedRewardPoint = 20
+        invoice.Discount = 10
+        Assert.Equal(790D, invoice.Deposit)
     End Sub
 End Class

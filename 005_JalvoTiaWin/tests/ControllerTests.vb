@@ -180,16 +180,17 @@ Public Class ControllerTests
         Dim inv = Invoice(Nothing, (rice, 3))
         os.CommitChanges()
         Dim grid = Lines(inv, "SellRecords")
+        Lv(grid).CollectionSource.Add(grid.View.ObjectSpace.CreateObject(Of SellRecord)())
         Dim byTag = Act(Of PopupWindowShowAction)(grid, "ProductByTag")
         Dim popup = byTag.ShowPopupWindow()
         CType(popup.View.CurrentObject, CollectProductTag).ProductTag = "rain"
         Assert.True(byTag.DoExecute(popup))
-        Dim rows = Lv(grid).CollectionSource.List.Cast(Of SellRecord)()
+        Dim rows = Lv(grid).CollectionSource.List.Cast(Of SellRecord)().Where(Function(r) r.Products IsNot Nothing)
         Assert.Equal({"Rice 4 50", "Oats 1 30"}, rows.Select(Function(r) r.Products.Name & " " & r.Quantity & " " & r.SellRate))
 
         Assert.True(byTag.DoExecute(byTag.ShowPopupWindow()))
         Assert.Equal("No tag inserted. Existing...", Message())
-        Assert.Equal(2, Lv(grid).CollectionSource.List.Count)
+        Assert.Equal(3, Lv(grid).CollectionSource.List.Count)
     End Sub
 
     <Fact>
@@ -199,12 +200,13 @@ Public Class ControllerTests
         Dim m = Memo((rice, 2))
         os.CommitChanges()
         Dim grid = Lines(m, "BuyRecords")
+        Lv(grid).CollectionSource.Add(grid.View.ObjectSpace.CreateObject(Of BuyRecords)())
         Dim pick = Act(Of PopupWindowShowAction)(grid, "OpenProductList")
         Dim popup = pick.ShowPopupWindow()
         Assert.Equal("Products_ListView_SellRecords", popup.View.Id)
         Lv(popup).SelectedObjects = Lv(popup).CollectionSource.List
         Assert.True(pick.DoExecute(popup))
-        Dim rows = Lv(grid).CollectionSource.List.Cast(Of BuyRecords)()
+        Dim rows = Lv(grid).CollectionSource.List.Cast(Of BuyRecords)().Where(Function(r) r.Products IsNot Nothing)
         Assert.Equal({"Rice 3 10", "Oats 1 22"}, rows.Select(Function(r) r.Products.Name & " " & r.Quantity & " " & r.Rate))
     End Sub
 
@@ -394,7 +396,7 @@ Public Class ControllerTests
         Lv(w).SelectedObjects = {w.View.ObjectSpace.GetObject(ann)}
         Assert.True(archive.DoExecute())
         Assert.Equal("Selected customer has been archived.", Message())
-        Assert.True(CType(w.View.CurrentObject, Customer).Archived And w.View.ObjectSpace.IsModified)
+        Assert.True(Fresh(ann).Archived)
     End Sub
 
     <Fact>
@@ -479,6 +481,7 @@ Public Class ControllerTests
         os.CommitChanges()
         Dim w = Detail(inv)
         Dim returnProduct = Act(Of PopupWindowShowAction)(w, "CreateProductReturn")
+        returnProduct.ShowPopupWindow().GetController(Of DialogController)().CancelAction.DoExecute()
         Dim popup = returnProduct.ShowPopupWindow()
         Assert.Equal("ProductReturnInvoice_DetailView", popup.View.Id)
         Dim ret = CType(popup.View.CurrentObject, ProductReturn)
@@ -491,6 +494,7 @@ Public Class ControllerTests
         Assert.Equal(50D, current.Deposit)
         Dialogs(Sub() Act(Of SimpleAction)(w, "Save").DoExecute())
         Assert.Equal(ret.MemoID, Fresh(inv).ReturnFromInvoice)
+        Assert.Equal(1, app.CreateObjectSpace().GetObjects(Of ProductReturn)().Count)
         Assert.Null(Act(Of PopupWindowShowAction)(Detail(walkIns), "CreateProductReturn").ShowPopupWindow())
     End Sub
 
@@ -549,8 +553,15 @@ Public Class ControllerTests
         Assert.Equal({"No products selected. Select one or more products and try again."}, Dialogs(Sub() print.DoExecute()))
         Lv(w).SelectedObjects = {w.View.ObjectSpace.GetObject(rice)}
         Assert.Equal("Quantity must be greater than 0", Dialogs(Sub() print.DoExecute(), input:="0").Last())
+        Assert.Equal("Quantity must be greater than 0", Dialogs(Sub() print.DoExecute(), input:="abc").Last())
         Dim preview = Dialogs(Sub() print.DoExecute(), input:="3").Last()
         Assert.Equal(3, preview.Split(CChar(vbLf)).Count(Function(l) l.Trim() = "0012345"))
+
+        Dim uncoded = Enumerable.Range(1, 31).Select(Function(i) Product(Nothing, i)).ToList()
+        os.CommitChanges()
+        Lv(w).SelectedObjects = uncoded.Select(Function(p) w.View.ObjectSpace.GetObject(p)).ToList()
+        Dialogs(Sub() print.DoExecute(), input:="1")
+        Assert.Equal(31, uncoded.Select(Function(p) Fresh(p).ProdID).Distinct().Count(Function(id) id IsNot Nothing))
     End Sub
 
     ' ---- J34
@@ -637,7 +648,8 @@ Public Class ControllerTests
         Assert.True(add.DoExecute(popup))
         Assert.Equal("Sales Package Added Successfully.", Message())
         Assert.Equal({1.0, 3.0}, shown.List.Cast(Of SellRecord)().Select(Function(r) r.Quantity).OrderBy(Function(q) q))
-        Assert.ThrowsAny(Of Exception)(Sub() add.DoExecute(add.ShowPopupWindow()))
+        add.DoExecute(add.ShowPopupWindow())
+        Assert.Equal(2, shown.List.Count)
     End Sub
 
     ' ---- J39
@@ -723,6 +735,9 @@ Public Class ControllerTests
         Dim pos = app.CreateObjectSpace(GetType(ModeOfPaymentInvoice))
         app.ShowViewStrategy.ShowView(New ShowViewParameters(app.CreateDetailView(pos, pos.CreateObject(Of ModeOfPaymentInvoice)())), Nothing)
         Assert.Equal({"(none)", "Cash"}, Choices(CType(app.ShowViewStrategy.LastWindow.View, DetailView), "AccountLedger"))
+        Dim bos = app.CreateObjectSpace(GetType(BuyRecords))
+        app.ShowViewStrategy.ShowView(New ShowViewParameters(app.CreateDetailView(bos, bos.CreateObject(Of BuyRecords)())), Nothing)
+        Assert.Equal({"(none)", "Oats", "Rice"}, Choices(CType(app.ShowViewStrategy.LastWindow.View, DetailView), "Products"))
     End Sub
 
     ''' <summary>The texts of a lookup's choices as the user opens it.</summary>

@@ -16,6 +16,7 @@ namespace DevExpress.ExpressApp {
         IQueryable<T> GetObjectsQuery<T>(bool inTransaction = false);
         int GetObjectsCount(Type objectType, CriteriaOperator criteria);
         T FindObject<T>(CriteriaOperator criteria);
+        T FindObject<T>(CriteriaOperator criteria, bool inTransaction);
         object FindObject(Type objectType, CriteriaOperator criteria);
         T CreateObject<T>();
         object CreateObject(Type type);
