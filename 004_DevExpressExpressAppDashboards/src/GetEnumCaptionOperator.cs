@@ -31,7 +31,8 @@ namespace DevExpress.ExpressApp.Dashboards {
         /// <returns>The caption of the enumeration value.</returns>
         public object Evaluate(params object[] operands) {
             object value = operands[0];
-            // A null first operand throws here, since GetType is called on it.
+            // An empty value (a null first operand) has an empty caption.
+            if(value == null) return string.Empty;
             Type valueType = value.GetType();
             EnumDescriptor enumDescriptor;
             if(!enumDescriptors.TryGetValue(valueType, out enumDescriptor)) {

@@ -97,7 +97,7 @@ namespace Dashboards.Tests {
             var credit = app.CreateObjectSpace(typeof(Sale)).GetObjects<Sale>(CriteriaOperator.Parse("GetEnumCaption([Kind]) = 'On Credit'"));
             Assert.Equal("big", Assert.Single(credit).Memo);
             Assert.Equal("Cash Sale", new GetEnumCaptionOperator().Evaluate(SaleKind.CashSale));
-            Assert.Throws<NullReferenceException>(() => new GetEnumCaptionOperator().Evaluate((object)null));
+            Assert.Equal("", new GetEnumCaptionOperator().Evaluate((object)null));
         }
     }
 }
