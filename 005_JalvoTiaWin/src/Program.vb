@@ -10,20 +10,19 @@ Public Class Program
 
     <STAThread()>
     Public Shared Sub Main(ByVal arguments() As String)
-        ' This is set before any application object is created, so the latest framework defaults
-        ' apply to both application instances.
+        ' This is set before the application object is created, so the latest framework defaults
+        ' apply to it.
         FrameworkSettings.DefaultSettingsCompatibilityMode = FrameworkSettingsCompatibilityMode.Latest
 
         Tracing.LogName = "JalvoTia"
         SecurityAdapterHelper.Enable(ReloadPermissionStrategy.SaveCurrent)
 
-        Dim defaultApplication As New WinApplication()
-        ' Dates and numbers are formatted with the bn-BD culture, whatever the OS culture is.
-        defaultApplication.SetFormattingCulture("bn-BD")
         System.Windows.Forms.Application.EnableVisualStyles()
         ' Model editing is granted to everyone only while a debugger is attached.
         EditModelPermission.AlwaysGranted = System.Diagnostics.Debugger.IsAttached
         Dim winApplication = New JalvoTiaWindowsFormsApplication()
+        ' Dates and numbers are formatted with the bn-BD culture, whatever the OS culture is.
+        winApplication.SetFormattingCulture("bn-BD")
         SecurityAdapterHelper.Enable()
 
         ' Without a "ConnectionString" entry, ConnectionString is left unset.
@@ -34,7 +33,7 @@ Public Class Program
         winApplication.DatabaseUpdateMode = DatabaseUpdateMode.UpdateDatabaseAlways
         winApplication.EnableModelCache = True
         'https://docs.devexpress.com/eXpressAppFramework/404296/debug-time-optimizations
-        defaultApplication.RunSetupInNewThread = True
+        winApplication.RunSetupInNewThread = True
         'https://docs.devexpress.com/eXpressAppFramework/405469/optimization-settings/how-to-load-the-application-model-xml-faster
         ModelXmlReader.UseXmlReader = True
         'https://docs.devexpress.com/eXpressAppFramework/404260/optimize-controllers-creation
