@@ -35,14 +35,14 @@ namespace BelmeLix
             }
 
             string backupBakPath = Path.Combine(tempPath, backupFileName);
-            // The sanitized name holds no dots, so ".bak" appears only as the extension and only
-            // that part is replaced.
-            string backupZipPath = backupBakPath.Replace(".bak", ".zip");
+            // Only the extension is replaced; the folder may hold ".bak" in its name.
+            string backupZipPath = Path.ChangeExtension(backupBakPath, ".zip");
 
             var connectionString = new SqlConnectionStringBuilder
             {
                 DataSource = server,
-                IntegratedSecurity = true,
+                // Windows authentication only when no SQL Server login is given.
+                IntegratedSecurity = string.IsNullOrEmpty(login),
                 InitialCatalog = database,
                 UserID = login,
                 Password = password
@@ -74,7 +74,7 @@ namespace BelmeLix
             Console.WriteLine(@"Compressing backup file");
 
             // Despite the .zip extension, the output is a raw GZip stream of the single .bak file.
-            using (FileStream sourceStream = new FileStream(backupBakPath, FileMode.OpenOrCreate))
+            using (FileStream sourceStream = new FileStream(backupBakPath, FileMode.Open))
             using (FileStream targetStream = File.Create(backupZipPath))
             using (GZipStream compressionStream = new GZipStream(targetStream, CompressionMode.Compress))
             {

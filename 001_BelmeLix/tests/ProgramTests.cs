@@ -10,7 +10,7 @@ namespace BelmeLix.Tests
 {
     /// <summary>
     /// The stand-ins the backup needs, each from its start script: the Kerberos realm, a SQL server serving a data
-    /// folder that holds the store Shop, and S3. They stop with the tests.
+    /// folder that holds the store Shop (with the login sa, password "secret"), and S3. They stop with the tests.
     /// </summary>
     public sealed class Servers : IDisposable
     {
@@ -23,6 +23,7 @@ namespace BelmeLix.Tests
             Directory.CreateDirectory(Data);
             File.WriteAllText(Path.Combine(Data, "Shop.xml"), "<Store><Products Name=\"Rice\" /></Store>");
             ProgramTests.Shell("rm -f stubs/Kerberos/realm/ccache");
+            Environment.SetEnvironmentVariable("MSSQL_SA_PASSWORD", "secret");
             realm = Start("Kerberos/start 18788 14331");
             Wait("kvno MSSQLSvc/localhost:14331");  // the user's ticket for the SQL server, which the offline run uses
             sql = Start("TdsServer/start 14331 " + Data);
@@ -67,20 +68,23 @@ namespace BelmeLix.Tests
         }
 
         /// <summary>
-        /// Runs BelmeLix.exe as a user does, with the realm's ticket and the S3 setting. Offline, the SQL server it backs
-        /// up from runs in its network namespace too, and the ticket for it is the one the fixture took.
+        /// Runs BelmeLix.exe as a user does, with the realm's ticket (or the ticket cache that ticketCache names) and the
+        /// S3 setting. Offline, the SQL server it backs up from runs in its network namespace too, and the ticket for it is
+        /// the one the fixture took.
         /// </summary>
-        string Run(string args, bool offline = false)
+        string Run(string args, bool offline = false, string ticketCache = null)
         {
             var exe = Path.Combine(Path.GetDirectoryName(typeof(ProgramTests).Assembly.Location), "BelmeLix.exe");
-            var run = ". stubs/Kerberos/realm/env; AWS_ENDPOINT_URL_S3=http://127.0.0.1:15051 mono '" + exe + "' " + args + " </dev/null";
+            var run = ". stubs/Kerberos/realm/env; " + (ticketCache == null ? "" : "KRB5CCNAME=" + ticketCache + " ")
+                + "AWS_ENDPOINT_URL_S3=http://127.0.0.1:15051 mono '" + exe + "' " + args + " </dev/null";
             if (offline)
                 run = "ip link set lo up; stubs/TdsServer/start 14331 " + servers.Data + " >/dev/null 2>&1 & s=$!\n"
                     + "until (echo > /dev/tcp/127.0.0.1/14331) 2>/dev/null; do sleep 0.1; done\n" + run + "\nkill $s";
             return Shell(run, offline);
         }
 
-        string Args(string onlySave) => disk + " Shop localhost,14331 sa secret 'Acme Co.' " + onlySave + " YOUR_AWS_ACCESS_KEY_ID YOUR_AWS_SECRET_ACCESS_KEY ap-southeast-1";
+        /// <summary>The arguments; no login (integrated security) unless one is given, the folder disk unless one is given.</summary>
+        string Args(string onlySave, string login = "'' ''", string folder = null) => (folder ?? disk) + " Shop localhost,14331 " + login + " 'Acme Co.' " + onlySave + " YOUR_AWS_ACCESS_KEY_ID YOUR_AWS_SECRET_ACCESS_KEY ap-southeast-1";
 
         static string Gunzip(Stream s)
         {
@@ -104,6 +108,14 @@ namespace BelmeLix.Tests
         }
 
         [Fact]
+        public void AGivenSqlServerLoginBacksUpWithoutATicket()
+        {
+            var output = Run(Args("True", "sa secret"), ticketCache: "FILE:" + disk + "-no-ticket");
+            Assert.Contains("Backup completed successfully", output);
+            Assert.Equal(File.ReadAllText(Path.Combine(servers.Data, "Shop.xml")), File.ReadAllText(Directory.GetFiles(disk).Single()));
+        }
+
+        [Fact]
         public void OnlineTheCompressedBackupGoesToTheBucketUnderTheDaysKeyAndNothingStaysOnDisk()
         {
             var output = Run(Args("false"));
@@ -113,6 +125,14 @@ namespace BelmeLix.Tests
             using (var s3 = new AmazonS3Client("key", "secret", new AmazonS3Config { ServiceURL = "http://127.0.0.1:15051", ForcePathStyle = true }))
             using (var body = s3.GetObjectAsync("businessmanagementbackup", key).Result)
                 Assert.Equal(File.ReadAllText(Path.Combine(servers.Data, "Shop.xml")), Gunzip(body.ResponseStream));
+        }
+
+        [Fact]
+        public void AFolderWithBakInItsNameTakesTheCompressedBackup()
+        {
+            var folder = Path.Combine(disk, "Shop.bak");
+            Assert.Contains("No internet connection", Run(Args("false", folder: folder), offline: true));
+            Assert.EndsWith(".zip", Directory.GetFiles(folder).Single());
         }
 
         [Fact]

@@ -1,8 +1,9 @@
 // Stand-in for the SQL Server that BelmeLix backs up from: a TDS server on loopback whose databases are the store files
-// (<name>.xml) of one data folder. It takes integrated-security logins only, accepting the login's Kerberos ticket with
-// GSSAPI (the service key comes from the keytab that KRB5_KTNAME names), and serves BACKUP DATABASE @database TO
-// DISK = @path sent through sp_executesql, writing that database's file to the path. Errors are SQL Server's.
-// Usage: mono TdsServer.exe <port> <data folder>
+// (<name>.xml) of one data folder. It takes integrated-security logins, accepting the login's Kerberos ticket with
+// GSSAPI (the service key comes from the keytab that KRB5_KTNAME names), and the SQL Server login sa with the password
+// that MSSQL_SA_PASSWORD gives (as SQL Server on Linux takes it), and serves BACKUP DATABASE @database TO DISK = @path
+// sent through sp_executesql, writing that database's file to the path. Errors are SQL Server's.
+// Usage: [MSSQL_SA_PASSWORD=<password>] mono TdsServer.exe <port> <data folder>
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -37,9 +38,12 @@ static class Program {
         var login = Read(s, out _);
         if (login == null) return;
         string Text(int at) => Encoding.Unicode.GetString(login, U16(login, at), U16(login, at + 2) * 2);
-        string db = Text(68), user = Text(40);
+        // the password's bytes have their halves swapped and are XORed with 0xA5
+        string Password() => Encoding.Unicode.GetString(login.Skip(U16(login, 44)).Take(U16(login, 46) * 2).Select(b => (byte)((b ^ 0xA5) << 4 | (b ^ 0xA5) >> 4)).ToArray());
+        string db = Text(68), user = Text(40), who = user;
         var reply = new BinaryWriter(new MemoryStream());
-        if ((login[25] & 0x80) == 0) {
+        bool integrated = (login[25] & 0x80) != 0;
+        if (!integrated && (user != "sa" || Password() != Environment.GetEnvironmentVariable("MSSQL_SA_PASSWORD"))) {
             Message(reply, 0xAA, 18456, 1, 14, "Login failed for user '" + user + "'.");
             Finish(s, reply, 0xFD, 2);
             return;
@@ -47,8 +51,7 @@ static class Program {
         int cb = U16(login, 80);
         var token = login.Skip(U16(login, 78)).Take(cb == 0xFFFF ? (int)BitConverter.ToUInt32(login, 90) : cb).ToArray();
         IntPtr context = IntPtr.Zero;
-        string who;
-        while (true) {
+        while (integrated) {
             var major = Accept(ref context, token, out var answer, out who);
             if (major == 1) { Send(s, new byte[] { 0xED }.Concat(BitConverter.GetBytes((ushort)answer.Length)).Concat(answer).ToArray()); token = Read(s, out _); continue; }
             if (major == 0) break;
