@@ -28,12 +28,12 @@ Public Class SellInvoiceDiscount
 
     Private Sub ApplyDiscount_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles ApplyDiscount.Execute
         ' A cancelled or non-numeric entry makes the conversion fail, and execution continues with
-        ' temp still 0.
+        ' temp still 0 and the error in Err.
         On Error Resume Next
         Dim temp As System.Double = CType(InputBox("Enter Discount for products.", "Apply Discount", 5), System.Double)
-        ' Only a negative entry stops here, so a zero entry is applied and clears the discount on
-        ' every line.
-        If temp < 0 Then
+        ' A negative entry or a failed conversion stops here; a zero entry is applied and clears
+        ' the discount on every line.
+        If temp < 0 OrElse Err.Number <> 0 Then
             Exit Sub
         End If
 
@@ -58,8 +58,8 @@ Public Class SellInvoiceDiscount
             Deciaml = CStr(0)
         End If
 
-        ' This handler has no On Error Resume Next, so a cancelled or non-numeric entry raises
-        ' from the conversion.
+        ' A cancelled or non-numeric entry makes the conversion fail and leaves temp at 0.
+        On Error Resume Next
         Dim temp As System.Double = CType(InputBox("Enter Fix Amount.", "Apply Fix", Deciaml), System.Double)
         ' Zero leaves the discount unchanged; negative amounts are still written.
         If temp = 0 Then
@@ -190,7 +190,8 @@ Public Class SellInvoiceDiscount
     Private Sub ApplyVat_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles ApplyVat.Execute
         On Error Resume Next
         Dim temp As System.Double = CType(InputBox("Enter VAT(%) for products.", "Apply VAT", 15), System.Double)
-        If temp < 0 Then
+        ' A failed conversion leaves temp at 0, which would clear the VAT on every line.
+        If temp < 0 OrElse Err.Number <> 0 Then
             Exit Sub
         End If
 

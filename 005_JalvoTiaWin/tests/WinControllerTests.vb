@@ -307,6 +307,10 @@ Public Class WinControllerTests
         Answering(Sub() apply.DoExecute(), "10")
         Assert.All(invoice.SellRecords, Sub(l) Assert.Equal(10.0, l.Discount))
         Assert.Equal(333.0, invoice.Total)
+        ' A cancelled prompt or a non-numeric entry leaves the discounts as they are.
+        Answering(Sub() apply.DoExecute())
+        Answering(Sub() apply.DoExecute(), "ten")
+        Assert.All(invoice.SellRecords, Sub(l) Assert.Equal(10.0, l.Discount))
 
         Dim memo = Detail(MemoOf("Tea", 100, 80))
         Dim memoLine = CType(memo.View.CurrentObject, PurchaseMemo).BuyRecords.Single()
@@ -324,6 +328,11 @@ Public Class WinControllerTests
         Answering(Sub() Act(Of SimpleAction)(w, "FixDiscount").DoExecute(), "20")
         Assert.Equal(350.0, invoice.Total)
         Answering(Sub() Act(Of SimpleAction)(w, "ApplyVAT").DoExecute(), "15")
+        Assert.All(invoice.SellRecords, Sub(l) Assert.Equal(15.0, l.VAT))
+        ' A cancelled prompt or a non-numeric entry changes nothing.
+        Answering(Sub() Act(Of SimpleAction)(w, "FixDiscount").DoExecute())
+        Answering(Sub() Act(Of SimpleAction)(w, "ApplyVAT").DoExecute(), "abc")
+        Assert.Equal(350.0, invoice.Total)
         Assert.All(invoice.SellRecords, Sub(l) Assert.Equal(15.0, l.VAT))
         Act(Of SimpleAction)(w, "FixCustomerBalance").DoExecute()
         ' Karim's balance, -370, already counts this unpaid invoice.
