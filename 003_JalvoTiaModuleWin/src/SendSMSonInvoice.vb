@@ -29,6 +29,7 @@ Public Class SendSMSonInvoice
         SendSMSNow.Caption = "Send SMSNow"
         SendSMSNow.ConfirmationMessage = Nothing
         SendSMSNow.Id = "SendSMSNow"
+        SendSMSNow.SelectionDependencyType = DevExpress.ExpressApp.Actions.SelectionDependencyType.RequireMultipleObjects
         SendSMSNow.TargetViewId = "SellInvoice_ListView"
         SendSMSNow.TargetViewType = ViewType.ListView
         SendSMSNow.ToolTip = Nothing
@@ -66,12 +67,12 @@ Public Class SendSMSonInvoice
         If (obj.Customer.MobileNumber IsNot Nothing AndAlso obj.Customer.MobileNumber <> "0000") AndAlso obj.Customer.MobileNumber <> "" Then
             'SMS.
             Dim SMStextForThisInvoice As String = ProgramSetting.SMSTextForInvoice
-            ' Amounts use "##.##", which gives at most two decimals and drops trailing zeros.
-            ' For example, 125.456 becomes "125.46" and 125.50 becomes "125.5".
-            SMStextForThisInvoice = SMStextForThisInvoice.Replace("{InvoiceTotal}", Format(obj.TotalWithVAT, "##.##"))
-            SMStextForThisInvoice = SMStextForThisInvoice.Replace("{InvoiceDeposit}", Format(obj.Deposit, "##.##"))
-            SMStextForThisInvoice = SMStextForThisInvoice.Replace("{InvoiceDue}", Format(obj.Due, "##.##"))
-            SMStextForThisInvoice = SMStextForThisInvoice.Replace("{CustomerBalance}", Format(obj.Customer.FinalBalance, "##.##"))
+            ' Amounts use "0.##", which gives at most two decimals and drops trailing zeros.
+            ' For example, 125.456 becomes "125.46", 125.50 becomes "125.5" and 0 becomes "0".
+            SMStextForThisInvoice = SMStextForThisInvoice.Replace("{InvoiceTotal}", Format(obj.TotalWithVAT, "0.##"))
+            SMStextForThisInvoice = SMStextForThisInvoice.Replace("{InvoiceDeposit}", Format(obj.Deposit, "0.##"))
+            SMStextForThisInvoice = SMStextForThisInvoice.Replace("{InvoiceDue}", Format(obj.Due, "0.##"))
+            SMStextForThisInvoice = SMStextForThisInvoice.Replace("{CustomerBalance}", Format(obj.Customer.FinalBalance, "0.##"))
 
             Dim sms As New SendSMS()
             Dim SendSMSResult As String = sms.StartSending(ProgramSetting.SMSApiConnectionString, obj.Customer.MobileNumber, SMStextForThisInvoice)

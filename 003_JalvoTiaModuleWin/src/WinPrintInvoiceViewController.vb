@@ -102,13 +102,13 @@ Public Class WinPrintInvoiceViewController
             If osellinvoice.Customer.MobileNumber IsNot Nothing AndAlso osellinvoice.Customer.MobileNumber <> "0000" AndAlso osellinvoice.Customer.MobileNumber <> "" Then
 
                 Dim textsms As String = osettings.SMSTextForInvoice
-                ' "##.##" rounds to two decimals and drops trailing zeros: 1234.567 gives
-                ' "1234.57" and 12.5 gives "12.5". A placeholder missing from the template has
-                ' no effect.
-                textsms = textsms.Replace("{InvoiceTotal}", Format(osellinvoice.TotalWithVAT, "##.##"))
-                textsms = textsms.Replace("{InvoiceDeposit}", Format(osellinvoice.Deposit, "##.##"))
-                textsms = textsms.Replace("{InvoiceDue}", Format(osellinvoice.Due, "##.##"))
-                textsms = textsms.Replace("{CustomerBalance}", Format(osellinvoice.Customer.FinalBalance, "##.##"))
+                ' "0.##" rounds to two decimals and drops trailing zeros: 1234.567 gives
+                ' "1234.57", 12.5 gives "12.5" and 0 gives "0". A placeholder missing from the
+                ' template has no effect.
+                textsms = textsms.Replace("{InvoiceTotal}", Format(osellinvoice.TotalWithVAT, "0.##"))
+                textsms = textsms.Replace("{InvoiceDeposit}", Format(osellinvoice.Deposit, "0.##"))
+                textsms = textsms.Replace("{InvoiceDue}", Format(osellinvoice.Due, "0.##"))
+                textsms = textsms.Replace("{CustomerBalance}", Format(osellinvoice.Customer.FinalBalance, "0.##"))
 
                 Dim objsendsms As New SendSMS
                 Dim smsresult As String = objsendsms.StartSending(osettings.SMSApiConnectionString, osellinvoice.Customer.MobileNumber, textsms)

@@ -104,10 +104,10 @@ Public Class WinPrintReceiptViewController
             If otransaction.Customer.MobileNumber IsNot Nothing AndAlso otransaction.Customer.MobileNumber <> "0000" AndAlso otransaction.Customer.MobileNumber <> "" Then
 
                 Dim textsms As String = osettings.SMSTextForCustomerPayment
-                ' "##.##" rounds to two decimals and drops trailing zeros: 1234.567 gives
-                ' "1234.57" and 12.5 gives "12.5".
-                textsms = textsms.Replace("{TodayPayment}", Format(otransaction.Deposit, "##.##"))
-                textsms = textsms.Replace("{CustomerBalance}", Format(otransaction.Customer.FinalBalance, "##.##"))
+                ' "0.##" rounds to two decimals and drops trailing zeros: 1234.567 gives
+                ' "1234.57", 12.5 gives "12.5" and 0 gives "0".
+                textsms = textsms.Replace("{TodayPayment}", Format(otransaction.Deposit, "0.##"))
+                textsms = textsms.Replace("{CustomerBalance}", Format(otransaction.Customer.FinalBalance, "0.##"))
 
                 Dim objsendsms As New SendSMS
                 Dim smsresult As String = objsendsms.StartSending(osettings.SMSApiConnectionString, otransaction.Customer.MobileNumber, textsms)

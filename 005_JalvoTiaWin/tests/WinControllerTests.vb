@@ -445,13 +445,15 @@ Public Class WinControllerTests
         Dim payment = os.CreateObject(Of Transaction)()
         payment.TransactionType = Transaction.trtype.CustomerPayment
         payment.Customer = os.GetObject(invoice.Customer)
-        payment.OptionalDeposit = 100
+        payment.OptionalDeposit = 159.5D
         Assert.Empty(Saving(payment, os))
-        ' Send SMSNow texts the selected invoice's customer again.
+        ' Send SMSNow texts the selected invoice's customer again; it needs a selected invoice.
         Assert.Empty(Answering(Sub() Act(Of SimpleAction)(List(GetType(SellInvoice), invoice), "SendSMSNow").DoExecute()))
-        Assert.Equal({"01711" & vbTab & "Total 160, paid , due 160, balance -160",
-                      "01711" & vbTab & "Paid 100, balance -60",
-                      "01711" & vbTab & "Total 160, paid , due 160, balance -60"}, IO.File.ReadAllLines(record))
+        Assert.False(Act(Of SimpleAction)(List(GetType(SellInvoice)), "SendSMSNow").DoExecute())
+        ' Zero and amounts below one keep their leading zero.
+        Assert.Equal({"01711" & vbTab & "Total 160, paid 0, due 160, balance -160",
+                      "01711" & vbTab & "Paid 159.5, balance -0.5",
+                      "01711" & vbTab & "Total 160, paid 0, due 160, balance -0.5"}, IO.File.ReadAllLines(record))
     End Sub
 
     <Fact>
@@ -475,7 +477,7 @@ Public Class WinControllerTests
         invoice.Customer = NewCustomer(os, "Karim", "01711")
         Dim shown = Saving(invoice, os)
         Assert.Equal("Message: Error occured. Error: {""status"":""Failed"",""error"":""number and text are required""}", shown.Last())
-        Assert.EndsWith("/send?to=01711&body=Total%20%2C%20paid%20%2C%20due%20%2C%20balance%20", WinForms.Clipboard.GetText())
+        Assert.EndsWith("/send?to=01711&body=Total%200%2C%20paid%200%2C%20due%200%2C%20balance%200", WinForms.Clipboard.GetText())
     End Sub
 
     ''' <summary>The text that the key box holds once the key is typed.</summary>
