@@ -9,8 +9,8 @@ Public Class MyCloner
         ' collections.
         If Not memberInfo.IsAssociation Then
             MyBase.CopyMemberValue(memberInfo, sourceObject, targetObject)
-            ' A modal box opens for each copied member, so the clone waits on the user.
-            MsgBox(memberInfo.Name)
+            ' Each copied member's name goes to the debug output.
+            Debug.Print(memberInfo.Name)
         End If
     End Sub
 End Class

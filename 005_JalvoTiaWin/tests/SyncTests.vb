@@ -212,6 +212,19 @@ Public Class SyncTests
     End Sub
 
     <Fact>
+    Public Sub MyClonerCopiesTheMembersWithoutABoxForEach()
+        Dim os = StartTests.StartApplication().CreateObjectSpace()
+        Dim rice = Product(os, "P1", "Rice", 50)
+        Dim copy = os.CreateObject(Of Products)()
+        Assert.Empty(Dialogs(Sub()
+                                 For Each name In {"ProdID", "Name", "SellRate"}
+                                     Call New MyCloner().CopyMemberValue(rice.ClassInfo.GetMember(name), rice, copy)
+                                 Next
+                             End Sub))
+        Assert.Equal({"P1", "Rice", "50"}, {copy.ProdID, copy.Name, CStr(copy.SellRate)})
+    End Sub
+
+    <Fact>
     Public Sub SyncInvoiceDataCopiesTheLinesWithTheCentralProductAndUnit()
         Dim server = ":memory:" & Guid.NewGuid().ToString()
         Dim central = StartTests.StartApplication(server)
