@@ -78,7 +78,7 @@ Public Class SellInvoiceFontIncrease
         End If
         Dim totalCashPaidPropertyEditor As PropertyEditor = CType(CType(View, DetailView).FindItem("TotalCashPaid"), PropertyEditor)
         Dim totalCashPaidTextEdit As DevExpress.XtraEditors.TextEdit = CType(totalCashPaidPropertyEditor.Control, DevExpress.XtraEditors.TextEdit)
-        If totalCashPaidPropertyEditor IsNot Nothing Then
+        If totalCashPaidTextEdit IsNot Nothing Then
             CType(totalCashPaidPropertyEditor.Control, DevExpress.XtraEditors.TextEdit).Font = New Font("Verdana", 18)
             If totalCashPaidTextEdit.MaskBox IsNot Nothing Then
                 AddHandler CType(totalCashPaidPropertyEditor.Control, DevExpress.XtraEditors.TextEdit).MaskBox.Enter, AddressOf discountmaskbox_enter
@@ -124,6 +124,12 @@ Public Class SellInvoiceFontIncrease
                 RemoveHandler discountTextEdit.MaskBox.Enter, AddressOf discountmaskbox_enter
             End If
         End If
+        For Each otherName As String In {"Deposit", "TotalCashPaid", "ChangeCalculated"}
+            Dim otherTextEdit As DevExpress.XtraEditors.TextEdit = CType(CType(CType(View, DetailView).FindItem(otherName), PropertyEditor).Control, DevExpress.XtraEditors.TextEdit)
+            If otherTextEdit IsNot Nothing AndAlso otherTextEdit.MaskBox IsNot Nothing Then
+                RemoveHandler otherTextEdit.MaskBox.Enter, AddressOf discountmaskbox_enter
+            End If
+        Next
         ' Unsubscribe from previously subscribed events and release other references and resources.
     End Sub
 
