@@ -45,6 +45,7 @@ Public Class ProductReturnToken
                 ' This always opens a preview and does not read PrintInvoiceOption.
                 report.ShowPreviewDialog()
             End If
+            reportObjectSpace.Dispose()
         End If
     End Sub
 End Class

@@ -58,7 +58,7 @@ Public Class PurchaseGridFormat
         MyBase.OnDeactivated()
 
         If gview IsNot Nothing Then
-            RemoveHandler gview.CustomUnboundColumnData, New CustomColumnDataEventHandler(AddressOf GView_CustomUnboundColumnData)
+            RemoveHandler gview.CustomDrawRowIndicator, New RowIndicatorCustomDrawEventHandler(AddressOf GView_CustomRowIndicator)
         End If
     End Sub
 End Class

@@ -54,6 +54,8 @@ Public Class WinPrintCashHandOver
                 ' Both preview forms get a handler because either may be the one shown.
                 AddHandler printtool.PreviewRibbonForm.KeyDown, AddressOf printtoolribbon_keydown
                 printtool.ShowPreviewDialog()
+                ' Closed, the preview's forms and their handlers go with the tool.
+                printtool.Dispose()
             ElseIf osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.SilentPrint Then
                 report.Print("")
             End If

@@ -94,6 +94,8 @@ Public Class WinPrintReceiptViewController
                     ' The dialog is modal, so the SMS step below waits until the preview is
                     ' closed.
                     printtool.ShowPreviewDialog()
+                    ' Closed, the preview's forms and their handlers go with the tool.
+                    printtool.Dispose()
                 ElseIf osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.SilentPrint Then
                     report.Print()
                 End If

@@ -57,6 +57,8 @@ Public Class WinPrintSaleReturnViewController
                 ' Both preview forms get a handler because either may be the one shown.
                 AddHandler printtool.PreviewRibbonForm.KeyDown, AddressOf printtoolribbon_keydown
                 printtool.ShowPreviewDialog()
+                ' Closed, the preview's forms and their handlers go with the tool.
+                printtool.Dispose()
             ElseIf osettings.PrintInvoiceOption = ProgramSettings.invoiceprintoption.SilentPrint Then
                 report.Print("")
             End If
