@@ -307,6 +307,10 @@ Public Class WinControllerTests
         Answering(Sub() apply.DoExecute(), "10")
         Assert.All(invoice.SellRecords, Sub(l) Assert.Equal(10.0, l.Discount))
         Assert.Equal(333.0, invoice.Total)
+        ' A cancelled prompt or a non-numeric entry leaves the discounts as they are.
+        Answering(Sub() apply.DoExecute())
+        Answering(Sub() apply.DoExecute(), "ten")
+        Assert.All(invoice.SellRecords, Sub(l) Assert.Equal(10.0, l.Discount))
 
         Dim memo = Detail(MemoOf("Tea", 100, 80))
         Dim memoLine = CType(memo.View.CurrentObject, PurchaseMemo).BuyRecords.Single()
@@ -324,6 +328,11 @@ Public Class WinControllerTests
         Answering(Sub() Act(Of SimpleAction)(w, "FixDiscount").DoExecute(), "20")
         Assert.Equal(350.0, invoice.Total)
         Answering(Sub() Act(Of SimpleAction)(w, "ApplyVAT").DoExecute(), "15")
+        Assert.All(invoice.SellRecords, Sub(l) Assert.Equal(15.0, l.VAT))
+        ' A cancelled prompt or a non-numeric entry changes nothing.
+        Answering(Sub() Act(Of SimpleAction)(w, "FixDiscount").DoExecute())
+        Answering(Sub() Act(Of SimpleAction)(w, "ApplyVAT").DoExecute(), "abc")
+        Assert.Equal(350.0, invoice.Total)
         Assert.All(invoice.SellRecords, Sub(l) Assert.Equal(15.0, l.VAT))
         Act(Of SimpleAction)(w, "FixCustomerBalance").DoExecute()
         ' Karim's balance, -370, already counts this unpaid invoice.
@@ -436,13 +445,15 @@ Public Class WinControllerTests
         Dim payment = os.CreateObject(Of Transaction)()
         payment.TransactionType = Transaction.trtype.CustomerPayment
         payment.Customer = os.GetObject(invoice.Customer)
-        payment.OptionalDeposit = 100
+        payment.OptionalDeposit = 159.5D
         Assert.Empty(Saving(payment, os))
-        ' Send SMSNow texts the selected invoice's customer again.
+        ' Send SMSNow texts the selected invoice's customer again; it needs a selected invoice.
         Assert.Empty(Answering(Sub() Act(Of SimpleAction)(List(GetType(SellInvoice), invoice), "SendSMSNow").DoExecute()))
-        Assert.Equal({"01711" & vbTab & "Total 160, paid , due 160, balance -160",
-                      "01711" & vbTab & "Paid 100, balance -60",
-                      "01711" & vbTab & "Total 160, paid , due 160, balance -60"}, IO.File.ReadAllLines(record))
+        Assert.False(Act(Of SimpleAction)(List(GetType(SellInvoice)), "SendSMSNow").DoExecute())
+        ' Zero and amounts below one keep their leading zero.
+        Assert.Equal({"01711" & vbTab & "Total 160, paid 0, due 160, balance -160",
+                      "01711" & vbTab & "Paid 159.5, balance -0.5",
+                      "01711" & vbTab & "Total 160, paid 0, due 160, balance -0.5"}, IO.File.ReadAllLines(record))
     End Sub
 
     <Fact>
@@ -466,7 +477,7 @@ Public Class WinControllerTests
         invoice.Customer = NewCustomer(os, "Karim", "01711")
         Dim shown = Saving(invoice, os)
         Assert.Equal("Message: Error occured. Error: {""status"":""Failed"",""error"":""number and text are required""}", shown.Last())
-        Assert.EndsWith("/send?to=01711&body=Total%20%2C%20paid%20%2C%20due%20%2C%20balance%20", WinForms.Clipboard.GetText())
+        Assert.EndsWith("/send?to=01711&body=Total%200%2C%20paid%200%2C%20due%200%2C%20balance%200", WinForms.Clipboard.GetText())
     End Sub
 
     ''' <summary>The text that the key box holds once the key is typed.</summary>
