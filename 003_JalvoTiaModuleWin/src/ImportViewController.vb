@@ -40,6 +40,7 @@ Public Class ImportViewController
         ' string to a number at run time. A new menu item needs a matching Data value and branch
         ' here.
         If CurrentData = 1 Then
+            Dim stream As FileStream = Nothing
             Try
                 Dim os As IObjectSpace = Application.CreateObjectSpace()
                 Dim filename As String = ""
@@ -56,7 +57,7 @@ Public Class ImportViewController
                     If filename = "" Then
                         Exit Sub
                     Else
-                        Dim stream As FileStream = File.Open(filename, FileMode.Open, FileAccess.Read)
+                        stream = File.Open(filename, FileMode.Open, FileAccess.Read)
                         Dim excelReader As IExcelDataReader = ExcelReaderFactory.CreateReader(stream)
                         ' The first row is treated as a header and skipped.
                         Dim p As Boolean = True
@@ -78,9 +79,10 @@ Public Class ImportViewController
                                 mprod.SellRate = excelReader(5)
                                 mprod.PrimaryStock = excelReader(6)
                                 ' Lookup-or-create: a unit whose sign is not yet known is created
-                                ' with the name "Auto Created" and the sheet's sign.
+                                ' with the name "Auto Created" and the sheet's sign. The lookups
+                                ' (True) also see the objects that earlier rows of this sheet made.
                                 Dim Msrcdoper As New BinaryOperator("MeasurementUnitSign", excelReader(7))
-                                Dim InitialMsrCode As MeasurementUnit = os.FindObject(Of MeasurementUnit)(Msrcdoper)
+                                Dim InitialMsrCode As MeasurementUnit = os.FindObject(Of MeasurementUnit)(Msrcdoper, True)
                                 If Not InitialMsrCode Is Nothing Then
                                     mprod.MeasurementUnit = InitialMsrCode
                                 Else
@@ -95,7 +97,7 @@ Public Class ImportViewController
                                 ' Column 7 feeds both the unit sign lookup and Notes.
                                 mprod.Notes = excelReader(7)
                                 Dim Categdoper As New BinaryOperator("CategoryName", excelReader(8))
-                                Dim Category As Category = os.FindObject(Of Category)(Categdoper)
+                                Dim Category As Category = os.FindObject(Of Category)(Categdoper, True)
                                 If Not Category Is Nothing Then
                                     mprod.Category = Category
                                 Else
@@ -105,7 +107,7 @@ Public Class ImportViewController
                                 End If
                                 mprod.DefaultPurchaseRate = excelReader(9)
                                 Dim Deptnamedoper As New BinaryOperator("DepartmentName", excelReader(10))
-                                Dim InitialDeptName As Department = os.FindObject(Of Department)(Deptnamedoper)
+                                Dim InitialDeptName As Department = os.FindObject(Of Department)(Deptnamedoper, True)
                                 If Not InitialDeptName Is Nothing Then
                                     mprod.Department = InitialDeptName
                                 Else
@@ -114,7 +116,7 @@ Public Class ImportViewController
                                     mprod.Department = InitialDeptName
                                 End If
                                 Dim Sdeptnamedoper As New BinaryOperator("SubDepartmentName", excelReader(11))
-                                Dim Subdept As SubDepartment = os.FindObject(Of SubDepartment)(Sdeptnamedoper)
+                                Dim Subdept As SubDepartment = os.FindObject(Of SubDepartment)(Sdeptnamedoper, True)
                                 If Not Subdept Is Nothing Then
                                     mprod.SubDepartment = Subdept
                                 Else
@@ -128,7 +130,7 @@ Public Class ImportViewController
                                     mprod.SubDepartment = Subdept
                                 End If
                                 Dim Branddoper As New BinaryOperator("BrandName", excelReader(12))
-                                Dim Brand As Brand = os.FindObject(Of Brand)(Branddoper)
+                                Dim Brand As Brand = os.FindObject(Of Brand)(Branddoper, True)
                                 If Not Brand Is Nothing Then
                                     mprod.Brand = Brand
                                 Else
@@ -154,6 +156,7 @@ Public Class ImportViewController
 
                 End If
             Catch ex As Exception
+                stream?.Close()
                 MsgBox(ex.Message)
             End Try
         ElseIf CurrentData = 2 Then
@@ -199,6 +202,7 @@ Public Class ImportViewController
                         Application.ShowViewStrategy.ShowMessage($"All Warehouse Products has been imported.", InformationType.Success, 4000, InformationPosition.Top)
                         excelReader.Close()
                     Catch ex As Exception
+                        excelReader.Close()
                         MsgBox(ex.Message)
                     End Try
                 End If
@@ -206,6 +210,7 @@ Public Class ImportViewController
         ElseIf CurrentData = 3 Then
 
 
+            Dim stream As FileStream = Nothing
             Try
                 Dim os As IObjectSpace = Application.CreateObjectSpace()
                 Dim filename As String = ""
@@ -220,7 +225,7 @@ Public Class ImportViewController
                     If filename = "" Then
                         Exit Sub
                     Else
-                        Dim stream As FileStream = File.Open(filename, FileMode.Open, FileAccess.Read)
+                        stream = File.Open(filename, FileMode.Open, FileAccess.Read)
                         Dim excelReader As IExcelDataReader = ExcelReaderFactory.CreateReader(stream)
                         Dim p As Boolean = True
                         While excelReader.Read()
@@ -247,10 +252,12 @@ Public Class ImportViewController
 
                 End If
             Catch ex As Exception
+                stream?.Close()
                 MsgBox(ex.Message)
             End Try
 
         ElseIf CurrentData = 4 Then
+            Dim stream As FileStream = Nothing
             Try
                 Dim os As IObjectSpace = Application.CreateObjectSpace()
                 Dim filename As String = ""
@@ -270,7 +277,7 @@ Public Class ImportViewController
                 If Not iRet Then
                     MsgBox(http.LastErrorText)
                 Else
-                    Dim stream As FileStream = File.Open(filename, FileMode.Open, FileAccess.Read)
+                    stream = File.Open(filename, FileMode.Open, FileAccess.Read)
                     Dim excelReader As IExcelDataReader = ExcelReaderFactory.CreateReader(stream)
                     Dim p As Boolean = True
                     While excelReader.Read()
@@ -288,7 +295,7 @@ Public Class ImportViewController
                             mprod.SellRate = excelReader(5)
                             mprod.PrimaryStock = excelReader(6)
                             Dim Msrcdoper As New BinaryOperator("MeasurementUnitSign", excelReader(7))
-                            Dim InitialMsrCode As MeasurementUnit = os.FindObject(Of MeasurementUnit)(Msrcdoper)
+                            Dim InitialMsrCode As MeasurementUnit = os.FindObject(Of MeasurementUnit)(Msrcdoper, True)
                             If Not InitialMsrCode Is Nothing Then
                                 mprod.MeasurementUnit = InitialMsrCode
                             Else
@@ -300,7 +307,7 @@ Public Class ImportViewController
                             mprod.updatemeasurecode()
                             mprod.Notes = excelReader(7)
                             Dim Categdoper As New BinaryOperator("CategoryName", excelReader(8))
-                            Dim Category As Category = os.FindObject(Of Category)(Categdoper)
+                            Dim Category As Category = os.FindObject(Of Category)(Categdoper, True)
                             If Not Category Is Nothing Then
                                 mprod.Category = Category
                             Else
@@ -310,7 +317,7 @@ Public Class ImportViewController
                             End If
                             mprod.DefaultPurchaseRate = excelReader(9)
                             Dim Deptnamedoper As New BinaryOperator("DepartmentName", excelReader(10))
-                            Dim InitialDeptName As Department = os.FindObject(Of Department)(Deptnamedoper)
+                            Dim InitialDeptName As Department = os.FindObject(Of Department)(Deptnamedoper, True)
                             If Not InitialDeptName Is Nothing Then
                                 mprod.Department = InitialDeptName
                             Else
@@ -319,7 +326,7 @@ Public Class ImportViewController
                                 mprod.Department = InitialDeptName
                             End If
                             Dim Sdeptnamedoper As New BinaryOperator("SubDepartmentName", excelReader(11))
-                            Dim Subdept As SubDepartment = os.FindObject(Of SubDepartment)(Sdeptnamedoper)
+                            Dim Subdept As SubDepartment = os.FindObject(Of SubDepartment)(Sdeptnamedoper, True)
                             If Not Subdept Is Nothing Then
                                 mprod.SubDepartment = Subdept
                             Else
@@ -329,7 +336,7 @@ Public Class ImportViewController
                                 mprod.SubDepartment = Subdept
                             End If
                             Dim Branddoper As New BinaryOperator("BrandName", excelReader(12))
-                            Dim Brand As Brand = os.FindObject(Of Brand)(Branddoper)
+                            Dim Brand As Brand = os.FindObject(Of Brand)(Branddoper, True)
                             If Not Brand Is Nothing Then
                                 mprod.Brand = Brand
                             Else
@@ -353,6 +360,7 @@ Public Class ImportViewController
                 End If
 
             Catch ex As Exception
+                stream?.Close()
                 MsgBox(ex.Message)
             End Try
 

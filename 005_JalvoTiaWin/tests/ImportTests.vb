@@ -49,6 +49,12 @@ Public Class ImportTests
         Return WinControllerTests.Answering(Sub() If item = "ImportStockAdjustment" Then CType(actions.First(Function(a) a.Id = item), SimpleAction).DoExecute() Else CType(actions.First(Function(a) a.Id = "ImportDataView"), SingleChoiceAction).DoExecute(item), file)
     End Function
 
+    ''' <summary>How many units, categories, departments, subdepartments and brands fit each criteria, in that order.</summary>
+    Private Function Counts(ParamArray criteria As String()) As Integer()
+        Dim types = {GetType(MeasurementUnit), GetType(Category), GetType(Department), GetType(SubDepartment), GetType(Brand)}
+        Return criteria.Select(Function(c, i) app.CreateObjectSpace().GetObjectsCount(types(i), CriteriaOperator.Parse(c))).ToArray()
+    End Function
+
     Private Function Find(Of T)(member As String, value As Object) As T
         Return app.CreateObjectSpace().FindObject(Of T)(New BinaryOperator(member, value))
     End Function
@@ -62,13 +68,15 @@ Public Class ImportTests
         Assert.Single(Import("ImportProduct", Sheet({"header"}, bad)))
         Assert.Equal(0, app.CreateObjectSpace().GetObjectsCount(GetType(Products), Nothing))
 
-        Assert.Equal({"Message: All products has been imported."}, Import("ImportProduct", Sheet({"header"}, ProductRow("Napa", "P1", 880101, "Piece", "Tablets", 100), ProductRow("Savlon", "P2", "880103", "btl", "Antiseptic", 12))))
+        Assert.Equal({"Message: All products has been imported."}, Import("ImportProduct", Sheet({"header"}, ProductRow("Napa", "P1", 880101, "Piece", "Tablets", 100), ProductRow("Savlon", "P2", "880103", "btl", "Antiseptic", 12), ProductRow("Dettol", "P3", "880104", "btl", "Antiseptic", 5))))
         Dim napa = Find(Of Products)("ProdID", "P1")
         Assert.Equal(("Napa", "880101", "Pieces", "Tablets", 2.5D, 100.0), (napa.Name, napa.BarCodeID, napa.MeasurementUnit.MeasurementUnitName, napa.Category.CategoryName, napa.SellRate, napa.InStock))
         ' A new unit is made "Auto Created" with the sheet's sign, which is also the product's notes.
         Dim savlon = Find(Of Products)("ProdID", "P2")
         Assert.Equal(("Auto Created", "btl", "btl", "Antiseptic", 12.0), (savlon.MeasurementUnit.MeasurementUnitName, savlon.MeasurementUnit.MeasurementUnitSign, savlon.Notes, savlon.Category.CategoryName, savlon.InStock))
         Assert.Equal(("Antiseptic sub", "Medicine", "Beximco"), (savlon.SubDepartment.SubDepartmentName, savlon.SubDepartment.Department.DepartmentName, savlon.Brand.BrandName))
+        ' Rows that name the same new unit, category, department, subdepartment or brand share one.
+        Assert.Equal({1, 1, 1, 1, 1}, Counts("MeasurementUnitSign = 'btl'", "CategoryName = 'Antiseptic'", "DepartmentName = 'Medicine'", "SubDepartmentName = 'Antiseptic sub'", "BrandName = 'Beximco'"))
     End Sub
 
     <Fact>
@@ -98,7 +106,7 @@ Public Class ImportTests
         Assert.Equal({"Message: " & failed.LastErrorText}, Import("ImportProductFromWeb"))
         Assert.Equal(0, app.CreateObjectSpace().GetObjectsCount(GetType(Products), Nothing))
 
-        Dim body = IO.File.ReadAllBytes(Sheet({"header"}, ProductRow("Demo Ace", "D1", 990201, "Piece", "Tablets", 200)))
+        Dim body = IO.File.ReadAllBytes(Sheet({"header"}, ProductRow("Demo Ace", "D1", 990201, "Piece", "Tablets", 200), ProductRow("Demo Bee", "D2", 990202, "mg", "Tablets", 50)))
         Dim server As New Net.HttpListener()
         server.Prefixes.Add($"http://127.0.0.1:{port}/")
         server.Start()
@@ -112,6 +120,7 @@ Public Class ImportTests
         server.Stop()
         Assert.Equal("/demo-medicine-db.xlsx", served.Result)
         Assert.Equal(200.0, Find(Of Products)("ProdID", "D1").InStock)
+        Assert.Equal({1, 1, 1, 1, 1}, Counts("MeasurementUnitSign = 'mg'", "CategoryName = 'Tablets'", "DepartmentName = 'Medicine'", "SubDepartmentName = 'Tablets sub'", "BrandName = 'Beximco'"))
     End Sub
 
     <Fact>

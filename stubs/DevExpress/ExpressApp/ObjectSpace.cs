@@ -16,7 +16,9 @@ namespace DevExpress.ExpressApp {
         IQueryable<T> GetObjectsQuery<T>(bool inTransaction = false);
         int GetObjectsCount(Type objectType, CriteriaOperator criteria);
         T FindObject<T>(CriteriaOperator criteria);
+        T FindObject<T>(CriteriaOperator criteria, bool inTransaction);
         object FindObject(Type objectType, CriteriaOperator criteria);
+        object FindObject(Type objectType, CriteriaOperator criteria, bool inTransaction);
         T CreateObject<T>();
         object CreateObject(Type type);
         T GetObject<T>(T obj);

@@ -42,6 +42,8 @@ namespace DevExpress.ExpressApp {
         public int GetObjectsCount(Type objectType, CriteriaOperator criteria) => GetObjects(objectType, criteria).Count;
         public T FindObject<T>(CriteriaOperator criteria) => (T)FindObject(typeof(T), criteria);
         public virtual object FindObject(Type objectType, CriteriaOperator criteria) => GetObjects(objectType, criteria).Cast<object>().FirstOrDefault();
+        public T FindObject<T>(CriteriaOperator criteria, bool inTransaction) => (T)FindObject(typeof(T), criteria, inTransaction);
+        public virtual object FindObject(Type objectType, CriteriaOperator criteria, bool inTransaction) => FindObject(objectType, criteria);
         public T CreateObject<T>() => (T)CreateObject(typeof(T));
         public abstract object CreateObject(Type type);
         public T GetObject<T>(T obj) => (T)GetObject((object)obj);
@@ -71,7 +73,10 @@ namespace DevExpress.ExpressApp {
         public override IList GetObjects(Type objectType, CriteriaOperator criteria) =>
             (IList)Session.GetObjectsInTransaction(Session.GetClassInfo(objectType), criteria, null);
         public override IQueryable<T> GetObjectsQuery<T>(bool inTransaction = false) => new XPQuery<T>(Session, inTransaction);
-        public override object FindObject(Type objectType, CriteriaOperator criteria) => Session.FindObject(PersistentCriteriaEvaluationBehavior.InTransaction, objectType, criteria);
+        /// <summary>As in XAF, only stored objects unless inTransaction, which also sees the new ones not yet committed.</summary>
+        public override object FindObject(Type objectType, CriteriaOperator criteria) => FindObject(objectType, criteria, false);
+        public override object FindObject(Type objectType, CriteriaOperator criteria, bool inTransaction) =>
+            Session.FindObject(inTransaction ? PersistentCriteriaEvaluationBehavior.InTransaction : PersistentCriteriaEvaluationBehavior.BeforeTransaction, objectType, criteria);
         public override object CreateObject(Type type) => Session.GetClassInfo(type).CreateNewObject(Session);
         public override object GetObject(object obj) => obj == null || obj is PersistentBase p && p.Session == Session ? obj : Session.GetObjectByKey(obj.GetType(), Session.GetKeyValue(obj));
         public override object GetObjectByKey(Type objectType, object key) => Session.GetObjectByKey(objectType, key);
