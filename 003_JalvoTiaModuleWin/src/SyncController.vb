@@ -24,9 +24,10 @@ Partial Public Class SyncController
     End Sub
 
     Private Sub StartSync_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles StartSync.Execute
-        ' A new worker is created per click. Because myworker is declared WithEvents, assigning it
-        ' moves the Handles bindings to the new worker, so a worker still running from an earlier
-        ' click no longer reaches these handlers.
+        ' A new worker is created per click, but not while the last one still runs: two workers
+        ' would copy the same unsynced rows twice. Because myworker is declared WithEvents,
+        ' assigning it moves the Handles bindings to the new worker.
+        If myworker IsNot Nothing AndAlso myworker.IsBusy Then Exit Sub
         myworker = New BackgroundWorker
         myworker.WorkerReportsProgress = True
         myworker.RunWorkerAsync()
@@ -204,8 +205,10 @@ Partial Public Class SyncController
 
     Private Sub myworker_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles myworker.RunWorkerCompleted
         ' "Success" is the marker the steps return. Any other value is the error text from the
-        ' step that stopped the chain.
-        If e.Result = "Success" Then
+        ' step that stopped the chain; a step that threw outside its Try leaves Error instead.
+        If e.Error IsNot Nothing Then
+            MsgBox(e.Error.Message)
+        ElseIf e.Result = "Success" Then
             MsgBox("All Syncing Task has been completed.")
         Else
             MsgBox(e.Result)

@@ -203,7 +203,7 @@ Partial Public Class SyncData
             ' This discards the server objects still pending in the unit of work. The local
             ' records keep their unsynced flag, so they are sent again on the next run.
             session.RollbackTransaction()
-            Application.ShowViewStrategy.ShowMessage(ex.Message, InformationType.Success, 3000, InformationPosition.Top)
+            Application.ShowViewStrategy.ShowMessage(ex.Message, InformationType.Error, 3000, InformationPosition.Top)
         End Try
 
     End Sub
@@ -219,9 +219,8 @@ Partial Public Class SyncData
         Dim trnList As IList(Of JalvoTia.Module.StoreTransfer) = objSpace.GetObjects(Of JalvoTia.Module.StoreTransfer)(CriteriaOperator.Parse("TransferSynced=False"))
         MsgBox("Starting to sync " & trnList.Count & " transfer record(s).")
         For i As Integer = 0 To trnList.Count - 1
-            ' Each transfer has its own Try. A failing record is reported and the loop goes on;
-            ' objects already created for it stay in the unit of work and are committed with the
-            ' rest.
+            ' Each transfer has its own Try. A failing record is reported and the sync stops
+            ' before the commit, so no half-built copy reaches the server and no record is flagged.
             Try
                 Dim newTrn As New StoreTransfer(session)
                 newTrn.ReceivedBy = session.FindObject(Of Employee)(CriteriaOperator.Parse("UserName=?", trnList(i).ReceivedBy.UserName))
@@ -248,14 +247,14 @@ Partial Public Class SyncData
                 newTrn.Save()
             Catch ex As Exception
                 MsgBox("Error occured :" & trnList(i).ChallanID & " Error:" & ex.Message)
-
+                Exit Sub
             End Try
 
         Next
         MsgBox("Committing changes...")
         Try
             session.CommitChanges()
-            ' This flags every record in trnList, including any that raised in the loop above.
+            ' Every record in trnList was copied, since a failing one ends the sync above.
             For Each trn As StoreTransfer In trnList
                 trn.TransferSynced = True
                 trn.Save()
@@ -268,7 +267,7 @@ Partial Public Class SyncData
             ' This shows how many server objects were still pending when the commit failed.
             MsgBox(changes.Count)
             session.RollbackTransaction()
-            Application.ShowViewStrategy.ShowMessage(ex.Message, InformationType.Success, 3000, InformationPosition.Top)
+            Application.ShowViewStrategy.ShowMessage(ex.Message, InformationType.Error, 3000, InformationPosition.Top)
         End Try
     End Sub
     Private Sub SyncProductReturn_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles SyncProductReturn.Execute
@@ -331,7 +330,7 @@ Partial Public Class SyncData
             Dim changes As ICollection = session.GetObjectsToSave()
             MsgBox(ex.Message)
             session.RollbackTransaction()
-            Application.ShowViewStrategy.ShowMessage(ex.Message, InformationType.Success, 3000, InformationPosition.Top)
+            Application.ShowViewStrategy.ShowMessage(ex.Message, InformationType.Error, 3000, InformationPosition.Top)
         End Try
     End Sub
     Private Sub SyncBooking_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles SyncBooking.Execute
@@ -396,7 +395,7 @@ Partial Public Class SyncData
             Dim changes As ICollection = session.GetObjectsToSave()
             MsgBox(changes.Count)
             session.RollbackTransaction()
-            Application.ShowViewStrategy.ShowMessage(ex.Message, InformationType.Success, 3000, InformationPosition.Top)
+            Application.ShowViewStrategy.ShowMessage(ex.Message, InformationType.Error, 3000, InformationPosition.Top)
         End Try
     End Sub
     Private Sub SyncInvoiceData_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles SyncInvoiceData.Execute
@@ -412,8 +411,8 @@ Partial Public Class SyncData
 
         Dim Invlist As IList(Of JalvoTia.Module.SellInvoice) = objSpace.GetObjects(Of JalvoTia.Module.SellInvoice)(New BinaryOperator("InvoiceSynced", False))
 
-        ' One Try covers the whole copy loop. The first exception stops copying, but the commit
-        ' below still runs and flags every invoice in Invlist, including any that were not copied.
+        ' One Try covers the whole copy loop. The first exception stops copying and the sync, so
+        ' nothing is committed below and every invoice stays unsynced for the next run.
         Try
 
 
@@ -501,6 +500,7 @@ Partial Public Class SyncData
             ' This shows the MemoID of the first invoice in the list, whatever invoice raised the
             ' error.
             MsgBox(Invlist(0).MemoID)
+            Exit Sub
         End Try
 
 

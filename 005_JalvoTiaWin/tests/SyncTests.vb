@@ -159,6 +159,62 @@ Public Class SyncTests
     End Sub
 
     <Fact>
+    Public Sub StartSyncRunsOneWorkerAtATimeAndReportsAStepThatThrows()
+        Dim server = ":memory:" & Guid.NewGuid().ToString()
+        Dim central = StartTests.StartApplication(server)
+        Dim app = Local(server)
+        Dim os = app.CreateObjectSpace()
+        Dim walkIn = os.FindObject(Of Customer)(New BinaryOperator("MobileNumber", "0000"))
+        Invoice(os, walkIn, Product(os, "P1", "Rice", 50)).Notes = "sold"
+        os.CommitChanges()
+        ' A second click while the first sync still runs starts no second one, so the invoice is copied once.
+        Dim main = app.CreateWindow(TemplateContext.ApplicationWindow, Nothing, True)
+        Dialogs(Sub()
+                    Assert.True(Act(main, "StartSync").DoExecute())
+                    Assert.True(Act(main, "StartSync").DoExecute())
+                End Sub, Function(t) t.Contains("All Syncing Task has been completed."))
+        Assert.Equal(1, central.CreateObjectSpace().GetObjectsCount(GetType(SellInvoice), CriteriaOperator.Parse("Notes = 'sold'")))
+
+        ' A central store that cannot be read fails the first step before its Try: the failure is shown.
+        Dim unreadable = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(unreadable, "not a store")
+        os.FindObject(Of ProgramSettings)(Nothing).ServerString = "Data Source=" & unreadable
+        Invoice(os, walkIn, os.FindObject(Of Products)(New BinaryOperator("ProdID", "P1"))).Notes = "unsent"
+        os.CommitChanges()
+        Dim failure = Assert.ThrowsAny(Of Exception)(Sub() Call New XPObjectSpaceProvider("Data Source=" & unreadable, Nothing).CreateObjectSpace()).Message
+        Assert.Equal({failure}, Dialogs(Sub() Assert.True(Act(main, "StartSync").DoExecute()), Function(t) t.Any()))
+        Assert.False(app.CreateObjectSpace().FindObject(Of SellInvoice)(CriteriaOperator.Parse("Notes = 'unsent'")).InvoiceSynced)
+    End Sub
+
+    <Fact>
+    Public Sub SyncInvoiceDataAndSyncStoreTransferStopAtARecordTheyCannotCopyAndFlagNone()
+        ' As in the first test, both stores know the same Admin, so a copy would commit.
+        Dim file = IO.Path.GetTempFileName()
+        IO.File.Delete(file)
+        Dim central = StartTests.StartApplication("Data Source=" & file)
+        IO.File.Copy(file, file & ".local")
+        Dim app = Local("Data Source=" & file, "Data Source=" & file & ".local")
+        Dim os = app.CreateObjectSpace()
+        Dim walkIn = os.FindObject(Of Customer)(New BinaryOperator("MobileNumber", "0000"))
+        Invoice(os, walkIn, Product(os, "P1", "Rice", 50)).Notes = "sold"
+        Invoice(os, walkIn, Nothing).Notes = "line without product"
+        Dim store = os.GetObjects(Of Warehouse)().First()
+        Dim admin = os.FindObject(Of Employee)(New BinaryOperator("UserName", "Admin"))
+        With os.CreateObject(Of StoreTransfer)() : .TransferFrom = store : .TransferTo = store : .ReceivedBy = admin : End With
+        With os.CreateObject(Of StoreTransfer)() : .TransferFrom = store : .TransferTo = store : .ReceivedBy = admin : .TransferredBy = Nothing : End With
+        os.CommitChanges()
+
+        Dim shown = Dialogs(Sub() Assert.True(Act(app, GetType(SellInvoice), "SellInvoice_ToSync", "SyncInvoiceData").DoExecute()))
+        shown.AddRange(Dialogs(Sub() Assert.True(Act(app, GetType(StoreTransfer), "StoreTransfer_ListView", "SyncStoreTransfer").DoExecute())))
+        ' Neither a half-built copy nor a flag: every record waits for the next run.
+        Assert.DoesNotContain("success", shown)
+        Dim cos = central.CreateObjectSpace()
+        Assert.Equal({0, 0}, {cos.GetObjectsCount(GetType(SellInvoice), Nothing), cos.GetObjectsCount(GetType(StoreTransfer), Nothing)})
+        Dim fresh = app.CreateObjectSpace()
+        Assert.Equal({0, 0}, {fresh.GetObjectsCount(GetType(SellInvoice), CriteriaOperator.Parse("InvoiceSynced")), fresh.GetObjectsCount(GetType(StoreTransfer), CriteriaOperator.Parse("TransferSynced"))})
+    End Sub
+
+    <Fact>
     Public Sub SyncProductsCreatesAMissingProductAndUpdatesAnExistingOneByProdID()
         Dim server = ":memory:" & Guid.NewGuid().ToString()
         Dim cos = StartTests.StartApplication(server).CreateObjectSpace()
