@@ -52,15 +52,15 @@ Public Class DatabaseBackupController
             End If
 
             Dim path As String = dlg.SelectedPath
-            ' Every argument is wrapped in double quotes so paths and values with spaces reach the
-            ' utility as single arguments.
-            Dim folder As String = """" + path + """"
+            ' Every argument is quoted (Quoted) so paths and values with spaces, quotes or a
+            ' trailing backslash (a drive root such as D:\) reach the utility as single arguments.
+            Dim folder As String = Quoted(path)
 
             Dim connstring As New System.Data.SqlClient.SqlConnectionStringBuilder(sett.LocalServerString)
-            Dim databasename As String = """" + connstring.InitialCatalog + """"
-            Dim ip As String = """" + connstring.DataSource + """"
-            Dim mypdw As String = """" + connstring.UserID + """"
-            Dim mypw As String = """" + connstring.Password + """"
+            Dim databasename As String = Quoted(connstring.InitialCatalog)
+            Dim ip As String = Quoted(connstring.DataSource)
+            Dim mypdw As String = Quoted(connstring.UserID)
+            Dim mypw As String = Quoted(connstring.Password)
             Dim lic As String = My.Settings.lickey
 
             ' An empty key is sent as NoLicense so this position always carries a non-empty value.
@@ -68,7 +68,7 @@ Public Class DatabaseBackupController
                 lic = "NoLicense"
             End If
 
-            lic = """" + lic + """"
+            lic = Quoted(lic)
             Dim arg5 As String = """" + "YOUR_AWS_ACCESS_KEY_ID" + """"
             Dim arg99 As String = """" + "YOUR_AWS_SECRET_ACCESS_KEY" + """"
             Dim arg6 As String = """" + "ap-southeast-1" + """"
@@ -81,11 +81,20 @@ Public Class DatabaseBackupController
             ' backup.
             Application.ShowViewStrategy.ShowMessage("Backup process started.", InformationType.Success, 3000, InformationPosition.Top)
         Catch ex As Exception
-            Application.ShowViewStrategy.ShowMessage(ex.Message, InformationType.Success, 3000, InformationPosition.Top)
+            Application.ShowViewStrategy.ShowMessage(ex.Message, InformationType.Error, 3000, InformationPosition.Top)
         End Try
 
 
     End Sub
+
+    ''' <summary>
+    ''' One command-line argument in double quotes. Backslashes before a quote or at the end are
+    ''' doubled and a quote is escaped, so "D:\" does not swallow the closing quote.
+    ''' </summary>
+    Private Shared Function Quoted(ByVal value As String) As String
+        Dim escaped As String = System.Text.RegularExpressions.Regex.Replace(value, "(\\*)""", "$1$1\""")
+        Return """" + System.Text.RegularExpressions.Regex.Replace(escaped, "(\\+)$", "$1$1") + """"
+    End Function
 #End Region
 
 #Region "Restore"
@@ -113,20 +122,20 @@ Public Class DatabaseBackupController
             End If
 
             Dim path As String = dlg.SelectedPath
-            Dim folder As String = """" + path + """"
+            Dim folder As String = Quoted(path)
 
             Dim connstring As New System.Data.SqlClient.SqlConnectionStringBuilder(Application.ConnectionString)
-            Dim databasename As String = """" + connstring.InitialCatalog + """"
-            Dim ip As String = """" + connstring.DataSource + """"
-            Dim mypdw As String = """" + connstring.UserID + """"
-            Dim mypw As String = """" + connstring.Password + """"
+            Dim databasename As String = Quoted(connstring.InitialCatalog)
+            Dim ip As String = Quoted(connstring.DataSource)
+            Dim mypdw As String = Quoted(connstring.UserID)
+            Dim mypw As String = Quoted(connstring.Password)
             Dim lic As String = My.Settings.lickey
 
             If lic = "" Then
                 lic = "NoLicense"
             End If
 
-            lic = """" + lic + """"
+            lic = Quoted(lic)
             Dim arg5 As String = """" + "YOUR_AWS_ACCESS_KEY_ID" + """"
             Dim arg99 As String = """" + "YOUR_AWS_SECRET_ACCESS_KEY" + """"
             Dim arg6 As String = """" + "ap-southeast-1" + """"
@@ -135,7 +144,7 @@ Public Class DatabaseBackupController
             Clipboard.SetText(backupfilePathExe)
             Application.ShowViewStrategy.ShowMessage("Backup arguments has been copied to clipboard.", InformationType.Success, 3000, InformationPosition.Top)
         Catch ex As Exception
-
+            Application.ShowViewStrategy.ShowMessage(ex.Message, InformationType.Error, 3000, InformationPosition.Top)
         End Try
     End Sub
 #End Region
