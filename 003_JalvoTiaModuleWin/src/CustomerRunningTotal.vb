@@ -25,10 +25,10 @@ Public Class CustomerRunningTotal
         ' Only get requests for RunningTotal are answered. Set requests and other columns are left
         ' untouched.
         If e.Column.FieldName = "RunningTotal" AndAlso e.IsGetData Then
-            ' The first data-source row takes FinalStand from row 0. Every later row shows the
-            ' literal text "Total".
+            ' The first data-source row takes its own FinalStand, wherever sorting or filtering
+            ' shows it. Every later row shows the literal text "Total".
             If e.ListSourceRowIndex = 0 Then
-                e.Value = view.GetRowCellValue(0, "FinalStand")
+                e.Value = view.GetListSourceRowCellValue(e.ListSourceRowIndex, "FinalStand")
             Else
                 e.Value = "Total"
             End If

@@ -78,6 +78,8 @@ namespace DevExpress.XtraGrid.Views.Grid {
         public object GetFocusedRow() => GetRow(FocusedRowHandle);
         IMemberInfo Member(string fieldName) => RowTypeInfo?.FindMember(fieldName);
         public object GetRowCellValue(int rowHandle, string fieldName) { var r = GetRow(rowHandle); return r == null ? null : Member(fieldName)?.GetValue(r); }
+        /// <summary>A cell of the data source's row at this index, whatever the grid's sorting.</summary>
+        public object GetListSourceRowCellValue(int listSourceRowIndex, string fieldName) { var l = LoadRows(); return listSourceRowIndex >= 0 && listSourceRowIndex < l.Count ? Member(fieldName)?.GetValue(l[listSourceRowIndex]) : null; }
         public void SetRowCellValue(int rowHandle, string fieldName, object value) {
             var r = GetRow(rowHandle) ?? throw new ArgumentOutOfRangeException(nameof(rowHandle));
             (Member(fieldName) ?? throw new ArgumentException("No member " + fieldName + ".")).SetValue(r, value);
