@@ -18,6 +18,7 @@ namespace DevExpress.ExpressApp {
         T FindObject<T>(CriteriaOperator criteria);
         T FindObject<T>(CriteriaOperator criteria, bool inTransaction);
         object FindObject(Type objectType, CriteriaOperator criteria);
+        object FindObject(Type objectType, CriteriaOperator criteria, bool inTransaction);
         T CreateObject<T>();
         object CreateObject(Type type);
         T GetObject<T>(T obj);
