@@ -40,7 +40,7 @@ Public Class AdvanceBooking
             Dim mop As ModeOfPayment = New ModeOfPayment(Me.Session)
             ' Default ledger comes from the employee's counter. Otherwise the first ledger
             ' named "Cash" is used; if neither exists, the line has no ledger.
-            Dim defaultcash As AccountLedger = CType(GetDefaultCash.returndefaultcash(Employee?.Counter), AccountLedger)
+            Dim defaultcash As AccountLedger = CType(GetDefaultCash.returndefaultcash(Employee.Counter), AccountLedger)
             If Not defaultcash Is Nothing Then
                 mop.AccountLedger = defaultcash
             Else

@@ -102,10 +102,11 @@ Public Class SellInvoice : Inherits BaseObject
         ' OptionalDue.
         If Status <> invoicestatus.Pending Then
             ' With no payment rows, the whole Deposit is booked as one cash payment. It uses
-            ' the counter's default cash ledger, or else the ledger named "Cash".
+            ' the counter's default cash ledger, or else the ledger named "Cash". This path
+            ' needs Employee to be set.
             If ModeOfPaymentInvoices.Count = 0 Then
                 Dim insertdeposit As New ModeOfPayment(Session)
-                Dim defaultcash As AccountLedger = GetDefaultCash.returndefaultcash(Employee?.Counter)
+                Dim defaultcash As AccountLedger = GetDefaultCash.returndefaultcash(Employee.Counter)
 
                 If defaultcash IsNot Nothing Then
                     insertdeposit.AccountLedger = defaultcash
@@ -411,7 +412,7 @@ Public Class SellInvoice : Inherits BaseObject
                 ' modeofpaymentsum.
                 If modeofpaymentsum > 0 Then
                     Dim insertdeposit As New ModeOfPaymentInvoice(Session)
-                    Dim defaultcash As AccountLedger = GetDefaultCash.returndefaultcash(Employee?.Counter)
+                    Dim defaultcash As AccountLedger = GetDefaultCash.returndefaultcash(Employee.Counter)
 
                     If defaultcash IsNot Nothing Then
                         insertdeposit.AccountLedger = defaultcash

@@ -10,13 +10,14 @@ Public Class Program
 
     <STAThread()>
     Public Shared Sub Main(ByVal arguments() As String)
-        ' This is set before the application object is created, so the latest framework defaults
-        ' apply to it.
+        ' This is set before any application object is created, so the latest framework defaults
+        ' apply to both application instances.
         FrameworkSettings.DefaultSettingsCompatibilityMode = FrameworkSettingsCompatibilityMode.Latest
 
         Tracing.LogName = "JalvoTia"
         SecurityAdapterHelper.Enable(ReloadPermissionStrategy.SaveCurrent)
 
+        Dim defaultApplication As New WinApplication()
         System.Windows.Forms.Application.EnableVisualStyles()
         ' Model editing is granted to everyone only while a debugger is attached.
         EditModelPermission.AlwaysGranted = System.Diagnostics.Debugger.IsAttached

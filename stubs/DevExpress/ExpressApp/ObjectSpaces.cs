@@ -41,8 +41,6 @@ namespace DevExpress.ExpressApp {
         public virtual IQueryable<T> GetObjectsQuery<T>(bool inTransaction = false) => GetObjects<T>().AsQueryable();
         public int GetObjectsCount(Type objectType, CriteriaOperator criteria) => GetObjects(objectType, criteria).Count;
         public T FindObject<T>(CriteriaOperator criteria) => (T)FindObject(typeof(T), criteria);
-        /// <summary>FindObject here always looks at the objects of the open transaction too.</summary>
-        public T FindObject<T>(CriteriaOperator criteria, bool inTransaction) => FindObject<T>(criteria);
         public virtual object FindObject(Type objectType, CriteriaOperator criteria) => GetObjects(objectType, criteria).Cast<object>().FirstOrDefault();
         public T FindObject<T>(CriteriaOperator criteria, bool inTransaction) => (T)FindObject(typeof(T), criteria, inTransaction);
         public virtual object FindObject(Type objectType, CriteriaOperator criteria, bool inTransaction) => FindObject(objectType, criteria);
