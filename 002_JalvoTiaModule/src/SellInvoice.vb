@@ -589,11 +589,10 @@ Public Class SellInvoice : Inherits BaseObject
                     ' The walk-in customer "0000" carries no balance.
                     If Value.MobileNumber <> "0000" Then
                         CustomerPreviousBalance = Value.FinalBalance
-                        calculatedeposit()
                     Else
                         CustomerPreviousBalance = 0
-                        calculatedeposit()
                     End If
+                    calculatedeposit()
                 End If
             End If
         End Set

@@ -22,6 +22,16 @@ Public Class SyncTests
         Return app
     End Function
 
+    ''' <summary>A central store in a file and a local application whose store starts as its copy.</summary>
+    Private Shared Function CentralAndLocalCopy() As (central As JalvoTiaWindowsFormsApplication, app As JalvoTiaWindowsFormsApplication)
+        Dim file = IO.Path.GetTempFileName()
+        IO.File.Delete(file)
+        Dim central = StartTests.StartApplication("Data Source=" & file)
+        IO.File.Copy(file, file & ".local")
+        Dim app = Local("Data Source=" & file, "Data Source=" & file & ".local")
+        Return (central, app)
+    End Function
+
     ''' <summary>
     ''' Runs an action while the windows it opens, on any thread, are closed; returns the message
     ''' boxes' texts once done (if given) holds for them.
@@ -96,11 +106,8 @@ Public Class SyncTests
     <Fact>
     Public Sub StartSyncCopiesEachKindOnceAndFlagsItLocally()
         ' The local store starts as a copy of the central one, so both know the same Admin (bookings need that).
-        Dim file = IO.Path.GetTempFileName()
-        IO.File.Delete(file)
-        Dim central = StartTests.StartApplication("Data Source=" & file)
-        IO.File.Copy(file, file & ".local")
-        Dim app = Local("Data Source=" & file, "Data Source=" & file & ".local")
+        Dim stores = CentralAndLocalCopy()
+        Dim central = stores.central, app = stores.app
         Dim os = app.CreateObjectSpace()
         Dim karim = os.CreateObject(Of Customer)()
         karim.BuyerName = "Karim"
@@ -189,11 +196,8 @@ Public Class SyncTests
     <Fact>
     Public Sub SyncInvoiceDataAndSyncStoreTransferStopAtARecordTheyCannotCopyAndFlagNone()
         ' As in the first test, both stores know the same Admin, so a copy would commit.
-        Dim file = IO.Path.GetTempFileName()
-        IO.File.Delete(file)
-        Dim central = StartTests.StartApplication("Data Source=" & file)
-        IO.File.Copy(file, file & ".local")
-        Dim app = Local("Data Source=" & file, "Data Source=" & file & ".local")
+        Dim stores = CentralAndLocalCopy()
+        Dim central = stores.central, app = stores.app
         Dim os = app.CreateObjectSpace()
         Dim walkIn = os.FindObject(Of Customer)(New BinaryOperator("MobileNumber", "0000"))
         Invoice(os, walkIn, Product(os, "P1", "Rice", 50)).Notes = "sold"
