@@ -28,13 +28,12 @@ namespace BelmeLix
             string backupFileName = license + "_db_" + dateKey;
             backupFileName = SimplifyName(backupFileName) + ".bak";
 
-            var tempPath = disk;
-            if (!Directory.Exists(tempPath))
+            if (!Directory.Exists(disk))
             {
-                Directory.CreateDirectory(tempPath);
+                Directory.CreateDirectory(disk);
             }
 
-            string backupBakPath = Path.Combine(tempPath, backupFileName);
+            string backupBakPath = Path.Combine(disk, backupFileName);
             // Only the extension is replaced; the folder may hold ".bak" in its name.
             string backupZipPath = Path.ChangeExtension(backupBakPath, ".zip");
 
@@ -99,7 +98,7 @@ namespace BelmeLix
             else
             {
                 // Save to Local Disk
-                Console.WriteLine(@"No internet connection. Backup file is saved in " + tempPath);
+                Console.WriteLine(@"No internet connection. Backup file is saved in " + disk);
             }
 
             // Delete Backup File
@@ -109,13 +108,13 @@ namespace BelmeLix
         }
 
 
-        private static async Task UploadFile(string backupZipPath, string license, string accessKey, string secreat,
+        private static async Task UploadFile(string backupZipPath, string license, string accessKey, string secret,
             string regionName)
         {
             // Slashes become underscores below, so each day gets its own folder under the bucket.
             var dateKey = DateTime.Now.ToString("d/M/yyyy");
 
-            var credentials = new BasicAWSCredentials(accessKey, secreat);
+            var credentials = new BasicAWSCredentials(accessKey, secret);
             var region = RegionEndpoint.GetBySystemName(regionName);
 
             using (var client = new AmazonS3Client(credentials, region))
