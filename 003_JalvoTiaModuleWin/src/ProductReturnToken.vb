@@ -25,7 +25,7 @@ Public Class ProductReturnToken
     ''' <summary>
     ''' Prints a credit token only for a customer with a positive balance.
     ''' </summary>
-    Private Sub ProductReturnToke_Execute(sender As Object, e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles CustomerCreditToken.Execute
+    Private Sub ProductReturnToken_Execute(sender As Object, e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles CustomerCreditToken.Execute
         Dim osettings As ProgramSettings = View.ObjectSpace.FindObject(Of ProgramSettings)(Nothing)
         Dim ocust As Customer = e.SelectedObjects(0)
         ' A zero or negative balance shows a message and prints no token.

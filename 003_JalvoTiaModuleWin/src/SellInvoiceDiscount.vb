@@ -51,16 +51,16 @@ Public Class SellInvoiceDiscount
         ' gives "0". ToString follows the current culture, so with a comma as the decimal
         ' separator the split finds no "." and the default is "0".
         strA = CurrentInvoice.Total.ToString.Split(CChar("."))
-        Dim Deciaml As String
+        Dim DecimalPart As String
         If strA.Length > 1 Then
-            Deciaml = "." + strA(1)
+            DecimalPart = "." + strA(1)
         Else
-            Deciaml = CStr(0)
+            DecimalPart = CStr(0)
         End If
 
         ' A cancelled or non-numeric entry makes the conversion fail and leaves temp at 0.
         On Error Resume Next
-        Dim temp As System.Double = CType(InputBox("Enter Fix Amount.", "Apply Fix", Deciaml), System.Double)
+        Dim temp As System.Double = CType(InputBox("Enter Fix Amount.", "Apply Fix", DecimalPart), System.Double)
         ' Zero leaves the discount unchanged; negative amounts are still written.
         If temp = 0 Then
             Exit Sub

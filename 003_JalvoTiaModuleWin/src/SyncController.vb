@@ -285,10 +285,10 @@ Partial Public Class SyncController
 
         Dim inv = objspace.GetObjects(Of SellInvoice)(New BinaryOperator("InvoiceSynced", False))
 
-        Dim clonninghelper As New CloneHelper(uow)
+        Dim cloninghelper As New CloneHelper(uow)
         For i = 0 To inv.Count - 1
 
-            Dim newinvoice = clonninghelper.Clone(inv(i), True)
+            Dim newinvoice = cloninghelper.Clone(inv(i), True)
             newinvoice.SpecialCustomerDiscount = inv(i).SpecialCustomerDiscount
             newinvoice.Discount = inv(i).Discount
             newinvoice.Deposit = inv(i).Deposit
@@ -336,11 +336,11 @@ Partial Public Class SyncController
 
         Dim items = objspace.GetObjects(Of PurchaseMemo)(New BinaryOperator("MemoSynced", False))
 
-        Dim clonninghelper As New CloneHelper(uow)
+        Dim cloninghelper As New CloneHelper(uow)
         For i = 0 To items.Count - 1
             Dim cachedobject = myObjSpace.GetObject(Of PurchaseMemo)(items(i))
 
-            Dim newmemo = clonninghelper.Clone(items(i), True)
+            Dim newmemo = cloninghelper.Clone(items(i), True)
             newmemo._employee = uow.FindObject(Of Employee)(New BinaryOperator("UserName", items(i).Employee.UserName))
             newmemo.Save()
         Next
@@ -514,11 +514,11 @@ Partial Public Class SyncController
 
         Dim items = objspace.GetObjects(Of ProductReturn)(New BinaryOperator("ProductReturnSynced", False))
 
-        Dim clonninghelper As New CloneHelper(uow)
+        Dim cloninghelper As New CloneHelper(uow)
         For i = 0 To items.Count - 1
             Dim cachedobject = myObjSpace.GetObject(Of ProductReturn)(items(i))
 
-            Dim newmemo = clonninghelper.Clone(items(i), True)
+            Dim newmemo = cloninghelper.Clone(items(i), True)
             newmemo.Save()
         Next
         Try
@@ -552,11 +552,11 @@ Partial Public Class SyncController
 
         Dim items = objspace.GetObjects(Of AdvanceBooking)(New BinaryOperator("BookingSynced", False))
 
-        Dim clonninghelper As New CloneHelper(uow)
+        Dim cloninghelper As New CloneHelper(uow)
         For i = 0 To items.Count - 1
             Dim cachedobject = myObjSpace.GetObject(Of AdvanceBooking)(items(i))
 
-            Dim newmemo = clonninghelper.Clone(items(i), True)
+            Dim newmemo = cloninghelper.Clone(items(i), True)
             newmemo._employee = uow.FindObject(Of Employee)(New BinaryOperator("UserName", items(i).Employee.UserName))
             newmemo.Save()
         Next
@@ -590,11 +590,11 @@ Partial Public Class SyncController
 
         Dim items = objspace.GetObjects(Of ReturntoDealer)(New BinaryOperator("ReturnToDealerSynced", False))
 
-        Dim clonninghelper As New CloneHelper(uow)
+        Dim cloninghelper As New CloneHelper(uow)
         For i = 0 To items.Count - 1
             Dim cachedobject = myObjSpace.GetObject(Of ReturntoDealer)(items(i))
 
-            Dim newmemo = clonninghelper.Clone(items(i), True)
+            Dim newmemo = cloninghelper.Clone(items(i), True)
             newmemo.Save()
         Next
         Try
@@ -629,11 +629,11 @@ Partial Public Class SyncController
 
         Dim items = objspace.GetObjects(Of Transaction)(New BinaryOperator("Synced", False))
 
-        Dim clonninghelper As New CloneHelper(uow)
+        Dim cloninghelper As New CloneHelper(uow)
         For i = 0 To items.Count - 1
             ' Unlike invoices, memos and bookings, no employee is remapped here; the clone is
             ' saved as produced.
-            Dim newmemo = clonninghelper.Clone(items(i), True)
+            Dim newmemo = cloninghelper.Clone(items(i), True)
             newmemo.Save()
         Next
         Try
@@ -666,9 +666,9 @@ Partial Public Class SyncController
 
         Dim items = objspace.GetObjects(Of AccountLedgerTransfer)(New BinaryOperator("Synced", False))
 
-        Dim clonninghelper As New CloneHelper(uow)
+        Dim cloninghelper As New CloneHelper(uow)
         For i = 0 To items.Count - 1
-            Dim newmemo = clonninghelper.Clone(items(i), True)
+            Dim newmemo = cloninghelper.Clone(items(i), True)
             newmemo.Save()
         Next
         Try
@@ -701,9 +701,9 @@ Partial Public Class SyncController
 
         Dim items = objspace.GetObjects(Of CashHandOver)(New BinaryOperator("Synced", False))
         MsgBox(items.Count)
-        Dim clonninghelper As New CloneHelper(uow)
+        Dim cloninghelper As New CloneHelper(uow)
         For i = 0 To items.Count - 1
-            Dim newmemo = clonninghelper.Clone(items(i), True)
+            Dim newmemo = cloninghelper.Clone(items(i), True)
             newmemo.Save()
         Next
         Try
@@ -736,9 +736,9 @@ Partial Public Class SyncController
 
         Dim items = objspace.GetObjects(Of PettyCash)(New BinaryOperator("Synced", False))
 
-        Dim clonninghelper As New CloneHelper(uow)
+        Dim cloninghelper As New CloneHelper(uow)
         For i = 0 To items.Count - 1
-            Dim newmemo = clonninghelper.Clone(items(i), True)
+            Dim newmemo = cloninghelper.Clone(items(i), True)
             newmemo.Save()
         Next
         Try

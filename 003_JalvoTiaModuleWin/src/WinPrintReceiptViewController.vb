@@ -74,8 +74,8 @@ Public Class WinPrintReceiptViewController
 
             ' The report's data source must implement ISupportCriteria, or this cast throws.
             ' The criteria limits the report to this one transaction.
-            Dim criteriabl = CType(report.DataSource, DevExpress.Persistent.Base.ReportsV2.ISupportCriteria)
-            criteriabl.Criteria = DevExpress.Data.Filtering.CriteriaOperator.Parse("Oid =?", otransaction.Oid)
+            Dim criteriable = CType(report.DataSource, DevExpress.Persistent.Base.ReportsV2.ISupportCriteria)
+            criteriable.Criteria = DevExpress.Data.Filtering.CriteriaOperator.Parse("Oid =?", otransaction.Oid)
 
             Dim rep As ReportsModuleV2 = ReportsModuleV2.FindReportsModule(Me.Application.Modules)
             If rep IsNot Nothing AndAlso rep.ReportsDataSourceHelper IsNot Nothing Then
