@@ -59,7 +59,7 @@ Public Class DatabaseBackupController
             Dim connstring As New System.Data.SqlClient.SqlConnectionStringBuilder(sett.LocalServerString)
             Dim databasename As String = Quoted(connstring.InitialCatalog)
             Dim ip As String = Quoted(connstring.DataSource)
-            Dim mypdw As String = Quoted(connstring.UserID)
+            Dim mylogin As String = Quoted(connstring.UserID)
             Dim mypw As String = Quoted(connstring.Password)
             Dim lic As String = My.Settings.lickey
 
@@ -69,14 +69,14 @@ Public Class DatabaseBackupController
             End If
 
             lic = Quoted(lic)
-            Dim arg5 As String = """" + "YOUR_AWS_ACCESS_KEY_ID" + """"
-            Dim arg99 As String = """" + "YOUR_AWS_SECRET_ACCESS_KEY" + """"
-            Dim arg6 As String = """" + "ap-southeast-1" + """"
+            Dim accessKey As String = """" + "YOUR_AWS_ACCESS_KEY_ID" + """"
+            Dim secretKey As String = """" + "YOUR_AWS_SECRET_ACCESS_KEY" + """"
+            Dim region As String = """" + "ap-southeast-1" + """"
             Dim backupfilePathExe As String = AppDomain.CurrentDomain.BaseDirectory() & "BelmeLix.exe"
             ' Arguments are positional: folder, database, server, user, password, licence, flag,
             ' two keys, region. Keep this order identical to the copied string, which differs only
             ' in the flag, False instead of True.
-            Process.Start(backupfilePathExe, folder + " " + databasename + " " + ip + " " + mypdw + " " + mypw + " " + lic + " " + "True" + " " + arg5 + " " + arg99 + " " + arg6)
+            Process.Start(backupfilePathExe, folder + " " + databasename + " " + ip + " " + mylogin + " " + mypw + " " + lic + " " + "True" + " " + accessKey + " " + secretKey + " " + region)
             ' Process.Start does not wait, so this confirms only the launch, not the finished
             ' backup.
             Application.ShowViewStrategy.ShowMessage("Backup process started.", InformationType.Success, 3000, InformationPosition.Top)
@@ -127,7 +127,7 @@ Public Class DatabaseBackupController
             Dim connstring As New System.Data.SqlClient.SqlConnectionStringBuilder(Application.ConnectionString)
             Dim databasename As String = Quoted(connstring.InitialCatalog)
             Dim ip As String = Quoted(connstring.DataSource)
-            Dim mypdw As String = Quoted(connstring.UserID)
+            Dim mylogin As String = Quoted(connstring.UserID)
             Dim mypw As String = Quoted(connstring.Password)
             Dim lic As String = My.Settings.lickey
 
@@ -136,12 +136,12 @@ Public Class DatabaseBackupController
             End If
 
             lic = Quoted(lic)
-            Dim arg5 As String = """" + "YOUR_AWS_ACCESS_KEY_ID" + """"
-            Dim arg99 As String = """" + "YOUR_AWS_SECRET_ACCESS_KEY" + """"
-            Dim arg6 As String = """" + "ap-southeast-1" + """"
-            Dim backupfilePathExe As String = folder + " " + databasename + " " + ip + " " + mypdw + " " + mypw + " " + lic + " " + "False" + " " + arg5 + " " + arg99 + " " + arg6
+            Dim accessKey As String = """" + "YOUR_AWS_ACCESS_KEY_ID" + """"
+            Dim secretKey As String = """" + "YOUR_AWS_SECRET_ACCESS_KEY" + """"
+            Dim region As String = """" + "ap-southeast-1" + """"
+            Dim backupArguments As String = folder + " " + databasename + " " + ip + " " + mylogin + " " + mypw + " " + lic + " " + "False" + " " + accessKey + " " + secretKey + " " + region
             ' Only the argument list is copied, quoted the same way, without the executable path.
-            Clipboard.SetText(backupfilePathExe)
+            Clipboard.SetText(backupArguments)
             Application.ShowViewStrategy.ShowMessage("Backup arguments has been copied to clipboard.", InformationType.Success, 3000, InformationPosition.Top)
         Catch ex As Exception
             Application.ShowViewStrategy.ShowMessage(ex.Message, InformationType.Error, 3000, InformationPosition.Top)

@@ -45,11 +45,11 @@ Partial Public Class FindLookupController
         End If
 
         Dim filter As FilterController = Frame.GetController(Of FilterController)()
-        Dim db = Me.ObjectSpace.GetObjectByKey(Of Employee)(SecuritySystem.CurrentUserId)
+        Dim currentEmployee = Me.ObjectSpace.GetObjectByKey(Of Employee)(SecuritySystem.CurrentUserId)
         If filter IsNot Nothing Then
             ' Both the program setting and the current employee's own switch must allow it.
             ' Otherwise searches use the default criteria and never auto-open.
-            If SellRecordAutomationInInvoice = True AndAlso db.DisableFilterAutomation = False Then
+            If SellRecordAutomationInInvoice = True AndAlso currentEmployee.DisableFilterAutomation = False Then
                 AddHandler filter.CustomBuildCriteria, AddressOf FilterController_CustomBuildCriteria
                 AddHandler filter.FullTextFilterAction.ExecuteCompleted, AddressOf SetFilterAction_ExecuteCompleted
             End If

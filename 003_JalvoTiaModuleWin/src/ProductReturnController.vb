@@ -42,8 +42,8 @@ Public Class ProductReturnController
         ' An item missing from the view, or one whose control is not a BaseEdit, is skipped
         ' silently.
         On Error Resume Next
-        Dim pdept As PropertyEditor = CType(CType(View, DetailView).FindItem(pe), PropertyEditor)
+        Dim editor As PropertyEditor = CType(CType(View, DetailView).FindItem(pe), PropertyEditor)
         ' Each call makes a new 16-point Verdana font for the control.
-        CType(pdept.Control, BaseEdit).Font = New Font("Verdana", 16)
+        CType(editor.Control, BaseEdit).Font = New Font("Verdana", 16)
     End Sub
 End Class

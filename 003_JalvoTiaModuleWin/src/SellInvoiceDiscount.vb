@@ -206,16 +206,16 @@ Public Class SellInvoiceDiscount
 
         Dim CurrentInvoice As SellInvoice = View.CurrentObject
         Dim os As DevExpress.ExpressApp.IObjectSpace = Application.CreateObjectSpace()
-        Dim newEmp As PettyCash = os.CreateObject(Of PettyCash)()
-        newEmp.Subject = "Invoice Ref: " + CurrentInvoice.MemoID
-        Dim dv As DevExpress.ExpressApp.DetailView = Application.CreateDetailView(os, newEmp)
+        Dim newExpense As PettyCash = os.CreateObject(Of PettyCash)()
+        newExpense.Subject = "Invoice Ref: " + CurrentInvoice.MemoID
+        Dim dv As DevExpress.ExpressApp.DetailView = Application.CreateDetailView(os, newExpense)
         e.View = dv
     End Sub
     Private Sub AddExpense_Execute(sender As Object, e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles AddExpense.Execute
-        Dim newEmp As PettyCash = e.PopupWindowViewCurrentObject
+        Dim newExpense As PettyCash = e.PopupWindowViewCurrentObject
         Dim CurrentInvoice As SellInvoice = View.CurrentObject
         ' Notes is overwritten, not appended, so only the latest expense amount is kept.
-        CurrentInvoice.Notes = "Expense Added Total Value = " & newEmp.Amount
+        CurrentInvoice.Notes = "Expense Added Total Value = " & newExpense.Amount
         View.Refresh()
     End Sub
 

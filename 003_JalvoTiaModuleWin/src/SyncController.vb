@@ -773,16 +773,16 @@ Partial Public Class SyncController
         Dim items = objspace.GetObjects(Of ReferralWithdraw)(New BinaryOperator("Synced", False))
 
         For i = 0 To items.Count - 1
-            Dim cashhandover = New ReferralWithdraw(uow)
-            cashhandover.Amount = items(i).Amount
-            cashhandover.Synced = True
-            cashhandover.WithdrawalDate = items(i).WithdrawalDate
+            Dim withdrawal = New ReferralWithdraw(uow)
+            withdrawal.Amount = items(i).Amount
+            withdrawal.Synced = True
+            withdrawal.WithdrawalDate = items(i).WithdrawalDate
             ' Referrals are matched by name within this unit of work, including ones created
             ' earlier in the same loop. A referral found this way keeps its remote details; only a
             ' missing one is created from the local data.
             Dim rf = uow.FindObject(Of Referral)(PersistentCriteriaEvaluationBehavior.InTransaction, New BinaryOperator("ReferralName", items(i).Referral.ReferralName))
             If rf IsNot Nothing Then
-                cashhandover.Referral = rf
+                withdrawal.Referral = rf
             Else
                 Dim newrf As New Referral(uow)
                 newrf.ReferralID = items(i).Referral.ReferralID
@@ -791,7 +791,7 @@ Partial Public Class SyncController
                 newrf.MobileNumber = items(i).Referral.MobileNumber
                 newrf.CommissionType = items(i).Referral.CommissionType
                 newrf.CommissionValue = items(i).Referral.CommissionValue
-                cashhandover.Referral = newrf
+                withdrawal.Referral = newrf
             End If
         Next
 

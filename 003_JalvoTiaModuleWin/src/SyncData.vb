@@ -76,9 +76,9 @@ Partial Public Class SyncData
                 If collection(i).category IsNot Nothing Then
                     ' InTransaction also searches categories created earlier in this unit of work,
                     ' so two products that name the same new category share one Category row.
-                    Dim prod As Category = mySession.FindObject(Of Category)(PersistentCriteriaEvaluationBehavior.InTransaction, CriteriaOperator.Parse("CategoryName=?", collection(i).Category.CategoryName))
-                    If prod IsNot Nothing Then
-                        p.Category = prod
+                    Dim cat As Category = mySession.FindObject(Of Category)(PersistentCriteriaEvaluationBehavior.InTransaction, CriteriaOperator.Parse("CategoryName=?", collection(i).Category.CategoryName))
+                    If cat IsNot Nothing Then
+                        p.Category = cat
                     Else
                         Dim newcat As New Category(mySession)
                         newcat.CategoryName = collection(i).Category.CategoryName
@@ -104,13 +104,13 @@ Partial Public Class SyncData
                 p.Name = collection(i).Name
                 p.BarCodeID = collection(i).barcodeid
                 If collection(i).category IsNot Nothing Then
-                    Dim prod As Category = mySession.FindObject(Of Category)(PersistentCriteriaEvaluationBehavior.InTransaction, CriteriaOperator.Parse("CategoryName=?", collection(i).Category.CategoryName))
-                    If prod IsNot Nothing Then
-                        p.Category = prod
+                    Dim cat As Category = mySession.FindObject(Of Category)(PersistentCriteriaEvaluationBehavior.InTransaction, CriteriaOperator.Parse("CategoryName=?", collection(i).Category.CategoryName))
+                    If cat IsNot Nothing Then
+                        p.Category = cat
                     Else
-                        prod = New Category(mySession)
-                        prod.CategoryName = collection(i).Category.CategoryName
-                        p.Category = prod
+                        cat = New Category(mySession)
+                        cat.CategoryName = collection(i).Category.CategoryName
+                        p.Category = cat
                     End If
                 End If
                 p.SellRate = collection(i).SellRate

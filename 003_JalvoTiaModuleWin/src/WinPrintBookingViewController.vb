@@ -69,8 +69,8 @@ Public Class WinPrintBookingViewController
             Return
         End If
         ' The report template is chosen by the display name stored in settings.
-        Dim os As IReportDataV2 = ObjectSpace.FindObject(Of ReportDataV2)(DevExpress.Data.Filtering.CriteriaOperator.Parse("[DisplayName] = ?", osettings.BookingDisplayName))
-        Dim report As XtraReport = ReportDataProvider.ReportsStorage.LoadReport(os)
+        Dim reportData As IReportDataV2 = ObjectSpace.FindObject(Of ReportDataV2)(DevExpress.Data.Filtering.CriteriaOperator.Parse("[DisplayName] = ?", osettings.BookingDisplayName))
+        Dim report As XtraReport = ReportDataProvider.ReportsStorage.LoadReport(reportData)
 
         ' The booking report must declare a parameter named "oid". It selects the one booking
         ' to show.

@@ -66,8 +66,8 @@ Public Class WinPrintInvoiceViewController
         ' option fails on Nothing.
         Dim osettings As ProgramSettings = Me.ObjectSpace.FindObject(Of ProgramSettings)(Nothing)
         If osettings.PrintInvoiceOption <> ProgramSettings.invoiceprintoption.DoNotPrint Then
-            Dim os As IReportDataV2 = ObjectSpace.FindObject(Of ReportDataV2)(DevExpress.Data.Filtering.CriteriaOperator.Parse("[DisplayName] = ?", osettings.InvoiceDisplayName))
-            Dim report As XtraReport = ReportDataProvider.ReportsStorage.LoadReport(os)
+            Dim reportData As IReportDataV2 = ObjectSpace.FindObject(Of ReportDataV2)(DevExpress.Data.Filtering.CriteriaOperator.Parse("[DisplayName] = ?", osettings.InvoiceDisplayName))
+            Dim report As XtraReport = ReportDataProvider.ReportsStorage.LoadReport(reportData)
 
             ' The report's data source must implement ISupportCriteria, or this cast throws.
             ' The criteria limits the report to this one invoice.

@@ -69,8 +69,8 @@ Public Class WinPrintReceiptViewController
         Dim osettings As ProgramSettings = Me.ObjectSpace.FindObject(Of ProgramSettings)(Nothing)
         If osettings.PrintInvoiceOption <> ProgramSettings.invoiceprintoption.DoNotPrint Then
 
-            Dim os As IReportDataV2 = ObjectSpace.FindObject(Of ReportDataV2)(DevExpress.Data.Filtering.CriteriaOperator.Parse("[DisplayName] = ?", osettings.ReceiptDisplayName))
-            Dim report As XtraReport = ReportDataProvider.ReportsStorage.LoadReport(os)
+            Dim reportData As IReportDataV2 = ObjectSpace.FindObject(Of ReportDataV2)(DevExpress.Data.Filtering.CriteriaOperator.Parse("[DisplayName] = ?", osettings.ReceiptDisplayName))
+            Dim report As XtraReport = ReportDataProvider.ReportsStorage.LoadReport(reportData)
 
             ' The report's data source must implement ISupportCriteria, or this cast throws.
             ' The criteria limits the report to this one transaction.
