@@ -79,18 +79,18 @@ Public Class SellInvoiceFontIncrease
         Dim totalCashPaidPropertyEditor As PropertyEditor = CType(CType(View, DetailView).FindItem("TotalCashPaid"), PropertyEditor)
         Dim totalCashPaidTextEdit As DevExpress.XtraEditors.TextEdit = CType(totalCashPaidPropertyEditor.Control, DevExpress.XtraEditors.TextEdit)
         If totalCashPaidTextEdit IsNot Nothing Then
-            CType(totalCashPaidPropertyEditor.Control, DevExpress.XtraEditors.TextEdit).Font = New Font("Verdana", 18)
+            totalCashPaidTextEdit.Font = New Font("Verdana", 18)
             If totalCashPaidTextEdit.MaskBox IsNot Nothing Then
-                AddHandler CType(totalCashPaidPropertyEditor.Control, DevExpress.XtraEditors.TextEdit).MaskBox.Enter, AddressOf discountmaskbox_enter
+                AddHandler totalCashPaidTextEdit.MaskBox.Enter, AddressOf discountmaskbox_enter
             End If
 
         End If
         Dim ChangeCalculatedPropertyEditor As PropertyEditor = CType(CType(View, DetailView).FindItem("ChangeCalculated"), PropertyEditor)
         Dim ChangeCalculatedTextEdit As DevExpress.XtraEditors.TextEdit = CType(ChangeCalculatedPropertyEditor.Control, DevExpress.XtraEditors.TextEdit)
         If ChangeCalculatedTextEdit IsNot Nothing Then
-            CType(ChangeCalculatedPropertyEditor.Control, DevExpress.XtraEditors.TextEdit).Font = New Font("Verdana", 18)
+            ChangeCalculatedTextEdit.Font = New Font("Verdana", 18)
             If ChangeCalculatedTextEdit.MaskBox IsNot Nothing Then
-                AddHandler CType(ChangeCalculatedPropertyEditor.Control, DevExpress.XtraEditors.TextEdit).MaskBox.Enter, AddressOf discountmaskbox_enter
+                AddHandler ChangeCalculatedTextEdit.MaskBox.Enter, AddressOf discountmaskbox_enter
             End If
 
         End If

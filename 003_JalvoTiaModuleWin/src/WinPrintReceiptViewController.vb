@@ -87,10 +87,10 @@ Public Class WinPrintReceiptViewController
                     ' KeyPreview lets the form see KeyDown before the focused control, so
                     ' Enter prints wherever the focus is. Both preview forms are hooked
                     ' because either one may be displayed.
-                    CType(printtool.PreviewForm, Form).KeyPreview = True
-                    CType(printtool.PreviewRibbonForm, Form).KeyPreview = True
-                    AddHandler CType(printtool.PreviewForm, Control).KeyDown, AddressOf printtool_keydown
-                    AddHandler CType(printtool.PreviewRibbonForm, Control).KeyDown, AddressOf printtoolribbon_keydown
+                    printtool.PreviewForm.KeyPreview = True
+                    printtool.PreviewRibbonForm.KeyPreview = True
+                    AddHandler printtool.PreviewForm.KeyDown, AddressOf printtool_keydown
+                    AddHandler printtool.PreviewRibbonForm.KeyDown, AddressOf printtoolribbon_keydown
                     ' The dialog is modal, so the SMS step below waits until the preview is
                     ' closed.
                     printtool.ShowPreviewDialog()
