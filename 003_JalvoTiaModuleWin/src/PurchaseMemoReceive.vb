@@ -25,7 +25,7 @@ Public Class PurchaseMemoReceive
     ''' <param name="disposing">true if managed resources should be disposed; otherwise, false.</param>
     <System.Diagnostics.DebuggerNonUserCode()>
     Protected Overrides Sub Dispose(disposing As Boolean)
-        If disposing AndAlso If(components IsNot Nothing, True, False) Then
+        If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
         End If
         MyBase.Dispose(disposing)
