@@ -12,12 +12,12 @@ Public Class DigitalClock
 
     Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
 
-        ' 16.1. gets the current time and change the value in the digital gauge
+        ' gets the current time and change the value in the digital gauge
         UpdateTime()
 
     End Sub
 
-    '16.2. "UpdateTime" will gets the current time from the computer system
+    ' "UpdateTime" will gets the current time from the computer system
     ' and shows in the digital gauge as changing the value 
     Public Sub UpdateTime()
 
@@ -28,7 +28,7 @@ Public Class DigitalClock
 
     End Sub
 
-    '16.3. gets the length of the given string
+    ' gets the length of the given string
     ' ( colon symbol will be avoid by this way ) 
     Public Function GetStringLength(ByVal str As String) As Integer
 
