@@ -51,16 +51,16 @@ Public Class SellInvoiceDiscount
         ' gives "0". ToString follows the current culture, so with a comma as the decimal
         ' separator the split finds no "." and the default is "0".
         strA = CurrentInvoice.Total.ToString.Split(CChar("."))
-        Dim Deciaml As String
+        Dim DecimalPart As String
         If strA.Length > 1 Then
-            Deciaml = "." + strA(1)
+            DecimalPart = "." + strA(1)
         Else
-            Deciaml = CStr(0)
+            DecimalPart = CStr(0)
         End If
 
         ' A cancelled or non-numeric entry makes the conversion fail and leaves temp at 0.
         On Error Resume Next
-        Dim temp As System.Double = CType(InputBox("Enter Fix Amount.", "Apply Fix", Deciaml), System.Double)
+        Dim temp As System.Double = CType(InputBox("Enter Fix Amount.", "Apply Fix", DecimalPart), System.Double)
         ' Zero leaves the discount unchanged; negative amounts are still written.
         If temp = 0 Then
             Exit Sub
@@ -206,16 +206,16 @@ Public Class SellInvoiceDiscount
 
         Dim CurrentInvoice As SellInvoice = View.CurrentObject
         Dim os As DevExpress.ExpressApp.IObjectSpace = Application.CreateObjectSpace()
-        Dim newEmp As PettyCash = os.CreateObject(Of PettyCash)()
-        newEmp.Subject = "Invoice Ref: " + CurrentInvoice.MemoID
-        Dim dv As DevExpress.ExpressApp.DetailView = Application.CreateDetailView(os, newEmp)
+        Dim newExpense As PettyCash = os.CreateObject(Of PettyCash)()
+        newExpense.Subject = "Invoice Ref: " + CurrentInvoice.MemoID
+        Dim dv As DevExpress.ExpressApp.DetailView = Application.CreateDetailView(os, newExpense)
         e.View = dv
     End Sub
     Private Sub AddExpense_Execute(sender As Object, e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles AddExpense.Execute
-        Dim newEmp As PettyCash = e.PopupWindowViewCurrentObject
+        Dim newExpense As PettyCash = e.PopupWindowViewCurrentObject
         Dim CurrentInvoice As SellInvoice = View.CurrentObject
         ' Notes is overwritten, not appended, so only the latest expense amount is kept.
-        CurrentInvoice.Notes = "Expense Added Total Value = " & newEmp.Amount
+        CurrentInvoice.Notes = "Expense Added Total Value = " & newExpense.Amount
         View.Refresh()
     End Sub
 

@@ -285,10 +285,10 @@ Partial Public Class SyncController
 
         Dim inv = objspace.GetObjects(Of SellInvoice)(New BinaryOperator("InvoiceSynced", False))
 
-        Dim clonninghelper As New CloneHelper(uow)
+        Dim cloninghelper As New CloneHelper(uow)
         For i = 0 To inv.Count - 1
 
-            Dim newinvoice = clonninghelper.Clone(inv(i), True)
+            Dim newinvoice = cloninghelper.Clone(inv(i), True)
             newinvoice.SpecialCustomerDiscount = inv(i).SpecialCustomerDiscount
             newinvoice.Discount = inv(i).Discount
             newinvoice.Deposit = inv(i).Deposit
@@ -336,11 +336,11 @@ Partial Public Class SyncController
 
         Dim items = objspace.GetObjects(Of PurchaseMemo)(New BinaryOperator("MemoSynced", False))
 
-        Dim clonninghelper As New CloneHelper(uow)
+        Dim cloninghelper As New CloneHelper(uow)
         For i = 0 To items.Count - 1
             Dim cachedobject = myObjSpace.GetObject(Of PurchaseMemo)(items(i))
 
-            Dim newmemo = clonninghelper.Clone(items(i), True)
+            Dim newmemo = cloninghelper.Clone(items(i), True)
             newmemo._employee = uow.FindObject(Of Employee)(New BinaryOperator("UserName", items(i).Employee.UserName))
             newmemo.Save()
         Next
@@ -514,11 +514,11 @@ Partial Public Class SyncController
 
         Dim items = objspace.GetObjects(Of ProductReturn)(New BinaryOperator("ProductReturnSynced", False))
 
-        Dim clonninghelper As New CloneHelper(uow)
+        Dim cloninghelper As New CloneHelper(uow)
         For i = 0 To items.Count - 1
             Dim cachedobject = myObjSpace.GetObject(Of ProductReturn)(items(i))
 
-            Dim newmemo = clonninghelper.Clone(items(i), True)
+            Dim newmemo = cloninghelper.Clone(items(i), True)
             newmemo.Save()
         Next
         Try
@@ -552,11 +552,11 @@ Partial Public Class SyncController
 
         Dim items = objspace.GetObjects(Of AdvanceBooking)(New BinaryOperator("BookingSynced", False))
 
-        Dim clonninghelper As New CloneHelper(uow)
+        Dim cloninghelper As New CloneHelper(uow)
         For i = 0 To items.Count - 1
             Dim cachedobject = myObjSpace.GetObject(Of AdvanceBooking)(items(i))
 
-            Dim newmemo = clonninghelper.Clone(items(i), True)
+            Dim newmemo = cloninghelper.Clone(items(i), True)
             newmemo._employee = uow.FindObject(Of Employee)(New BinaryOperator("UserName", items(i).Employee.UserName))
             newmemo.Save()
         Next
@@ -590,11 +590,11 @@ Partial Public Class SyncController
 
         Dim items = objspace.GetObjects(Of ReturntoDealer)(New BinaryOperator("ReturnToDealerSynced", False))
 
-        Dim clonninghelper As New CloneHelper(uow)
+        Dim cloninghelper As New CloneHelper(uow)
         For i = 0 To items.Count - 1
             Dim cachedobject = myObjSpace.GetObject(Of ReturntoDealer)(items(i))
 
-            Dim newmemo = clonninghelper.Clone(items(i), True)
+            Dim newmemo = cloninghelper.Clone(items(i), True)
             newmemo.Save()
         Next
         Try
@@ -629,11 +629,11 @@ Partial Public Class SyncController
 
         Dim items = objspace.GetObjects(Of Transaction)(New BinaryOperator("Synced", False))
 
-        Dim clonninghelper As New CloneHelper(uow)
+        Dim cloninghelper As New CloneHelper(uow)
         For i = 0 To items.Count - 1
             ' Unlike invoices, memos and bookings, no employee is remapped here; the clone is
             ' saved as produced.
-            Dim newmemo = clonninghelper.Clone(items(i), True)
+            Dim newmemo = cloninghelper.Clone(items(i), True)
             newmemo.Save()
         Next
         Try
@@ -666,9 +666,9 @@ Partial Public Class SyncController
 
         Dim items = objspace.GetObjects(Of AccountLedgerTransfer)(New BinaryOperator("Synced", False))
 
-        Dim clonninghelper As New CloneHelper(uow)
+        Dim cloninghelper As New CloneHelper(uow)
         For i = 0 To items.Count - 1
-            Dim newmemo = clonninghelper.Clone(items(i), True)
+            Dim newmemo = cloninghelper.Clone(items(i), True)
             newmemo.Save()
         Next
         Try
@@ -701,9 +701,9 @@ Partial Public Class SyncController
 
         Dim items = objspace.GetObjects(Of CashHandOver)(New BinaryOperator("Synced", False))
         MsgBox(items.Count)
-        Dim clonninghelper As New CloneHelper(uow)
+        Dim cloninghelper As New CloneHelper(uow)
         For i = 0 To items.Count - 1
-            Dim newmemo = clonninghelper.Clone(items(i), True)
+            Dim newmemo = cloninghelper.Clone(items(i), True)
             newmemo.Save()
         Next
         Try
@@ -736,9 +736,9 @@ Partial Public Class SyncController
 
         Dim items = objspace.GetObjects(Of PettyCash)(New BinaryOperator("Synced", False))
 
-        Dim clonninghelper As New CloneHelper(uow)
+        Dim cloninghelper As New CloneHelper(uow)
         For i = 0 To items.Count - 1
-            Dim newmemo = clonninghelper.Clone(items(i), True)
+            Dim newmemo = cloninghelper.Clone(items(i), True)
             newmemo.Save()
         Next
         Try
@@ -773,16 +773,16 @@ Partial Public Class SyncController
         Dim items = objspace.GetObjects(Of ReferralWithdraw)(New BinaryOperator("Synced", False))
 
         For i = 0 To items.Count - 1
-            Dim cashhandover = New ReferralWithdraw(uow)
-            cashhandover.Amount = items(i).Amount
-            cashhandover.Synced = True
-            cashhandover.WithdrawalDate = items(i).WithdrawalDate
+            Dim withdrawal = New ReferralWithdraw(uow)
+            withdrawal.Amount = items(i).Amount
+            withdrawal.Synced = True
+            withdrawal.WithdrawalDate = items(i).WithdrawalDate
             ' Referrals are matched by name within this unit of work, including ones created
             ' earlier in the same loop. A referral found this way keeps its remote details; only a
             ' missing one is created from the local data.
             Dim rf = uow.FindObject(Of Referral)(PersistentCriteriaEvaluationBehavior.InTransaction, New BinaryOperator("ReferralName", items(i).Referral.ReferralName))
             If rf IsNot Nothing Then
-                cashhandover.Referral = rf
+                withdrawal.Referral = rf
             Else
                 Dim newrf As New Referral(uow)
                 newrf.ReferralID = items(i).Referral.ReferralID
@@ -791,7 +791,7 @@ Partial Public Class SyncController
                 newrf.MobileNumber = items(i).Referral.MobileNumber
                 newrf.CommissionType = items(i).Referral.CommissionType
                 newrf.CommissionValue = items(i).Referral.CommissionValue
-                cashhandover.Referral = newrf
+                withdrawal.Referral = newrf
             End If
         Next
 

@@ -66,8 +66,8 @@ Public Class WinPrintInvoiceViewController
         ' option fails on Nothing.
         Dim osettings As ProgramSettings = Me.ObjectSpace.FindObject(Of ProgramSettings)(Nothing)
         If osettings.PrintInvoiceOption <> ProgramSettings.invoiceprintoption.DoNotPrint Then
-            Dim os As IReportDataV2 = ObjectSpace.FindObject(Of ReportDataV2)(DevExpress.Data.Filtering.CriteriaOperator.Parse("[DisplayName] = ?", osettings.InvoiceDisplayName))
-            Dim report As XtraReport = ReportDataProvider.ReportsStorage.LoadReport(os)
+            Dim reportData As IReportDataV2 = ObjectSpace.FindObject(Of ReportDataV2)(DevExpress.Data.Filtering.CriteriaOperator.Parse("[DisplayName] = ?", osettings.InvoiceDisplayName))
+            Dim report As XtraReport = ReportDataProvider.ReportsStorage.LoadReport(reportData)
 
             ' The report's data source must implement ISupportCriteria, or this cast throws.
             ' The criteria limits the report to this one invoice.
@@ -85,10 +85,10 @@ Public Class WinPrintInvoiceViewController
                     ' KeyPreview lets the form see KeyDown before the focused control, so
                     ' Enter prints wherever the focus is. Both preview forms are hooked
                     ' because either one may be the one displayed.
-                    CType(printtool.PreviewForm, Form).KeyPreview = True
-                    CType(printtool.PreviewRibbonForm, Form).KeyPreview = True
-                    AddHandler CType(printtool.PreviewForm, Control).KeyDown, AddressOf printtool_keydown
-                    AddHandler CType(printtool.PreviewRibbonForm, Control).KeyDown, AddressOf printtoolribbon_keydown
+                    printtool.PreviewForm.KeyPreview = True
+                    printtool.PreviewRibbonForm.KeyPreview = True
+                    AddHandler printtool.PreviewForm.KeyDown, AddressOf printtool_keydown
+                    AddHandler printtool.PreviewRibbonForm.KeyDown, AddressOf printtoolribbon_keydown
                     ' The dialog is modal, so the SMS step below waits until the preview is
                     ' closed.
                     printtool.ShowPreviewDialog()

@@ -69,13 +69,13 @@ Public Class WinPrintReceiptViewController
         Dim osettings As ProgramSettings = Me.ObjectSpace.FindObject(Of ProgramSettings)(Nothing)
         If osettings.PrintInvoiceOption <> ProgramSettings.invoiceprintoption.DoNotPrint Then
 
-            Dim os As IReportDataV2 = ObjectSpace.FindObject(Of ReportDataV2)(DevExpress.Data.Filtering.CriteriaOperator.Parse("[DisplayName] = ?", osettings.ReceiptDisplayName))
-            Dim report As XtraReport = ReportDataProvider.ReportsStorage.LoadReport(os)
+            Dim reportData As IReportDataV2 = ObjectSpace.FindObject(Of ReportDataV2)(DevExpress.Data.Filtering.CriteriaOperator.Parse("[DisplayName] = ?", osettings.ReceiptDisplayName))
+            Dim report As XtraReport = ReportDataProvider.ReportsStorage.LoadReport(reportData)
 
             ' The report's data source must implement ISupportCriteria, or this cast throws.
             ' The criteria limits the report to this one transaction.
-            Dim criteriabl = CType(report.DataSource, DevExpress.Persistent.Base.ReportsV2.ISupportCriteria)
-            criteriabl.Criteria = DevExpress.Data.Filtering.CriteriaOperator.Parse("Oid =?", otransaction.Oid)
+            Dim criteriable = CType(report.DataSource, DevExpress.Persistent.Base.ReportsV2.ISupportCriteria)
+            criteriable.Criteria = DevExpress.Data.Filtering.CriteriaOperator.Parse("Oid =?", otransaction.Oid)
 
             Dim rep As ReportsModuleV2 = ReportsModuleV2.FindReportsModule(Me.Application.Modules)
             If rep IsNot Nothing AndAlso rep.ReportsDataSourceHelper IsNot Nothing Then
@@ -87,10 +87,10 @@ Public Class WinPrintReceiptViewController
                     ' KeyPreview lets the form see KeyDown before the focused control, so
                     ' Enter prints wherever the focus is. Both preview forms are hooked
                     ' because either one may be displayed.
-                    CType(printtool.PreviewForm, Form).KeyPreview = True
-                    CType(printtool.PreviewRibbonForm, Form).KeyPreview = True
-                    AddHandler CType(printtool.PreviewForm, Control).KeyDown, AddressOf printtool_keydown
-                    AddHandler CType(printtool.PreviewRibbonForm, Control).KeyDown, AddressOf printtoolribbon_keydown
+                    printtool.PreviewForm.KeyPreview = True
+                    printtool.PreviewRibbonForm.KeyPreview = True
+                    AddHandler printtool.PreviewForm.KeyDown, AddressOf printtool_keydown
+                    AddHandler printtool.PreviewRibbonForm.KeyDown, AddressOf printtoolribbon_keydown
                     ' The dialog is modal, so the SMS step below waits until the preview is
                     ' closed.
                     printtool.ShowPreviewDialog()
