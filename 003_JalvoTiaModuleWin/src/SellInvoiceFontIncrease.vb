@@ -143,7 +143,7 @@ Public Class SellInvoiceFontIncrease
         Dim listView1 As DevExpress.ExpressApp.ListView = listPropertyEditorText.ListView
         Dim gridListEditor1 As GridListEditor = CType(listView1.Editor, GridListEditor)
         Dim gridView As XafGridView = CType(gridListEditor1.GridView, XafGridView)
-        gridView.FocusedRowHandle = -2147483647
+        gridView.FocusedRowHandle = DevExpress.XtraGrid.GridControl.NewItemRowHandle
         gridView.ClearSelection()
         gridView.ShowEditor()
     End Sub

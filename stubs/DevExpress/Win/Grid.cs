@@ -27,6 +27,7 @@ namespace DevExpress.XtraGrid.Views.Base {
 namespace DevExpress.XtraGrid {
     /// <summary>The grid control: a DataGridView in virtual mode whose cells come from its GridView.</summary>
     public class GridControl : DataGridView {
+        public const int InvalidRowHandle = -2147483648, NewItemRowHandle = -2147483647;
         public GridControl() { VirtualMode = true; AllowUserToAddRows = false; AllowUserToDeleteRows = false; AllowUserToResizeRows = false; SelectionMode = DataGridViewSelectionMode.FullRowSelect; BackgroundColor = SystemColors.Window; }
         public GridView MainView { get; internal set; }
     }
@@ -49,11 +50,10 @@ namespace DevExpress.XtraGrid.Views.Grid {
 
     /// <summary>
     /// Rows (in the order shown, row handle = index) with a column per visible member of the row type. Cells are read and
-    /// written through the members, headless or in the GridControl it makes. InvalidRowHandle / NewItemRowHandle focus no row.
+    /// written through the members, headless or in the GridControl it makes. GridControl's InvalidRowHandle / NewItemRowHandle focus no row.
     /// </summary>
     public class GridView {
-        public const int InvalidRowHandle = -2147483648, NewItemRowHandle = -2147483647;
-        List<object> rows; int focused = InvalidRowHandle; bool sortAscending = true; string sortField;
+        List<object> rows; int focused = GridControl.InvalidRowHandle; bool sortAscending = true; string sortField;
         readonly List<INotifyPropertyChanged> watched = new List<INotifyPropertyChanged>();
         public GridView() { foreach (var a in Appearance.All) a.Changed += (s, e) => ApplyAppearance(); }
         public object DataSource { get; set; }
