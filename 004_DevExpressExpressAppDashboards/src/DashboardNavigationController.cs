@@ -40,7 +40,7 @@ namespace DevExpress.ExpressApp.Dashboards {
                     else {
                         // Stores the dashboard key as a string so the shortcut can reopen the
                         // object in any later object space.
-                        ViewShortcut viewShortcut = new ViewShortcut("DashboardViewer_DetailView", objectSpace.GetKeyValueAsString(dataObject));
+                        ViewShortcut viewShortcut = new ViewShortcut(DashboardsModule.DashboardDetailViewName, objectSpace.GetKeyValueAsString(dataObject));
                         e.NavigationItem.Data = viewShortcut;
                     }
                 }

@@ -18,7 +18,7 @@ namespace DevExpress.ExpressApp.Dashboards {
             if(modelBOModel != null && dataClassInfo != null) {
                 // Writes the DefaultDetailView helper value directly, making the dashboard viewer
                 // the default detail view for the class.
-                dataClassInfo.SetValue(ModelValuePersistentPathCalculator.GetHelperValueName("DefaultDetailView"), "DashboardViewer_DetailView");
+                dataClassInfo.SetValue(ModelValuePersistentPathCalculator.GetHelperValueName("DefaultDetailView"), DashboardsModule.DashboardDetailViewName);
             }
         }
         public DashboardsClassNodesGenerator(DashboardsModule module) {

@@ -14,7 +14,7 @@ namespace DevExpress.ExpressApp.Dashboards {
         private static IModelDetailView AddDetailView(IModelViews modelViews, IModelClass dataModelClass) {
             // The view id must match the one used by the navigation controller, the default detail
             // view setting and the domain logic.
-            IModelDetailView dashboardViewerDetailView = modelViews.AddNode<IModelDetailView>("DashboardViewer_DetailView");
+            IModelDetailView dashboardViewerDetailView = modelViews.AddNode<IModelDetailView>(DashboardsModule.DashboardDetailViewName);
             dashboardViewerDetailView.ModelClass = dataModelClass;
             // Empty caption so the window title comes from ObjectCaptionFormat, i.e. the dashboard
             // Title.
@@ -26,7 +26,7 @@ namespace DevExpress.ExpressApp.Dashboards {
             if(modelMainGroup != null) {
                 // Drops the generated layout so the viewer is the only element in the Main group.
                 modelMainGroup.ClearNodes();
-                IModelLayoutViewItem modelLayoutViewItem = modelMainGroup.AddNode<IModelLayoutViewItem>("DashboardViewer");
+                IModelLayoutViewItem modelLayoutViewItem = modelMainGroup.AddNode<IModelLayoutViewItem>(DashboardsModule.DashboardViewItemId);
                 modelLayoutViewItem.Index = 0;
                 // No view item is bound here; the DashboardViewer item is expected to be supplied
                 // elsewhere by that id.

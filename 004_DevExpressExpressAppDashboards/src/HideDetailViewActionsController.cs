@@ -56,7 +56,7 @@ namespace DevExpress.ExpressApp.Dashboards
         {
             // Restricts this controller to the dashboard viewer view, so other detail views of the
             // same class keep editing actions.
-            TargetViewId = "DashboardViewer_DetailView";
+            TargetViewId = DashboardsModule.DashboardDetailViewName;
         }
     }
 }

@@ -11,7 +11,7 @@ namespace DevExpress.ExpressApp.Dashboards {
         /// </summary>
         public static IModelView Get_View(IModelDashboardNavigationItem navigationItem) {
             // Returns null if the DashboardViewer_DetailView node is absent from the model.
-            return navigationItem.Application.Views["DashboardViewer_DetailView"];
+            return navigationItem.Application.Views[DashboardsModule.DashboardDetailViewName];
         }
     }
 }
