@@ -105,7 +105,7 @@ namespace DevExpress.ExpressApp {
                 if (t != null && !exportedTypes.Contains(t)) { exportedTypes.Add(t); TypesInfo.RegisterEntity(t); }
             foreach (var m in Modules) m.CustomizeTypesInfo(TypesInfo);
             foreach (var t in Modules.SelectMany(m => m.GetControllerTypes())) if (!controllerTypes.Contains(t)) controllerTypes.Add(t);
-            // A framework controller that a platform module's descendant replaces (ReportServiceController by WinReportServiceController, 004's NewDashboardController by
+            // A framework controller that a platform module's descendant replaces (ReportServiceController by WinReportServiceController, the dashboards module's NewDashboardController by
             // the WinForms dashboards module's) is not made twice.
             bool Framework(Type t) => t.Namespace?.StartsWith("DevExpress.") == true;
             controllerTypes.RemoveAll(t => Framework(t) && controllerTypes.Any(d => d != t && Framework(d) && t.IsAssignableFrom(d)));

@@ -1,4 +1,4 @@
-// Stand-in for XAF's ReportsV2 storage, the dashboard data contract (DashboardCommon kept plain), the BaseImpl classes the code names, and the helpers the dashboards module (004) calls.
+// Stand-in for XAF's ReportsV2 storage, the dashboard data contract (DashboardCommon kept plain), the BaseImpl classes the code names, and the helpers the dashboards module calls.
 using System;
 using System.Collections;
 using System.Collections.Generic;
