@@ -45,7 +45,6 @@ Public Class Program
         ' Refer to the https://docs.devexpress.com/eXpressAppFramework/DevExpress.ExpressApp.Win.WinApplication._members topic for examples of how to handle startup exceptions.
         ' To avoid exceptions after the application starts, handle BaseApplication.CustomHandleException, DevExpress.ExpressApp.Actions.ActionBase.CustomHandleException, etc. events.
         ' E.g. see https://docs.devexpress.com/eXpressAppFramework/DevExpress.ExpressApp.BaseApplication.CustomHandleException.
-200:
         ' Setup must finish before Start. A failure in either is passed to HandleException instead
         ' of ending Main unhandled.
         Try

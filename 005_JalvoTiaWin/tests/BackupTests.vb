@@ -4,7 +4,7 @@ Imports DevExpress.ExpressApp.Actions
 Imports Xunit
 
 ''' <summary>
-''' Perform Backup Now and Copy Backup Arguments (J56, J57) in the program's main window: without a
+''' Perform Backup Now and Copy Backup Arguments in the program's main window: without a
 ''' licence each shows the subscription message, and no folder dialog, launch or copy follows.
 ''' </summary>
 Public Class BackupTests

@@ -8,7 +8,7 @@ Imports JalvoTia.Module
 Imports Xunit
 
 ''' <summary>
-''' The actions of 002's controllers (J06 to J42), run on the program's application as its
+''' The actions of 002's controllers, run on the program's application as its
 ''' windows run them: views in windows, selections, popups accepted, choice items, typed values.
 ''' </summary>
 Public Class ControllerTests
@@ -170,7 +170,7 @@ Public Class ControllerTests
         Return app.CreateObjectSpace().FindObject(Of Transaction)(New BinaryOperator("SellInvoice", invoice))
     End Function
 
-    ' ---- J06, J07: products into the lines of a document
+    ' ---- products into the lines of a document
     <Fact>
     Public Sub AddProductByTagRaisesARowOrAddsALine()
         Dim rice = Product("Rice", 50)
@@ -210,7 +210,7 @@ Public Class ControllerTests
         Assert.Equal({"Rice 3 10", "Oats 1 22"}, rows.Select(Function(r) r.Products.Name & " " & r.Quantity & " " & r.Rate))
     End Sub
 
-    ' ---- J08 to J18: the admin tasks on the main window's dashboard
+    ' ---- the admin tasks on the main window's dashboard
     ''' <summary>Runs an admin task on the main window's dashboard; it shows the message given.</summary>
     Private Sub AdminTask(item As String, Optional shown As String = Nothing)
         Assert.True(Act(Of SingleChoiceAction)(Main("Home"), "AdminTask").DoExecute(item))
@@ -325,7 +325,7 @@ Public Class ControllerTests
         Assert.Equal(New Date(2024, 3, 1), Fresh(line).ReturnDate)
     End Sub
 
-    ' ---- J19, J20: cash hand-over
+    ' ---- cash hand-over
     <Fact>
     Public Sub HandOverAndApprovalBookTheTransfer()
         Dim bank = os.CreateObject(Of AccountLedger)()
@@ -354,7 +354,7 @@ Public Class ControllerTests
         Assert.Equal(500D, app.CreateObjectSpace().FindObject(Of AccountLedgerTransfer)(Nothing).TotalAmount)
     End Sub
 
-    ' ---- J21
+    ' ---- invoice status
     <Fact>
     Public Sub ChangeInvoiceStatusRebooksTheInvoices()
         Dim inv = Invoice(Nothing, (Product("Rice", 50), 2))
@@ -368,7 +368,7 @@ Public Class ControllerTests
         Assert.Equal(100D, TransactionOf(inv).Due)
     End Sub
 
-    ' ---- J22 to J25: customers
+    ' ---- customers
     <Fact>
     Public Sub ConcessionBooksAPositiveAmount()
         Dim ann = Customer("Ann")
@@ -428,7 +428,7 @@ Public Class ControllerTests
         Assert.Equal(60D, Fresh(Cash()).ModeofPayment.Single().AmountDebit)
     End Sub
 
-    ' ---- J26
+    ' ---- day close
     <Fact>
     Public Sub CloseDayRecordsTotalsLedgersAndStock()
         Dim rice = Product("Rice", 50, 30)
@@ -454,7 +454,7 @@ Public Class ControllerTests
         Assert.Equal({80D, 8D}, {based.TotalStockValue, CDec(based.StockData.Single().InStock)})
     End Sub
 
-    ' ---- J27, J28
+    ' ---- dealers
     <Fact>
     Public Sub DealerLedgerAndWithdrawal()
         Dim acme = Dealer()
@@ -472,7 +472,7 @@ Public Class ControllerTests
         Assert.Equal(80D, Fresh(Cash()).ModeofPayment.Single().Amount)
     End Sub
 
-    ' ---- J29
+    ' ---- invoice returns
     <Fact>
     Public Sub ReturnProductAttachesAReturnToTheInvoice()
         Dim rice = Product("Rice", 50)
@@ -498,7 +498,7 @@ Public Class ControllerTests
         Assert.Null(Act(Of PopupWindowShowAction)(Detail(walkIns), "CreateProductReturn").ShowPopupWindow())
     End Sub
 
-    ' ---- J30, J31
+    ' ---- the dashboard's new-object buttons
     <Fact>
     Public Sub DashboardButtonsOpenNewObjects()
         For Each c In {("Home", "NewInvoice", GetType(SellInvoice)), ("Home", "NewPurchaseMemo", GetType(PurchaseMemo)), ("Home", "NewCustomerPayment", GetType(Transaction)),
@@ -526,7 +526,7 @@ Public Class ControllerTests
         Assert.Equal("SellInvoice_ListView", Main("InvoiceList").View.Id)
     End Sub
 
-    ' ---- J32, J33: barcode labels
+    ' ---- barcode labels
     <Fact>
     Public Sub PrintBarcodeLabelsTheMemosPieces()
         Dim rice = Product("[NB]00009", 50)
@@ -564,7 +564,7 @@ Public Class ControllerTests
         Assert.Equal(31, uncoded.Select(Function(p) Fresh(p).ProdID).Distinct().Count(Function(id) id IsNot Nothing))
     End Sub
 
-    ' ---- J34
+    ' ---- ledger report
     <Fact>
     Public Sub PrintLedgerReportListsTheRange()
         Cash().InitialBalance = 1000
@@ -583,7 +583,7 @@ Public Class ControllerTests
         Assert.Contains("Cash to Cash transfer. | 25 | 0", preview)
     End Sub
 
-    ' ---- J35
+    ' ---- item status
     <Fact>
     Public Sub ChangeItemStatusAsksFirst()
         Dim rice = Product("Rice", 50)
@@ -597,7 +597,7 @@ Public Class ControllerTests
         Assert.Equal(Products.ProdStatus.Active, Fresh(rice).ItemStatus)
     End Sub
 
-    ' ---- J36
+    ' ---- store transfers
     <Fact>
     Public Sub ReceiveTransferMakesStockRows()
         Dim rice = Product("Rice", 50)
@@ -616,7 +616,7 @@ Public Class ControllerTests
         Assert.Empty(Lv(w).CollectionSource.List)
     End Sub
 
-    ' ---- J37
+    ' ---- returns to dealers
     <Fact>
     Public Sub ReturnSelectedItemOpensADealerReturn()
         Dim m = Memo((Product("Rice", 50), 5), (Product("Oats", 30), 2))
@@ -629,7 +629,7 @@ Public Class ControllerTests
         Assert.Equal({"Rice 5 10"}, ret.ReturnToDealerLines.Select(Function(l) l.Products.Name & " " & l.Quantity & " " & l.Rate))
     End Sub
 
-    ' ---- J38
+    ' ---- sales packages
     <Fact>
     Public Sub SalesPackageAddsItsItems()
         Dim rice = Product("Rice", 50)
@@ -652,7 +652,7 @@ Public Class ControllerTests
         Assert.Equal(2, shown.List.Count)
     End Sub
 
-    ' ---- J39
+    ' ---- generic-name search
     <Fact>
     Public Sub SearchByGenericFindsTheGenericsProducts()
         Dim para = os.CreateObject(Of GenericName)()
@@ -667,7 +667,7 @@ Public Class ControllerTests
         Assert.Equal({"Ace", "Napa"}, Lv(w).CollectionSource.List.Cast(Of Products)().Select(Function(p) p.Name).OrderBy(Function(n) n))
     End Sub
 
-    ' ---- J40, J41
+    ' ---- program settings
     <Fact>
     Public Sub ProgramSettingsEditsTheSettings()
         Dim w = List(GetType(Customer), selected:={WalkIn()})
@@ -689,7 +689,7 @@ Public Class ControllerTests
         Assert.Equal(3, app.CreateObjectSpace().GetObjectsCount(GetType(Products), Nothing))
     End Sub
 
-    ' ---- J42, J29: the actions follow the customer of a new invoice
+    ' ---- the actions follow the customer of a new invoice
     <Fact>
     Public Sub ApplyTPRateSellsAtCostPlusOne()
         Dim ann = Customer("Ann")
@@ -716,7 +716,7 @@ Public Class ControllerTests
         Assert.Equal({False, False}, {tp.Enabled.ResultValue, returnProduct.Enabled.ResultValue})
     End Sub
 
-    ' ---- J45, J50: lookups narrowed by their criteria, read again for the object being edited
+    ' ---- lookups narrowed by their criteria, read again for the object being edited
     <Fact>
     Public Sub LookupsOfferWhatTheirCriteriaName()
         Dim acme = Dealer()

@@ -6,7 +6,7 @@ Imports JalvoTia.Module
 Imports Xunit
 
 ''' <summary>
-''' The imports of ImportViewController (J58 to J62) from a Products list, on .xlsx files that the
+''' The imports of ImportViewController from a Products list, on .xlsx files that the
 ''' tests write, with a user answering the file dialog and the messages.
 ''' </summary>
 Public Class ImportTests

@@ -9,7 +9,7 @@ Imports JalvoTia.Module.Win
 Imports Xunit
 
 ''' <summary>
-''' Push to and pull from the central store that ProgramSettings.ServerString names (J63, J64):
+''' Push to and pull from the central store that ProgramSettings.ServerString names:
 ''' a second store, opened by a second application as a second program would open it.
 ''' </summary>
 Public Class SyncTests

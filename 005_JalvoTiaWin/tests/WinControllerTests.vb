@@ -535,7 +535,7 @@ Public Class WinControllerTests
         Assert.Matches("^[0-9A-F]{16}bios" & Text.RegularExpressions.Regex.Escape(board & card.GetPhysicalAddress().ToString()) & "$", key)
     End Sub
 
-    ' ---- J43: the invoice's colour rules
+    ' ---- the invoice's colour rules
     <Fact>
     Public Sub AnInvoiceShowsAGivenDiscountInRed()
         Dim os = app.CreateObjectSpace()
@@ -548,7 +548,7 @@ Public Class WinControllerTests
         Assert.Equal(plain, discount.BackColor)
     End Sub
 
-    ' ---- J90
+    ' ---- product returns
     <Fact>
     Public Sub AProductReturnShowsItsCustomerInLargeType()
         Dim os = app.CreateObjectSpace()
@@ -556,7 +556,7 @@ Public Class WinControllerTests
         Assert.Equal(16.0F, CType(CType(view.FindItem("Customer"), PropertyEditor).Control, WinForms.Control).Font.Size)
     End Sub
 
-    ' ---- J91
+    ' ---- the report designer
     <Fact>
     Public Sub TheReportDesignerOpensWithCustomSqlAllowed()
         Dim report = app.CreateObjectSpace().FindObject(Of DevExpress.Persistent.BaseImpl.ReportDataV2)(New BinaryOperator("DisplayName", "Customer List"))
