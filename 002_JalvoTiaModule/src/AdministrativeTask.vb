@@ -1,7 +1,6 @@
 Imports System.ComponentModel
 Imports DevExpress.ExpressApp
 Imports DevExpress.ExpressApp.Actions
-Imports JalvoTia.Module.BusinessObjects
 
 ''' <summary>
 ''' Window controller for the main window. It adds the AdminTask single-choice action to the Tools

@@ -1,6 +1,3 @@
-Imports JalvoTia.Module.BusinessObjects.Cash_Management
-
-
 Public Module GetDefaultCash
 
     Function returndefaultcash(counter As Counter)
