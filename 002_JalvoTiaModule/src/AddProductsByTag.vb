@@ -48,7 +48,7 @@ Partial Public Class AddProductsByTag
         ' Contains is a substring match, so the tag "AB" also selects products tagged "XABY".
         Dim ObjProds As IList(Of Products) = objects.GetObjects(Of Products)(CriteriaOperator.Parse("Contains([SalesTag], ?)", TagName))
         Dim grid As GridListEditor = TryCast(CType(View, ListView).Editor, GridListEditor)
-        Dim gridView As XafGridView = CType(grid.GridView, XafGridView)
+        Dim gridView As XafGridView = grid.GridView
         Dim qty As Double
         Dim QtyIncrement As Boolean = False
         Dim rowNum As Integer = 0

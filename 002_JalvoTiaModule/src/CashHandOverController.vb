@@ -65,8 +65,7 @@ Public Class CashHandOverController
         transfer.TransferDate = Today
         transfer.TotalAmount = handover.Amount
         transfer.TransferCost = handover.TransferCost
-        ' This cast between the two rate-base enums assumes they share the same underlying values.
-        transfer.RateBase = CType(handover.RateBase, AccountLedgerTransfer.TransferRateBase)
+        transfer.RateBase = handover.RateBase
         ' The account is fetched again through osLocal because an object from the view's object
         ' space cannot be assigned to an object in another space.
         transfer.FromAccount = osLocal.FindObject(Of AccountLedger)(New BinaryOperator("Oid", handover.FromAccount.Oid))

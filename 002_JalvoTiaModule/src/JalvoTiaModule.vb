@@ -162,9 +162,9 @@ Public NotInheritable Class JalvoTiaModule
                 ' of 31 Mar counts. The start value is used as given, so a time on it drops
                 ' earlier records from that day.
                 Dim filteredSellRecord = From x In sellRecord
-                                     Where (x.SellDate >= CDate(field1)) And (x.SellDate < CDate(DateValue(CStr(field2)).AddDays(1)))
+                                     Where (x.SellDate >= CDate(field1)) And (x.SellDate < DateValue(CStr(field2)).AddDays(1))
                 Dim filteredBuyRecords = From x In buyRecords
-                                     Where (x.BuyDate >= CDate(field1)) And (x.BuyDate < CDate(DateValue(CStr(field2)).AddDays(1)))
+                                     Where (x.BuyDate >= CDate(field1)) And (x.BuyDate < DateValue(CStr(field2)).AddDays(1))
                 'Group The Sale Records
                 Dim salesRecordGroup = From s In subdepartments
                                             Group Join sr In filteredSellRecord On s Equals sr.Products.SubDepartment
@@ -209,7 +209,7 @@ Public NotInheritable Class JalvoTiaModule
                 Dim customers = os.GetObjectsQuery(Of Customer)(True)
                 Dim sellRecord = os.GetObjectsQuery(Of SellInvoice)(True)
                 Dim filteredSellRecord = From x In sellRecord
-                                     Where (x.SellDate >= CDate(field1)) And (x.SellDate < CDate(DateValue(CStr(field2)).AddDays(1)))
+                                     Where (x.SellDate >= CDate(field1)) And (x.SellDate < DateValue(CStr(field2)).AddDays(1))
                 totalQuantity = filteredSellRecord.Sum(Function(x) x.TotalQuantity)
                 saletotal = filteredSellRecord.Sum(Function(x) x.Total)
 
