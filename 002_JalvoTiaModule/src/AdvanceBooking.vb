@@ -73,10 +73,9 @@ Public Class AdvanceBooking
         ' into its parent session. Deleting a booking does not create a new one.
         If Not TypeOf (Session) Is NestedUnitOfWork AndAlso Not IsDeleted Then
             If Transaction IsNot Nothing Then
-                Dim tempmove As Transaction = Transaction
                 ' The previous transaction is deleted and recreated rather than edited, so it
                 ' always reflects the current deposit lines.
-                tempmove.Delete()
+                Transaction.Delete()
             End If
             createtransaction()
         End If

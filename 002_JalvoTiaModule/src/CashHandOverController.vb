@@ -42,8 +42,7 @@ Public Class CashHandOverController
 
         ' The new request lives in its own object space, so cancelling the popup leaves the
         ' current view untouched.
-        Dim dtv As DetailView = Application.CreateDetailView(Os, "CashHandOver_DetailView_By_User", True, handover)
-        e.View = dtv
+        e.View = Application.CreateDetailView(Os, "CashHandOver_DetailView_By_User", True, handover)
     End Sub
 
     Private Sub AdminApprovePopup_Execute(sender As Object, e As PopupWindowShowActionExecuteEventArgs) Handles AdminApprovePopup.Execute
@@ -70,8 +69,7 @@ Public Class CashHandOverController
         ' space cannot be assigned to an object in another space.
         transfer.FromAccount = osLocal.FindObject(Of AccountLedger)(New BinaryOperator("Oid", handover.FromAccount.Oid))
 
-        Dim dtv As DetailView = Application.CreateDetailView(osLocal, "AccountLedgerTransfer_CashHandOver", True, transfer)
-        e.View = dtv
+        e.View = Application.CreateDetailView(osLocal, "AccountLedgerTransfer_CashHandOver", True, transfer)
     End Sub
 
     Private Sub HandOverCash_Execute(sender As Object, e As PopupWindowShowActionExecuteEventArgs) Handles HandOverCash.Execute

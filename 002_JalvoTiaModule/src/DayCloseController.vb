@@ -61,38 +61,28 @@ Public Class DayCloseController
         Dim deposit = CriteriaOperator.Parse("SUM(Deposit)")
         ' Only transactions with type code 1 are summed. With no matching rows, the total is 0.
         Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), 1)
-        Dim total As Decimal
-        total = ospace.Evaluate(GetType(Transaction), deposit, criteria)
-        Return total
+        Return ospace.Evaluate(GetType(Transaction), deposit, criteria)
     End Function
     Public Function totalCustomerPayment(ospace As IObjectSpace, recorddate As Date) As Decimal
         Dim deposit = CriteriaOperator.Parse("SUM(Deposit)")
         Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), 3)
-        Dim total As Decimal
-        total = ospace.Evaluate(GetType(Transaction), deposit, criteria)
-        Return total
+        Return ospace.Evaluate(GetType(Transaction), deposit, criteria)
     End Function
     Public Function totaldealerpayment(ospace As IObjectSpace, recorddate As Date) As Decimal
         ' Dealer payments sum the Due column of type 4 transactions, not Deposit.
         Dim deposit = CriteriaOperator.Parse("SUM(Due)")
         Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), 4)
-        Dim total As Decimal
-        total = ospace.Evaluate(GetType(Transaction), deposit, criteria)
-        Return total
+        Return ospace.Evaluate(GetType(Transaction), deposit, criteria)
     End Function
     Public Function totalAdvanceBooking(ospace As IObjectSpace, recorddate As Date) As Decimal
         Dim deposit = CriteriaOperator.Parse("SUM(Deposit)")
         Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), 6)
-        Dim total As Decimal
-        total = ospace.Evaluate(GetType(Transaction), deposit, criteria)
-        Return total
+        Return ospace.Evaluate(GetType(Transaction), deposit, criteria)
     End Function
     Public Function totalExpense(ospace As IObjectSpace, recorddate As Date) As Decimal
         Dim deposit = CriteriaOperator.Parse("SUM(Amount)")
         Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<?", recorddate, recorddate.AddDays(1))
-        Dim total As Decimal
-        total = ospace.Evaluate(GetType(PettyCash), deposit, criteria)
-        Return total
+        Return ospace.Evaluate(GetType(PettyCash), deposit, criteria)
     End Function
 
     ''' <summary>
@@ -431,14 +421,12 @@ Public Class DayCloseController
         Application.ShowViewStrategy.ShowMessage("Day has been closed successfully.", InformationType.Success, 3000, InformationPosition.Top)
     End Sub
     Private Function customernewregistration(ospace As IObjectSpace, recorddate As Date) As Integer
-        Dim uprodt As Integer = ospace.GetObjectsCount(GetType(Customer), CriteriaOperator.Parse("RegistrationDate>=? AND RegistrationDate<?", recorddate, recorddate.AddDays(1)))
-        Return uprodt
+        Return ospace.GetObjectsCount(GetType(Customer), CriteriaOperator.Parse("RegistrationDate>=? AND RegistrationDate<?", recorddate, recorddate.AddDays(1)))
     End Function
     Private Function customerserved(ospace As IObjectSpace, recorddate As Date) As Integer
         ' Every invoice counts as one customer served, so two invoices for the same customer count
         ' twice.
-        Dim uprodt As Integer = ospace.GetObjectsCount(GetType(SellInvoice), CriteriaOperator.Parse("SellDate>=? AND SellDate<?", recorddate, recorddate.AddDays(1)))
-        Return uprodt
+        Return ospace.GetObjectsCount(GetType(SellInvoice), CriteriaOperator.Parse("SellDate>=? AND SellDate<?", recorddate, recorddate.AddDays(1)))
     End Function
 
     Private Sub CloseDay_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles CloseDay.Execute
