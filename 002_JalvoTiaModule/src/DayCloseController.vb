@@ -59,24 +59,24 @@ Public Class DayCloseController
     End Function
     Public Function totaldepositfrominvoice(ospace As IObjectSpace, recorddate As Date) As Decimal
         Dim deposit = CriteriaOperator.Parse("SUM(Deposit)")
-        ' Only transactions with type code 1 are summed. With no matching rows, the total is 0.
-        Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), 1)
+        ' Only sale transactions are summed. With no matching rows, the total is 0.
+        Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), Transaction.trtype.Sell)
         Return ospace.Evaluate(GetType(Transaction), deposit, criteria)
     End Function
     Public Function totalCustomerPayment(ospace As IObjectSpace, recorddate As Date) As Decimal
         Dim deposit = CriteriaOperator.Parse("SUM(Deposit)")
-        Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), 3)
+        Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), Transaction.trtype.CustomerPayment)
         Return ospace.Evaluate(GetType(Transaction), deposit, criteria)
     End Function
     Public Function totaldealerpayment(ospace As IObjectSpace, recorddate As Date) As Decimal
-        ' Dealer payments sum the Due column of type 4 transactions, not Deposit.
+        ' Dealer payments sum the Due column of their transactions, not Deposit.
         Dim deposit = CriteriaOperator.Parse("SUM(Due)")
-        Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), 4)
+        Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), Transaction.trtype.DealerPayment)
         Return ospace.Evaluate(GetType(Transaction), deposit, criteria)
     End Function
     Public Function totalAdvanceBooking(ospace As IObjectSpace, recorddate As Date) As Decimal
         Dim deposit = CriteriaOperator.Parse("SUM(Deposit)")
-        Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), 6)
+        Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), Transaction.trtype.AdvanceBooking)
         Return ospace.Evaluate(GetType(Transaction), deposit, criteria)
     End Function
     Public Function totalExpense(ospace As IObjectSpace, recorddate As Date) As Decimal
@@ -227,8 +227,8 @@ Public Class DayCloseController
             ' Today is judged as the UTC clock plus six hours. For any other date with no base
             ' snapshot, the method returns an empty list.
             If recorddate.Date = DateTime.UtcNow.AddHours(6).Date Then
-                ' Only products with ItemType 0 enter the base snapshot.
-                Dim allproducts As IList(Of Products) = objos.GetObjects(Of Products)(CriteriaOperator.Parse("ItemType=?", 0))
+                ' Only items of the Product type enter the base snapshot.
+                Dim allproducts As IList(Of Products) = objos.GetObjects(Of Products)(CriteriaOperator.Parse("ItemType=?", Products.ProdType.Product))
                 For Each product As Products In allproducts
                     Dim tempstockata = objos.CreateObject(Of HistoricalStockData)()
                     tempstockata.ProductOid = product.Oid
