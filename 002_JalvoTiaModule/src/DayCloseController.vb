@@ -153,16 +153,16 @@ Public Class DayCloseController
                     tempmstateob.Employee = emp
                     tempmstateob.IsMasterLedger = False
 
-                    Dim euccmops As New List(Of ModeOfPayment)
+                    Dim empaccmops As New List(Of ModeOfPayment)
                     For Each mop As ModeOfPayment In mops
                         ' An employee's share is the payments on this ledger whose transaction is
                         ' recorded under that employee.
                         If mop.AccountLedger.Oid = acc.Oid AndAlso (mop.Transaction.Employee).Oid = emp.Oid Then
-                            euccmops.Add(mop)
+                            empaccmops.Add(mop)
                         End If
                     Next
-                    tempmstateob._totalIn = euccmops.Sum(Function(s) s.Amount)
-                    tempmstateob._totalOut = euccmops.Sum(Function(s) s.AmountDebit)
+                    tempmstateob._totalIn = empaccmops.Sum(Function(s) s.Amount)
+                    tempmstateob._totalOut = empaccmops.Sum(Function(s) s.AmountDebit)
                     tempstateobj.Add(tempmstateob)
                 Next
             Else
@@ -230,18 +230,18 @@ Public Class DayCloseController
                 ' Only items of the Product type enter the base snapshot.
                 Dim allproducts As IList(Of Products) = objos.GetObjects(Of Products)(CriteriaOperator.Parse("ItemType=?", Products.ProdType.Product))
                 For Each product As Products In allproducts
-                    Dim tempstockata = objos.CreateObject(Of HistoricalStockData)()
-                    tempstockata.ProductOid = product.Oid
-                    tempstockata.ProductName = product.Name
-                    tempstockata.InStock = product.InStock
-                    tempstockata.LPR = product.LPR
-                    tempstockata.SellRate = product.SellRate
-                    tempstockata.StockDate = recorddate
-                    tempstockata.IsBaseData = True
+                    Dim tempstockdata = objos.CreateObject(Of HistoricalStockData)()
+                    tempstockdata.ProductOid = product.Oid
+                    tempstockdata.ProductName = product.Name
+                    tempstockdata.InStock = product.InStock
+                    tempstockdata.LPR = product.LPR
+                    tempstockdata.SellRate = product.SellRate
+                    tempstockdata.StockDate = recorddate
+                    tempstockdata.IsBaseData = True
                     ' Stock value is InStock times LPR, summed. For example, 12 x 50 plus 4 x 25
                     ' gives 700.
                     finaltotal = finaltotal + (product.InStock * product.LPR)
-                    tempstockobj.Add(tempstockata)
+                    tempstockobj.Add(tempstockdata)
                 Next
                 ' TotalStockValue is written only here, when the base snapshot is taken. Later
                 ' snapshots leave it unset on their record.
@@ -344,14 +344,14 @@ Public Class DayCloseController
                     Dim prod As Products = objos.FindObject(Of Products)(CriteriaOperator.Parse("Oid=?", iobj.ProdID))
                     inStock = prod.InStock
                 End If
-                Dim tempstockata = objos.CreateObject(Of HistoricalStockData)()
-                tempstockata.ProductOid = iobj.ProdID
-                tempstockata.ProductName = iobj.ProductName
-                tempstockata.InStock = inStock
-                tempstockata.LPR = iobj.LPR
-                tempstockata.SellRate = iobj.SellRate
-                tempstockata.StockDate = recorddate
-                tempstockobj.Add(tempstockata)
+                Dim tempstockdata = objos.CreateObject(Of HistoricalStockData)()
+                tempstockdata.ProductOid = iobj.ProdID
+                tempstockdata.ProductName = iobj.ProductName
+                tempstockdata.InStock = inStock
+                tempstockdata.LPR = iobj.LPR
+                tempstockdata.SellRate = iobj.SellRate
+                tempstockdata.StockDate = recorddate
+                tempstockobj.Add(tempstockdata)
             Next
             Return tempstockobj
         End If
@@ -370,8 +370,8 @@ Public Class DayCloseController
         ' close needs no predecessor, also when it is closed again. The previous record must fall
         ' between recorddate minus one day and recorddate.
         If existingrecord IsNot Nothing Then
-            Dim hjg As DailyRecord = ospace.FindObject(Of DailyRecord)(CriteriaOperator.Parse("RecordDate>=? AND RecordDate<?", recorddate.AddDays(-1), recorddate))
-            If hjg Is Nothing Then
+            Dim previousrecord As DailyRecord = ospace.FindObject(Of DailyRecord)(CriteriaOperator.Parse("RecordDate>=? AND RecordDate<?", recorddate.AddDays(-1), recorddate))
+            If previousrecord Is Nothing Then
                 Application.ShowViewStrategy.ShowMessage("Previous day record not found. Create previous day record first.", InformationType.Error, 3000, InformationPosition.Top)
                 Exit Sub
             Else

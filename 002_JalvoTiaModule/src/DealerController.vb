@@ -37,8 +37,8 @@ Partial Public Class DealerController
 
         If reportController IsNot Nothing Then
             ' Limits the report to the selected dealer.
-            Dim diximaFilter As CriteriaOperator = CriteriaOperator.Parse("[Oid] = ?", CType(e.SelectedObjects(0), Dealer).Oid)
-            reportController.ShowPreview(repHandle, diximaFilter)
+            Dim dealerFilter As CriteriaOperator = CriteriaOperator.Parse("[Oid] = ?", CType(e.SelectedObjects(0), Dealer).Oid)
+            reportController.ShowPreview(repHandle, dealerFilter)
         End If
     End Sub
     Private Sub DealerBalanceWithdrawalAction_Execute(sender As Object, e As PopupWindowShowActionExecuteEventArgs) Handles DealerBalanceWithdrawalAction.Execute
@@ -69,13 +69,13 @@ Partial Public Class DealerController
     End Sub
     Private Sub DealerBalanceWithdrawalAction_CustomizePopupWindowParams(sender As Object, e As CustomizePopupWindowParamsEventArgs) Handles DealerBalanceWithdrawalAction.CustomizePopupWindowParams
         ' A non-persistent object space keeps the popup object out of the database.
-        Dim nonpersistentObjectspac = TryCast(Application.CreateObjectSpace(GetType(DealerBalanceWithdrawal)), NonPersistentObjectSpace)
-        Dim NewWithdrawal = nonpersistentObjectspac.CreateObject(Of DealerBalanceWithdrawal)()
+        Dim popupObjectSpace = TryCast(Application.CreateObjectSpace(GetType(DealerBalanceWithdrawal)), NonPersistentObjectSpace)
+        Dim NewWithdrawal = popupObjectSpace.CreateObject(Of DealerBalanceWithdrawal)()
         NewWithdrawal.WithdrawalDate = Now
         ' The action is only enabled when FinalStand is below zero, so negating it gives a
         ' positive default. For example, a FinalStand of -250 becomes an Amount of 250.
         NewWithdrawal.Amount = CType(View.SelectedObjects(0), Dealer).FinalStand * -1
-        Dim createdView = Application.CreateDetailView(nonpersistentObjectspac, NewWithdrawal)
+        Dim createdView = Application.CreateDetailView(popupObjectSpace, NewWithdrawal)
         createdView.ViewEditMode = ViewEditMode.Edit
         e.View = createdView
     End Sub

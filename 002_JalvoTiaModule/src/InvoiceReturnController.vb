@@ -28,12 +28,12 @@ Partial Public Class InvoiceReturnController
     ''' assigned to the invoice directly.
     ''' </summary>
     Private Sub ActCreateProductReturn_Execute(sender As Object, e As PopupWindowShowActionExecuteEventArgs) Handles ActCreateProductReturn.Execute
-        Dim CurrentObj26 As SellInvoice = CType(Me.View.CurrentObject, SellInvoice)
-        CurrentObj26.ProductReturn = CType(e.PopupWindowViewCurrentObject, ProductReturn)
-        CurrentObj26.ReturnFromInvoice = CType(e.PopupWindowViewCurrentObject, ProductReturn).MemoID
+        Dim CurrentInvoice As SellInvoice = CType(Me.View.CurrentObject, SellInvoice)
+        CurrentInvoice.ProductReturn = CType(e.PopupWindowViewCurrentObject, ProductReturn)
+        CurrentInvoice.ReturnFromInvoice = CType(e.PopupWindowViewCurrentObject, ProductReturn).MemoID
         ' Runs only after the return and its MemoID are both set; Refresh then shows the new
         ' values.
-        CurrentObj26.calculatedeposit()
+        CurrentInvoice.calculatedeposit()
         Me.View.Refresh()
     End Sub
 

@@ -141,8 +141,8 @@ Public NotInheritable Class JalvoTiaModule
         If e.ObjectType Is GetType(SubDeptSalePurchaseRec) Then
             If TypeOf e.Criteria Is GroupOperator Then
                 Dim groupOperator As GroupOperator = CType(e.Criteria, GroupOperator)
-                Dim field1 As Object = CType(groupOperator.Operands.Item(0), OperandValue).Value
-                Dim field2 As Object = CType(groupOperator.Operands.Item(1), OperandValue).Value
+                Dim startDate As Object = CType(groupOperator.Operands.Item(0), OperandValue).Value
+                Dim endDate As Object = CType(groupOperator.Operands.Item(1), OperandValue).Value
 
                 Dim salesPurchaseRecords As New BindingList(Of SubDeptSalePurchaseRec)
                 ' Sale and purchase data are read through a separate object space, because the
@@ -162,9 +162,9 @@ Public NotInheritable Class JalvoTiaModule
                 ' of 31 Mar counts. The start value is used as given, so a time on it drops
                 ' earlier records from that day.
                 Dim filteredSellRecord = From x In sellRecord
-                                     Where (x.SellDate >= CDate(field1)) And (x.SellDate < DateValue(CStr(field2)).AddDays(1))
+                                     Where (x.SellDate >= CDate(startDate)) And (x.SellDate < DateValue(CStr(endDate)).AddDays(1))
                 Dim filteredBuyRecords = From x In buyRecords
-                                     Where (x.BuyDate >= CDate(field1)) And (x.BuyDate < DateValue(CStr(field2)).AddDays(1))
+                                     Where (x.BuyDate >= CDate(startDate)) And (x.BuyDate < DateValue(CStr(endDate)).AddDays(1))
                 'Group The Sale Records
                 Dim salesRecordGroup = From s In subdepartments
                                             Group Join sr In filteredSellRecord On s Equals sr.Products.SubDepartment
@@ -203,13 +203,13 @@ Public NotInheritable Class JalvoTiaModule
                 Dim totalQuantity As Double = 0
                 Dim saletotal As Decimal = 0
                 Dim groupOperator As GroupOperator = CType(e.Criteria, GroupOperator)
-                Dim field1 As Object = CType(groupOperator.Operands.Item(0), OperandValue).Value
-                Dim field2 As Object = CType(groupOperator.Operands.Item(1), OperandValue).Value
+                Dim startDate As Object = CType(groupOperator.Operands.Item(0), OperandValue).Value
+                Dim endDate As Object = CType(groupOperator.Operands.Item(1), OperandValue).Value
                 Dim uow As New UnitOfWork()
                 Dim customers = os.GetObjectsQuery(Of Customer)(True)
                 Dim sellRecord = os.GetObjectsQuery(Of SellInvoice)(True)
                 Dim filteredSellRecord = From x In sellRecord
-                                     Where (x.SellDate >= CDate(field1)) And (x.SellDate < DateValue(CStr(field2)).AddDays(1))
+                                     Where (x.SellDate >= CDate(startDate)) And (x.SellDate < DateValue(CStr(endDate)).AddDays(1))
                 totalQuantity = filteredSellRecord.Sum(Function(x) x.TotalQuantity)
                 saletotal = filteredSellRecord.Sum(Function(x) x.Total)
 
