@@ -58,31 +58,31 @@ Public Class DayCloseController
         Return finaltotal
     End Function
     Public Function totaldepositfrominvoice(ospace As IObjectSpace, recorddate As Date) As Decimal
-        Dim deposit = CriteriaOperator.Parse("SUM(Deposit)")
+        Dim expression = CriteriaOperator.Parse("SUM(Deposit)")
         ' Only sale transactions are summed. With no matching rows, the total is 0.
         Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), Transaction.trtype.Sell)
-        Return ospace.Evaluate(GetType(Transaction), deposit, criteria)
+        Return ospace.Evaluate(GetType(Transaction), expression, criteria)
     End Function
     Public Function totalCustomerPayment(ospace As IObjectSpace, recorddate As Date) As Decimal
-        Dim deposit = CriteriaOperator.Parse("SUM(Deposit)")
+        Dim expression = CriteriaOperator.Parse("SUM(Deposit)")
         Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), Transaction.trtype.CustomerPayment)
-        Return ospace.Evaluate(GetType(Transaction), deposit, criteria)
+        Return ospace.Evaluate(GetType(Transaction), expression, criteria)
     End Function
     Public Function totaldealerpayment(ospace As IObjectSpace, recorddate As Date) As Decimal
         ' Dealer payments sum the Due column of their transactions, not Deposit.
-        Dim deposit = CriteriaOperator.Parse("SUM(Due)")
+        Dim expression = CriteriaOperator.Parse("SUM(Due)")
         Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), Transaction.trtype.DealerPayment)
-        Return ospace.Evaluate(GetType(Transaction), deposit, criteria)
+        Return ospace.Evaluate(GetType(Transaction), expression, criteria)
     End Function
     Public Function totalAdvanceBooking(ospace As IObjectSpace, recorddate As Date) As Decimal
-        Dim deposit = CriteriaOperator.Parse("SUM(Deposit)")
+        Dim expression = CriteriaOperator.Parse("SUM(Deposit)")
         Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), Transaction.trtype.AdvanceBooking)
-        Return ospace.Evaluate(GetType(Transaction), deposit, criteria)
+        Return ospace.Evaluate(GetType(Transaction), expression, criteria)
     End Function
     Public Function totalExpense(ospace As IObjectSpace, recorddate As Date) As Decimal
-        Dim deposit = CriteriaOperator.Parse("SUM(Amount)")
+        Dim expression = CriteriaOperator.Parse("SUM(Amount)")
         Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<?", recorddate, recorddate.AddDays(1))
-        Return ospace.Evaluate(GetType(PettyCash), deposit, criteria)
+        Return ospace.Evaluate(GetType(PettyCash), expression, criteria)
     End Function
 
     ''' <summary>
@@ -123,21 +123,19 @@ Public Class DayCloseController
                 Next
                 tempstateob._totalIn = accmops.Sum(Function(s) s.Amount)
                 tempstateob._totalOut = accmops.Sum(Function(s) s.AmountDebit)
-                Dim totransfers As New List(Of AccountLedgerTransfer)
-                Dim fromtransfers As New List(Of AccountLedgerTransfer)
-                ' The list names are reversed: totransfers holds transfers leaving this ledger and
-                ' feeds _totalTransferOut, while fromtransfers holds those arriving and feeds
-                ' _totalTransferIn. A transfer with both ends on this ledger counts in both.
+                Dim outtransfers As New List(Of AccountLedgerTransfer)
+                Dim intransfers As New List(Of AccountLedgerTransfer)
+                ' A transfer with both ends on this ledger counts in both lists.
                 For Each accts As AccountLedgerTransfer In alts
                     If accts.FromAccount.Oid = acc.Oid Then
-                        totransfers.Add(accts)
+                        outtransfers.Add(accts)
                     End If
                     If accts.ToAccount.Oid = acc.Oid Then
-                        fromtransfers.Add(accts)
+                        intransfers.Add(accts)
                     End If
                 Next
-                tempstateob._totalTransferIn = fromtransfers.Sum(Function(s) s.TotalAmount)
-                tempstateob._totalTransferOut = totransfers.Sum(Function(s) s.TotalAmount)
+                tempstateob._totalTransferIn = intransfers.Sum(Function(s) s.TotalAmount)
+                tempstateob._totalTransferOut = outtransfers.Sum(Function(s) s.TotalAmount)
                 Dim expensetransactions As New List(Of PettyCash)
                 For Each pc As PettyCash In ypettycash
                     If pc.Ledger.Oid = acc.Oid Then
@@ -189,20 +187,18 @@ Public Class DayCloseController
                 Next
                 tempstateob._totalIn = accmops.Sum(Function(s) s.Amount)
                 tempstateob._totalOut = accmops.Sum(Function(s) s.AmountDebit)
-                Dim totransfers As New List(Of AccountLedgerTransfer)
-                Dim fromtransfers As New List(Of AccountLedgerTransfer)
-                ' Same reversed naming as the master branch: totransfers is outgoing,
-                ' fromtransfers is incoming.
+                Dim outtransfers As New List(Of AccountLedgerTransfer)
+                Dim intransfers As New List(Of AccountLedgerTransfer)
                 For Each accts As AccountLedgerTransfer In alts
                     If accts.FromAccount.Oid = acc.Oid Then
-                        totransfers.Add(accts)
+                        outtransfers.Add(accts)
                     End If
                     If accts.ToAccount.Oid = acc.Oid Then
-                        fromtransfers.Add(accts)
+                        intransfers.Add(accts)
                     End If
                 Next
-                tempstateob._totalTransferIn = fromtransfers.Sum(Function(s) s.TotalAmount)
-                tempstateob._totalTransferOut = totransfers.Sum(Function(s) s.TotalAmount)
+                tempstateob._totalTransferIn = intransfers.Sum(Function(s) s.TotalAmount)
+                tempstateob._totalTransferOut = outtransfers.Sum(Function(s) s.TotalAmount)
                 Dim expensetransactions As New List(Of PettyCash)
                 For Each pc As PettyCash In ypettycash
                     If pc.Ledger.Oid = acc.Oid Then

@@ -45,13 +45,13 @@ Partial Public Class DealerController
         Dim withdrawalObj = CType(e.PopupWindowViewCurrentObject, DealerBalanceWithdrawal)
         ' An amount of zero or less saves nothing, and the popup still closes.
         If withdrawalObj.Amount > 0 Then
-            Dim customerSelected As Dealer = CType(View.SelectedObjects(0), Dealer)
+            Dim selectedDealer As Dealer = CType(View.SelectedObjects(0), Dealer)
 
             Dim newTransaction As Transaction = ObjectSpace.CreateObject(Of Transaction)()
             newTransaction.TransactionDate = withdrawalObj.WithdrawalDate
             newTransaction.TransactionType = Transaction.trtype.BalanceWithdrawal
             newTransaction.TransactionSummary = "Balance Withdrawal " & withdrawalObj.Description
-            newTransaction.Dealer = customerSelected
+            newTransaction.Dealer = selectedDealer
             Dim payment = ObjectSpace.CreateObject(Of ModeOfPayment)()
             ' The popup's ledger belongs to a separate object space, so the matching ledger is
             ' looked up by AccountName in this view's object space before it is assigned.

@@ -207,17 +207,17 @@ Public NotInheritable Class JalvoTiaModule
                 Dim endDate As Object = CType(groupOperator.Operands.Item(1), OperandValue).Value
                 Dim uow As New UnitOfWork()
                 Dim customers = os.GetObjectsQuery(Of Customer)(True)
-                Dim sellRecord = os.GetObjectsQuery(Of SellInvoice)(True)
-                Dim filteredSellRecord = From x In sellRecord
+                Dim sellInvoices = os.GetObjectsQuery(Of SellInvoice)(True)
+                Dim filteredSellInvoices = From x In sellInvoices
                                      Where (x.SellDate >= CDate(startDate)) And (x.SellDate < DateValue(CStr(endDate)).AddDays(1))
-                totalQuantity = filteredSellRecord.Sum(Function(x) x.TotalQuantity)
-                saletotal = filteredSellRecord.Sum(Function(x) x.Total)
+                totalQuantity = filteredSellInvoices.Sum(Function(x) x.TotalQuantity)
+                saletotal = filteredSellInvoices.Sum(Function(x) x.Total)
 
                 'Group The Sale Records
                 Dim salesRecordGroup = From s In customers
-                                            Group Join sr In filteredSellRecord On s Equals sr.Customer
-                                            Into GroupSubDept = Group
-                                            Select s.BuyerName, s.MobileNumber, s.CustomerGroup.GroupName, SalesAmount = GroupSubDept.Sum(Function(x) x.Total), SalesQuantity = GroupSubDept.Sum(Function(x) x.TotalQuantity)
+                                            Group Join sr In filteredSellInvoices On s Equals sr.Customer
+                                            Into GroupCustomer = Group
+                                            Select s.BuyerName, s.MobileNumber, s.CustomerGroup.GroupName, SalesAmount = GroupCustomer.Sum(Function(x) x.Total), SalesQuantity = GroupCustomer.Sum(Function(x) x.TotalQuantity)
 
                 For Each record In salesRecordGroup
                     ' CustomerID is filled from the mobile number.
