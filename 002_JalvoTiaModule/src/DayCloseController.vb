@@ -58,41 +58,31 @@ Public Class DayCloseController
         Return finaltotal
     End Function
     Public Function totaldepositfrominvoice(ospace As IObjectSpace, recorddate As Date) As Decimal
-        Dim deposit = CriteriaOperator.Parse("SUM(Deposit)")
-        ' Only transactions with type code 1 are summed. With no matching rows, the total is 0.
-        Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), 1)
-        Dim total As Decimal
-        total = ospace.Evaluate(GetType(Transaction), deposit, criteria)
-        Return total
+        Dim expression = CriteriaOperator.Parse("SUM(Deposit)")
+        ' Only sale transactions are summed. With no matching rows, the total is 0.
+        Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), Transaction.trtype.Sell)
+        Return ospace.Evaluate(GetType(Transaction), expression, criteria)
     End Function
     Public Function totalCustomerPayment(ospace As IObjectSpace, recorddate As Date) As Decimal
-        Dim deposit = CriteriaOperator.Parse("SUM(Deposit)")
-        Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), 3)
-        Dim total As Decimal
-        total = ospace.Evaluate(GetType(Transaction), deposit, criteria)
-        Return total
+        Dim expression = CriteriaOperator.Parse("SUM(Deposit)")
+        Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), Transaction.trtype.CustomerPayment)
+        Return ospace.Evaluate(GetType(Transaction), expression, criteria)
     End Function
     Public Function totaldealerpayment(ospace As IObjectSpace, recorddate As Date) As Decimal
-        ' Dealer payments sum the Due column of type 4 transactions, not Deposit.
-        Dim deposit = CriteriaOperator.Parse("SUM(Due)")
-        Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), 4)
-        Dim total As Decimal
-        total = ospace.Evaluate(GetType(Transaction), deposit, criteria)
-        Return total
+        ' Dealer payments sum the Due column of their transactions, not Deposit.
+        Dim expression = CriteriaOperator.Parse("SUM(Due)")
+        Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), Transaction.trtype.DealerPayment)
+        Return ospace.Evaluate(GetType(Transaction), expression, criteria)
     End Function
     Public Function totalAdvanceBooking(ospace As IObjectSpace, recorddate As Date) As Decimal
-        Dim deposit = CriteriaOperator.Parse("SUM(Deposit)")
-        Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), 6)
-        Dim total As Decimal
-        total = ospace.Evaluate(GetType(Transaction), deposit, criteria)
-        Return total
+        Dim expression = CriteriaOperator.Parse("SUM(Deposit)")
+        Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<? AND TransactionType=?", recorddate, recorddate.AddDays(1), Transaction.trtype.AdvanceBooking)
+        Return ospace.Evaluate(GetType(Transaction), expression, criteria)
     End Function
     Public Function totalExpense(ospace As IObjectSpace, recorddate As Date) As Decimal
-        Dim deposit = CriteriaOperator.Parse("SUM(Amount)")
+        Dim expression = CriteriaOperator.Parse("SUM(Amount)")
         Dim criteria = CriteriaOperator.Parse("TransactionDate>=? AND TransactionDate<?", recorddate, recorddate.AddDays(1))
-        Dim total As Decimal
-        total = ospace.Evaluate(GetType(PettyCash), deposit, criteria)
-        Return total
+        Return ospace.Evaluate(GetType(PettyCash), expression, criteria)
     End Function
 
     ''' <summary>
@@ -133,21 +123,19 @@ Public Class DayCloseController
                 Next
                 tempstateob._totalIn = accmops.Sum(Function(s) s.Amount)
                 tempstateob._totalOut = accmops.Sum(Function(s) s.AmountDebit)
-                Dim totransfers As New List(Of AccountLedgerTransfer)
-                Dim fromtransfers As New List(Of AccountLedgerTransfer)
-                ' The list names are reversed: totransfers holds transfers leaving this ledger and
-                ' feeds _totalTransferOut, while fromtransfers holds those arriving and feeds
-                ' _totalTransferIn. A transfer with both ends on this ledger counts in both.
+                Dim outtransfers As New List(Of AccountLedgerTransfer)
+                Dim intransfers As New List(Of AccountLedgerTransfer)
+                ' A transfer with both ends on this ledger counts in both lists.
                 For Each accts As AccountLedgerTransfer In alts
                     If accts.FromAccount.Oid = acc.Oid Then
-                        totransfers.Add(accts)
+                        outtransfers.Add(accts)
                     End If
                     If accts.ToAccount.Oid = acc.Oid Then
-                        fromtransfers.Add(accts)
+                        intransfers.Add(accts)
                     End If
                 Next
-                tempstateob._totalTransferIn = fromtransfers.Sum(Function(s) s.TotalAmount)
-                tempstateob._totalTransferOut = totransfers.Sum(Function(s) s.TotalAmount)
+                tempstateob._totalTransferIn = intransfers.Sum(Function(s) s.TotalAmount)
+                tempstateob._totalTransferOut = outtransfers.Sum(Function(s) s.TotalAmount)
                 Dim expensetransactions As New List(Of PettyCash)
                 For Each pc As PettyCash In ypettycash
                     If pc.Ledger.Oid = acc.Oid Then
@@ -163,16 +151,16 @@ Public Class DayCloseController
                     tempmstateob.Employee = emp
                     tempmstateob.IsMasterLedger = False
 
-                    Dim euccmops As New List(Of ModeOfPayment)
+                    Dim empaccmops As New List(Of ModeOfPayment)
                     For Each mop As ModeOfPayment In mops
                         ' An employee's share is the payments on this ledger whose transaction is
                         ' recorded under that employee.
                         If mop.AccountLedger.Oid = acc.Oid AndAlso (mop.Transaction.Employee).Oid = emp.Oid Then
-                            euccmops.Add(mop)
+                            empaccmops.Add(mop)
                         End If
                     Next
-                    tempmstateob._totalIn = euccmops.Sum(Function(s) s.Amount)
-                    tempmstateob._totalOut = euccmops.Sum(Function(s) s.AmountDebit)
+                    tempmstateob._totalIn = empaccmops.Sum(Function(s) s.Amount)
+                    tempmstateob._totalOut = empaccmops.Sum(Function(s) s.AmountDebit)
                     tempstateobj.Add(tempmstateob)
                 Next
             Else
@@ -199,20 +187,18 @@ Public Class DayCloseController
                 Next
                 tempstateob._totalIn = accmops.Sum(Function(s) s.Amount)
                 tempstateob._totalOut = accmops.Sum(Function(s) s.AmountDebit)
-                Dim totransfers As New List(Of AccountLedgerTransfer)
-                Dim fromtransfers As New List(Of AccountLedgerTransfer)
-                ' Same reversed naming as the master branch: totransfers is outgoing,
-                ' fromtransfers is incoming.
+                Dim outtransfers As New List(Of AccountLedgerTransfer)
+                Dim intransfers As New List(Of AccountLedgerTransfer)
                 For Each accts As AccountLedgerTransfer In alts
                     If accts.FromAccount.Oid = acc.Oid Then
-                        totransfers.Add(accts)
+                        outtransfers.Add(accts)
                     End If
                     If accts.ToAccount.Oid = acc.Oid Then
-                        fromtransfers.Add(accts)
+                        intransfers.Add(accts)
                     End If
                 Next
-                tempstateob._totalTransferIn = fromtransfers.Sum(Function(s) s.TotalAmount)
-                tempstateob._totalTransferOut = totransfers.Sum(Function(s) s.TotalAmount)
+                tempstateob._totalTransferIn = intransfers.Sum(Function(s) s.TotalAmount)
+                tempstateob._totalTransferOut = outtransfers.Sum(Function(s) s.TotalAmount)
                 Dim expensetransactions As New List(Of PettyCash)
                 For Each pc As PettyCash In ypettycash
                     If pc.Ledger.Oid = acc.Oid Then
@@ -237,21 +223,21 @@ Public Class DayCloseController
             ' Today is judged as the UTC clock plus six hours. For any other date with no base
             ' snapshot, the method returns an empty list.
             If recorddate.Date = DateTime.UtcNow.AddHours(6).Date Then
-                ' Only products with ItemType 0 enter the base snapshot.
-                Dim allproducts As IList(Of Products) = objos.GetObjects(Of Products)(CriteriaOperator.Parse("ItemType=?", 0))
+                ' Only items of the Product type enter the base snapshot.
+                Dim allproducts As IList(Of Products) = objos.GetObjects(Of Products)(CriteriaOperator.Parse("ItemType=?", Products.ProdType.Product))
                 For Each product As Products In allproducts
-                    Dim tempstockata = objos.CreateObject(Of HistoricalStockData)()
-                    tempstockata.ProductOid = product.Oid
-                    tempstockata.ProductName = product.Name
-                    tempstockata.InStock = product.InStock
-                    tempstockata.LPR = product.LPR
-                    tempstockata.SellRate = product.SellRate
-                    tempstockata.StockDate = recorddate
-                    tempstockata.IsBaseData = True
+                    Dim tempstockdata = objos.CreateObject(Of HistoricalStockData)()
+                    tempstockdata.ProductOid = product.Oid
+                    tempstockdata.ProductName = product.Name
+                    tempstockdata.InStock = product.InStock
+                    tempstockdata.LPR = product.LPR
+                    tempstockdata.SellRate = product.SellRate
+                    tempstockdata.StockDate = recorddate
+                    tempstockdata.IsBaseData = True
                     ' Stock value is InStock times LPR, summed. For example, 12 x 50 plus 4 x 25
                     ' gives 700.
                     finaltotal = finaltotal + (product.InStock * product.LPR)
-                    tempstockobj.Add(tempstockata)
+                    tempstockobj.Add(tempstockdata)
                 Next
                 ' TotalStockValue is written only here, when the base snapshot is taken. Later
                 ' snapshots leave it unset on their record.
@@ -354,14 +340,14 @@ Public Class DayCloseController
                     Dim prod As Products = objos.FindObject(Of Products)(CriteriaOperator.Parse("Oid=?", iobj.ProdID))
                     inStock = prod.InStock
                 End If
-                Dim tempstockata = objos.CreateObject(Of HistoricalStockData)()
-                tempstockata.ProductOid = iobj.ProdID
-                tempstockata.ProductName = iobj.ProductName
-                tempstockata.InStock = inStock
-                tempstockata.LPR = iobj.LPR
-                tempstockata.SellRate = iobj.SellRate
-                tempstockata.StockDate = recorddate
-                tempstockobj.Add(tempstockata)
+                Dim tempstockdata = objos.CreateObject(Of HistoricalStockData)()
+                tempstockdata.ProductOid = iobj.ProdID
+                tempstockdata.ProductName = iobj.ProductName
+                tempstockdata.InStock = inStock
+                tempstockdata.LPR = iobj.LPR
+                tempstockdata.SellRate = iobj.SellRate
+                tempstockdata.StockDate = recorddate
+                tempstockobj.Add(tempstockdata)
             Next
             Return tempstockobj
         End If
@@ -380,8 +366,8 @@ Public Class DayCloseController
         ' close needs no predecessor, also when it is closed again. The previous record must fall
         ' between recorddate minus one day and recorddate.
         If existingrecord IsNot Nothing Then
-            Dim hjg As DailyRecord = ospace.FindObject(Of DailyRecord)(CriteriaOperator.Parse("RecordDate>=? AND RecordDate<?", recorddate.AddDays(-1), recorddate))
-            If hjg Is Nothing Then
+            Dim previousrecord As DailyRecord = ospace.FindObject(Of DailyRecord)(CriteriaOperator.Parse("RecordDate>=? AND RecordDate<?", recorddate.AddDays(-1), recorddate))
+            If previousrecord Is Nothing Then
                 Application.ShowViewStrategy.ShowMessage("Previous day record not found. Create previous day record first.", InformationType.Error, 3000, InformationPosition.Top)
                 Exit Sub
             Else
@@ -431,14 +417,12 @@ Public Class DayCloseController
         Application.ShowViewStrategy.ShowMessage("Day has been closed successfully.", InformationType.Success, 3000, InformationPosition.Top)
     End Sub
     Private Function customernewregistration(ospace As IObjectSpace, recorddate As Date) As Integer
-        Dim uprodt As Integer = ospace.GetObjectsCount(GetType(Customer), CriteriaOperator.Parse("RegistrationDate>=? AND RegistrationDate<?", recorddate, recorddate.AddDays(1)))
-        Return uprodt
+        Return ospace.GetObjectsCount(GetType(Customer), CriteriaOperator.Parse("RegistrationDate>=? AND RegistrationDate<?", recorddate, recorddate.AddDays(1)))
     End Function
     Private Function customerserved(ospace As IObjectSpace, recorddate As Date) As Integer
         ' Every invoice counts as one customer served, so two invoices for the same customer count
         ' twice.
-        Dim uprodt As Integer = ospace.GetObjectsCount(GetType(SellInvoice), CriteriaOperator.Parse("SellDate>=? AND SellDate<?", recorddate, recorddate.AddDays(1)))
-        Return uprodt
+        Return ospace.GetObjectsCount(GetType(SellInvoice), CriteriaOperator.Parse("SellDate>=? AND SellDate<?", recorddate, recorddate.AddDays(1)))
     End Function
 
     Private Sub CloseDay_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles CloseDay.Execute
