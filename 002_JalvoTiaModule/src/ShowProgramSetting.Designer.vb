@@ -1,4 +1,4 @@
-Partial Class ShowProgrqamSetting
+Partial Class ShowProgramSetting
     Inherits DevExpress.ExpressApp.WindowController
     
     'Component overrides dispose to clean up the component list.
@@ -54,7 +54,7 @@ Partial Class ShowProgrqamSetting
         Me.RemoveDuplicates.ImageName = "Action_Deny_Set"
         Me.RemoveDuplicates.ToolTip = Nothing
         '
-        'ShowProgrqamSetting
+        'ShowProgramSetting
         '
         Me.Actions.Add(Me.PopupWindowShowAction1)
         Me.Actions.Add(Me.RemoveDuplicates)

@@ -3,7 +3,7 @@ Imports DevExpress.ExpressApp
 Imports DevExpress.ExpressApp.Actions
 Imports DevExpress.ExpressApp.Editors
 Imports DevExpress.Xpo
-Public Class ShowProgrqamSetting
+Public Class ShowProgramSetting
     Public Sub New()
         MyBase.New()
         ' This call is required by the  Windows Form Designer.
