@@ -58,19 +58,19 @@ Public Class ModeOfPaymentInvoice
                 If Not IsLoading Then
                     If Not IsSaving Then
                         If Not SellInvoice Is Nothing Then
-                            CType(SellInvoice, SellInvoice).updatedeposit(True)
+                            SellInvoice.updatedeposit(True)
                         End If
                         If Not PurchaseMemo Is Nothing Then
-                            CType(PurchaseMemo, PurchaseMemo).updatedeposit(True)
+                            PurchaseMemo.updatedeposit(True)
                         End If
                         If Not AdvaceBooking Is Nothing Then
-                            CType(AdvaceBooking, AdvanceBooking).updatedeposit(True)
+                            AdvaceBooking.updatedeposit(True)
                         End If
                         If Not ProductReturn Is Nothing Then
-                            CType(ProductReturn, ProductReturn).updatedeposit(True)
+                            ProductReturn.updatedeposit(True)
                         End If
                         If Not ReturntoDealer Is Nothing Then
-                            CType(ReturntoDealer, ReturntoDealer).updatedeposit(True)
+                            ReturntoDealer.updatedeposit(True)
                         End If
                         If Not ReferralWithdrawal Is Nothing Then
                             ReferralWithdrawal.updatedeposit(True)

@@ -31,8 +31,8 @@ Public Class PrintLedgerTransactionController
 
         ' The popup's current object is the date parameter created in CustomizePopupWindowParams.
         Dim CurrentDetailView = CType(e.PopupWindowViewCurrentObject, LedgerDateParameter)
-        Dim fdate As Date = CType(CurrentDetailView, LedgerDateParameter).StartDate
-        Dim ldate As Date = CType(CurrentDetailView, LedgerDateParameter).EndDate
+        Dim fdate As Date = CurrentDetailView.StartDate
+        Dim ldate As Date = CurrentDetailView.EndDate
 
         Dim LedgerObjectspace = Application.CreateObjectSpace
         Dim ProgramSetting As ProgramSettings = LedgerObjectspace.FindObject(Of ProgramSettings)(Nothing)
@@ -66,7 +66,7 @@ Public Class PrintLedgerTransactionController
             trans.Balance = mop.Amount - mop.AmountDebit
             ' Every row carries the same opening balance. Balance holds only that row's signed
             ' effect, so the report must build any running total itself.
-            trans.PreviousBalance = CDec(BeginningBalance)
+            trans.PreviousBalance = BeginningBalance
             trans.LedgerName = CurrentLedger.AccountName
             ListofTransactions.Add(trans)
         Next
@@ -80,7 +80,7 @@ Public Class PrintLedgerTransactionController
             ledgtran.Debit = trans.TotalAmount
             ledgtran.Credit = 0D
             ledgtran.Balance = 0D - trans.TotalAmount
-            ledgtran.PreviousBalance = CDec(BeginningBalance)
+            ledgtran.PreviousBalance = BeginningBalance
             ledgtran.LedgerName = CurrentLedger.AccountName
             ListofTransactions.Add(ledgtran)
         Next
@@ -92,7 +92,7 @@ Public Class PrintLedgerTransactionController
             ledgtran.Credit = trans.TotalAmount
             ledgtran.Debit = 0D
             ledgtran.Balance = trans.TotalAmount
-            ledgtran.PreviousBalance = CDec(BeginningBalance)
+            ledgtran.PreviousBalance = BeginningBalance
             ledgtran.LedgerName = CurrentLedger.AccountName
             ListofTransactions.Add(ledgtran)
         Next
@@ -101,10 +101,10 @@ Public Class PrintLedgerTransactionController
             Dim ledgtran As New LedgerTransaction
             ledgtran.TransactionDate = expensetran.TransactionDate
             ledgtran.TransactionDetails = "Expense " & expensetran.ExpenseHead.ExpenseType & " " & expensetran.Subject
-            ledgtran.Debit = CDec(expensetran.Amount)
+            ledgtran.Debit = expensetran.Amount
             ledgtran.Credit = 0D
-            ledgtran.Balance = CDec(0 - expensetran.Amount)
-            ledgtran.PreviousBalance = CDec(BeginningBalance)
+            ledgtran.Balance = 0 - expensetran.Amount
+            ledgtran.PreviousBalance = BeginningBalance
             ledgtran.LedgerName = CurrentLedger.AccountName
             ListofTransactions.Add(ledgtran)
         Next
