@@ -121,7 +121,6 @@ Public Class ModeOfPayment
             Return _transaction
         End Get
         Set(ByVal value As Transaction)
-            Dim fc As Transaction = _transaction
             Dim isChanged As Boolean = SetPropertyValue("Transaction", _transaction, value)
         End Set
     End Property

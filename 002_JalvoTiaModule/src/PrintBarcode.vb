@@ -46,8 +46,7 @@ Partial Public Class PrintBarcode
         Dim limit = program.BarcodeCountInTemplate
         Dim br As List(Of BuyRecords) = New List(Of BuyRecords)
         Dim labelstoprint = New BindingList(Of ProductLabel)
-        Dim viewItem = Me.View
-        For Each item2 In viewItem.SelectedObjects
+        For Each item2 In Me.View.SelectedObjects
 
             Dim item = CType(item2, PurchaseMemo)
             br.AddRange(item.BuyRecords)

@@ -116,8 +116,7 @@ Public Class PurchaseMemo
         ' Each outer save deletes the linked transaction and builds a new one. This keeps
         ' exactly one transaction per memo, matching its current payment lines.
         If _transaction IsNot Nothing Then
-            Dim ff As Transaction = _transaction
-            ff.Delete()
+            _transaction.Delete()
         End If
         createtransaction()
 
@@ -486,8 +485,7 @@ Public Class ReturntoDealer
         If IsDeleted Then Exit Sub
 
         If _transaction IsNot Nothing Then
-            Dim ll As Transaction = Transaction
-            ll.Delete()
+            Transaction.Delete()
         End If
 
         createtransaction()

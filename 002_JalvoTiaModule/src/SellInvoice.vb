@@ -718,8 +718,7 @@ Public Class SellInvoice : Inherits BaseObject
         Get
             ' No points are earned on a discounted invoice. IIf evaluates both branches. The
             ' Integer conversion rounds, so 930 at 1% gives 9.3, stored as 9.
-            Dim rp As Integer = IIf(Discount > 0, 0, Evaluate("((TotalWithVAT * RewardPointPercent) / 100)"))
-            Return rp
+            Return IIf(Discount > 0, 0, Evaluate("((TotalWithVAT * RewardPointPercent) / 100)"))
         End Get
     End Property
     <ImmediatePostData(True)>
