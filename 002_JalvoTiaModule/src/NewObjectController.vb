@@ -213,10 +213,7 @@ Public Class NewObjectController
         e.ShowViewParameters.CreatedView = dv
     End Sub
 
-    ''' <summary>
-    ''' The Handles clause ties this to NewAccountLedger, whatever the method is called.
-    ''' </summary>
-    Private Sub NewBank_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles NewAccountLedger.Execute
+    Private Sub NewAccountLedger_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles NewAccountLedger.Execute
         Dim os = Application.CreateObjectSpace()
         Dim newItem = os.CreateObject(Of AccountLedger)()
 
@@ -226,7 +223,7 @@ Public Class NewObjectController
         e.ShowViewParameters.CreatedView = dv
     End Sub
 
-    Private Sub NewBankDeposit_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles NewLedgerTransfer.Execute
+    Private Sub NewLedgerTransfer_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles NewLedgerTransfer.Execute
         Dim os = Application.CreateObjectSpace()
         Dim newItem = os.CreateObject(Of AccountLedgerTransfer)()
 

@@ -90,97 +90,97 @@ Partial Public Class NewObjectWindowController
     Private Sub showNavigationItemController_CustomShowNavigationItem(ByVal sender As Object, ByVal e As CustomShowNavigationItemEventArgs)
         Select Case e.ActionArguments.SelectedChoiceActionItem.Id
             Case "NewInvoice"
-                Dim objs As IObjectSpace = Application.CreateObjectSpace()
-                Dim os As SellInvoice = objs.CreateObject(Of SellInvoice)()
-                Dim dv As DetailView = Application.CreateDetailView(objs, os)
+                Dim os As IObjectSpace = Application.CreateObjectSpace()
+                Dim newItem As SellInvoice = os.CreateObject(Of SellInvoice)()
+                Dim dv As DetailView = Application.CreateDetailView(os, newItem)
                 ' Edit mode opens the new object ready for input rather than read-only.
                 dv.ViewEditMode = DevExpress.ExpressApp.Editors.ViewEditMode.Edit
                 e.ActionArguments.ShowViewParameters.CreatedView = dv
                 e.Handled = True
             Case "NewCreditInvoice"
-                Dim objs As IObjectSpace = Application.CreateObjectSpace()
-                Dim os As SellInvoice = objs.CreateObject(Of SellInvoice)()
+                Dim os As IObjectSpace = Application.CreateObjectSpace()
+                Dim newItem As SellInvoice = os.CreateObject(Of SellInvoice)()
                 ' A credit invoice is a SellInvoice with this flag set. It is set before the
                 ' view is created so the view opens on the flagged object.
-                os.IsCreditInvoice = True
-                Dim dv As DetailView = Application.CreateDetailView(objs, os)
+                newItem.IsCreditInvoice = True
+                Dim dv As DetailView = Application.CreateDetailView(os, newItem)
                 dv.ViewEditMode = DevExpress.ExpressApp.Editors.ViewEditMode.Edit
                 e.ActionArguments.ShowViewParameters.CreatedView = dv
                 e.Handled = True
             Case "NewProductReturn"
-                Dim objs As IObjectSpace = Application.CreateObjectSpace()
-                Dim os As ProductReturn = objs.CreateObject(Of ProductReturn)()
-                Dim dv As DetailView = Application.CreateDetailView(objs, os)
+                Dim os As IObjectSpace = Application.CreateObjectSpace()
+                Dim newItem As ProductReturn = os.CreateObject(Of ProductReturn)()
+                Dim dv As DetailView = Application.CreateDetailView(os, newItem)
                 dv.ViewEditMode = DevExpress.ExpressApp.Editors.ViewEditMode.Edit
                 e.ActionArguments.ShowViewParameters.CreatedView = dv
                 e.Handled = True
             Case "NewPurchaseMemo"
-                Dim objs As IObjectSpace = Application.CreateObjectSpace()
-                Dim os As PurchaseMemo = objs.CreateObject(Of PurchaseMemo)()
-                Dim dv As DetailView = Application.CreateDetailView(objs, os)
+                Dim os As IObjectSpace = Application.CreateObjectSpace()
+                Dim newItem As PurchaseMemo = os.CreateObject(Of PurchaseMemo)()
+                Dim dv As DetailView = Application.CreateDetailView(os, newItem)
                 dv.ViewEditMode = DevExpress.ExpressApp.Editors.ViewEditMode.Edit
                 e.ActionArguments.ShowViewParameters.CreatedView = dv
                 e.Handled = True
             Case "NewReturnToDealer"
-                Dim objs As IObjectSpace = Application.CreateObjectSpace()
-                Dim os As ReturntoDealer = objs.CreateObject(Of ReturntoDealer)()
-                Dim dv As DetailView = Application.CreateDetailView(objs, os)
+                Dim os As IObjectSpace = Application.CreateObjectSpace()
+                Dim newItem As ReturntoDealer = os.CreateObject(Of ReturntoDealer)()
+                Dim dv As DetailView = Application.CreateDetailView(os, newItem)
                 dv.ViewEditMode = DevExpress.ExpressApp.Editors.ViewEditMode.Edit
                 e.ActionArguments.ShowViewParameters.CreatedView = dv
                 e.Handled = True
             Case "NewCustomerPayment"
-                Dim objs As IObjectSpace = Application.CreateObjectSpace()
-                Dim os As Transaction = objs.CreateObject(Of Transaction)()
+                Dim os As IObjectSpace = Application.CreateObjectSpace()
+                Dim newItem As Transaction = os.CreateObject(Of Transaction)()
                 ' Customer and dealer payments share the Transaction class. They are told
                 ' apart by TransactionType and by a named detail view, which must exist in the
                 ' application model.
-                os.TransactionType = Transaction.trtype.CustomerPayment
-                Dim dv As DetailView = Application.CreateDetailView(objs, "CustomerPayment_DetailView", True, os)
+                newItem.TransactionType = Transaction.trtype.CustomerPayment
+                Dim dv As DetailView = Application.CreateDetailView(os, "CustomerPayment_DetailView", True, newItem)
                 dv.ViewEditMode = DevExpress.ExpressApp.Editors.ViewEditMode.Edit
                 e.ActionArguments.ShowViewParameters.CreatedView = dv
                 e.Handled = True
             Case "NewDealerPayment"
-                Dim objs As IObjectSpace = Application.CreateObjectSpace()
-                Dim os As Transaction = objs.CreateObject(Of Transaction)()
-                os.TransactionType = Transaction.trtype.DealerPayment
-                Dim dv As DetailView = Application.CreateDetailView(objs, "DealerPayment_DetailView", True, os)
+                Dim os As IObjectSpace = Application.CreateObjectSpace()
+                Dim newItem As Transaction = os.CreateObject(Of Transaction)()
+                newItem.TransactionType = Transaction.trtype.DealerPayment
+                Dim dv As DetailView = Application.CreateDetailView(os, "DealerPayment_DetailView", True, newItem)
                 dv.ViewEditMode = DevExpress.ExpressApp.Editors.ViewEditMode.Edit
                 e.ActionArguments.ShowViewParameters.CreatedView = dv
                 e.Handled = True
             Case "NewLedgerTransfer"
-                Dim objs As IObjectSpace = Application.CreateObjectSpace()
-                Dim os As AccountLedgerTransfer = objs.CreateObject(Of AccountLedgerTransfer)()
+                Dim os As IObjectSpace = Application.CreateObjectSpace()
+                Dim newItem As AccountLedgerTransfer = os.CreateObject(Of AccountLedgerTransfer)()
 
-                Dim dv As DetailView = Application.CreateDetailView(objs, os)
+                Dim dv As DetailView = Application.CreateDetailView(os, newItem)
                 dv.ViewEditMode = DevExpress.ExpressApp.Editors.ViewEditMode.Edit
                 e.ActionArguments.ShowViewParameters.CreatedView = dv
                 e.Handled = True
             Case "NewExpense"
-                Dim objs As IObjectSpace = Application.CreateObjectSpace()
-                Dim os As PettyCash = objs.CreateObject(Of PettyCash)()
+                Dim os As IObjectSpace = Application.CreateObjectSpace()
+                Dim newItem As PettyCash = os.CreateObject(Of PettyCash)()
 
-                Dim dv As DetailView = Application.CreateDetailView(objs, os)
+                Dim dv As DetailView = Application.CreateDetailView(os, newItem)
                 dv.ViewEditMode = DevExpress.ExpressApp.Editors.ViewEditMode.Edit
                 e.ActionArguments.ShowViewParameters.CreatedView = dv
                 e.Handled = True
             Case "NewCustomer"
-                Dim objs As IObjectSpace = Application.CreateObjectSpace()
-                Dim os As Customer = objs.CreateObject(Of Customer)()
-                Dim dv As DetailView = Application.CreateDetailView(objs, os)
+                Dim os As IObjectSpace = Application.CreateObjectSpace()
+                Dim newItem As Customer = os.CreateObject(Of Customer)()
+                Dim dv As DetailView = Application.CreateDetailView(os, newItem)
                 dv.ViewEditMode = DevExpress.ExpressApp.Editors.ViewEditMode.Edit
                 e.ActionArguments.ShowViewParameters.CreatedView = dv
                 e.Handled = True
             Case "NewDealer"
-                Dim objs As IObjectSpace = Application.CreateObjectSpace()
-                Dim os As Dealer = objs.CreateObject(Of Dealer)()
-                Dim dv As DetailView = Application.CreateDetailView(objs, os)
+                Dim os As IObjectSpace = Application.CreateObjectSpace()
+                Dim newItem As Dealer = os.CreateObject(Of Dealer)()
+                Dim dv As DetailView = Application.CreateDetailView(os, newItem)
                 dv.ViewEditMode = DevExpress.ExpressApp.Editors.ViewEditMode.Edit
                 e.ActionArguments.ShowViewParameters.CreatedView = dv
                 e.Handled = True
             Case "NewProduct"
-                Dim objs As IObjectSpace = Application.CreateObjectSpace()
-                Dim os As Products = objs.CreateObject(Of Products)()
-                Dim dv As DetailView = Application.CreateDetailView(objs, os)
+                Dim os As IObjectSpace = Application.CreateObjectSpace()
+                Dim newItem As Products = os.CreateObject(Of Products)()
+                Dim dv As DetailView = Application.CreateDetailView(os, newItem)
                 dv.ViewEditMode = DevExpress.ExpressApp.Editors.ViewEditMode.Edit
                 e.ActionArguments.ShowViewParameters.CreatedView = dv
                 e.Handled = True

@@ -30,9 +30,9 @@ Public Class PrintLedgerTransactionController
 
 
         ' The popup's current object is the date parameter created in CustomizePopupWindowParams.
-        Dim CurrentDetailView = CType(e.PopupWindowViewCurrentObject, LedgerDateParameter)
-        Dim fdate As Date = CurrentDetailView.StartDate
-        Dim ldate As Date = CurrentDetailView.EndDate
+        Dim DateParameter = CType(e.PopupWindowViewCurrentObject, LedgerDateParameter)
+        Dim fdate As Date = DateParameter.StartDate
+        Dim ldate As Date = DateParameter.EndDate
 
         Dim LedgerObjectspace = Application.CreateObjectSpace
         Dim ProgramSetting As ProgramSettings = LedgerObjectspace.FindObject(Of ProgramSettings)(Nothing)

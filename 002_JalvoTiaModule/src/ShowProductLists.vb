@@ -35,7 +35,7 @@ Partial Public Class ShowProductLists
         Dim ExistingQuantity As Double
         Dim SelectedObjects As System.Collections.IList = e.PopupWindowViewSelectedObjects
         Dim os As IObjectSpace = View.ObjectSpace
-        Dim item As Boolean = False
+        Dim found As Boolean = False
         Dim RowIndex = 0
         ' Rows are read from the WinForms grid itself, so this needs the grid list editor.
         ' DataRowCount counts only the rows the grid is showing.
@@ -43,18 +43,18 @@ Partial Public Class ShowProductLists
         Dim View1 As DevExpress.ExpressApp.Win.Editors.XafGridView = CType(ListEditor1.GridView, XafGridView)
 
         For Each SelectedRecord As Products In SelectedObjects
-            item = False
+            found = False
             For i As Integer = 0 To View1.DataRowCount - 1
                 ' Products are compared by Oid because the popup's products live in another object
                 ' space and are never the same instances as the grid's.
                 If SelectedRecord.Oid = DirectCast(View1.GetRowCellValue(i, "Products"), Products)?.Oid Then
                     ExistingQuantity = View1.GetRowCellValue(i, "Quantity")
-                    item = True
+                    found = True
                     RowIndex = i
                     Exit For
                 End If
             Next i
-            If item = True Then
+            If found = True Then
                 View1.SetRowCellValue(RowIndex, "Quantity", ExistingQuantity + 1)
             Else
                 ' These Ids must match the TargetViewId list in the designer. A view listed there
@@ -78,25 +78,25 @@ Partial Public Class ShowProductLists
                         NewBuyRecord.Rate = SelectedRecord.LPR
                         CType(Me.View, ListView).CollectionSource.Add(NewBuyRecord)
                     Case "ProductReturn_ProductReturnLines_ListView"
-                        Dim Newsellrecord As ProductReturnLines = os.CreateObject(Of ProductReturnLines)()
-                        Newsellrecord.Products = os.GetObject(Of Products)(SelectedRecord)
-                        Newsellrecord.Quantity = 1
-                        Newsellrecord.Rate = SelectedRecord.SellRate
-                        Newsellrecord.Discount = SelectedRecord.Discount
-                        CType(Me.View, ListView).CollectionSource.Add(Newsellrecord)
+                        Dim NewReturnLine As ProductReturnLines = os.CreateObject(Of ProductReturnLines)()
+                        NewReturnLine.Products = os.GetObject(Of Products)(SelectedRecord)
+                        NewReturnLine.Quantity = 1
+                        NewReturnLine.Rate = SelectedRecord.SellRate
+                        NewReturnLine.Discount = SelectedRecord.Discount
+                        CType(Me.View, ListView).CollectionSource.Add(NewReturnLine)
                     Case "AdvanceBooking_AdvanceBookingLines_ListView"
-                        Dim NewSellRecord As AdvanceBookingLines = os.CreateObject(Of AdvanceBookingLines)()
-                        NewSellRecord.Products = os.GetObject(Of Products)(SelectedRecord)
-                        NewSellRecord.Quantity = 1
-                        NewSellRecord.Rate = SelectedRecord.SellRate
-                        NewSellRecord.Discount = SelectedRecord.Discount
-                        CType(Me.View, ListView).CollectionSource.Add(NewSellRecord)
+                        Dim NewBookingLine As AdvanceBookingLines = os.CreateObject(Of AdvanceBookingLines)()
+                        NewBookingLine.Products = os.GetObject(Of Products)(SelectedRecord)
+                        NewBookingLine.Quantity = 1
+                        NewBookingLine.Rate = SelectedRecord.SellRate
+                        NewBookingLine.Discount = SelectedRecord.Discount
+                        CType(Me.View, ListView).CollectionSource.Add(NewBookingLine)
                     Case "ReturntoDealer_ReturnToDealerLines_ListView"
-                        Dim NewSellRecord As ReturnToDealerLines = os.CreateObject(Of ReturnToDealerLines)()
-                        NewSellRecord.Products = os.GetObject(Of Products)(SelectedRecord)
-                        NewSellRecord.Quantity = 1
-                        NewSellRecord.Rate = SelectedRecord.LPR
-                        CType(Me.View, ListView).CollectionSource.Add(NewSellRecord)
+                        Dim NewReturnLine As ReturnToDealerLines = os.CreateObject(Of ReturnToDealerLines)()
+                        NewReturnLine.Products = os.GetObject(Of Products)(SelectedRecord)
+                        NewReturnLine.Quantity = 1
+                        NewReturnLine.Rate = SelectedRecord.LPR
+                        CType(Me.View, ListView).CollectionSource.Add(NewReturnLine)
                 End Select
             End If
         Next
