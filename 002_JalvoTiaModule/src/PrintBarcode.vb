@@ -40,9 +40,9 @@ Partial Public Class PrintBarcode
             Return
         End If
 
-        Dim opsobjss = Application.CreateObjectSpace()
+        Dim objSpace = Application.CreateObjectSpace()
 
-        Dim program = opsobjss.FindObject(Of ProgramSettings)(Nothing)
+        Dim program = objSpace.FindObject(Of ProgramSettings)(Nothing)
         Dim limit = program.BarcodeCountInTemplate
         Dim br As List(Of BuyRecords) = New List(Of BuyRecords)
         Dim labelstoprint = New BindingList(Of ProductLabel)
@@ -130,9 +130,9 @@ Partial Public Class PrintBarcode
             MsgBox("Quantity must be greater than 0")
             Return
         End If
-        Dim opsobjss = Application.CreateObjectSpace()
+        Dim objSpace = Application.CreateObjectSpace()
 
-        Dim program = opsobjss.FindObject(Of ProgramSettings)(Nothing)
+        Dim program = objSpace.FindObject(Of ProgramSettings)(Nothing)
         Dim limit = program.BarcodeCountInTemplate
         ' This count is worked out once and used for every selected product.
         Dim totalcount As Integer = IIf(quantity Mod limit > 0, quantity \ limit + 1, quantity / limit)
@@ -140,9 +140,9 @@ Partial Public Class PrintBarcode
         Dim counter = 1
         For Each item2 In Me.View.SelectedObjects
 
-            ' The product is loaded into opsobjss so its new code is saved by
-            ' opsobjss.CommitChanges below.
-            Dim item = CType(opsobjss.GetObject(item2), Products)
+            ' The product is loaded into objSpace so its new code is saved by
+            ' objSpace.CommitChanges below.
+            Dim item = CType(objSpace.GetObject(item2), Products)
 
             For i = 1 To totalcount
 
@@ -176,7 +176,7 @@ Partial Public Class PrintBarcode
         Next
 
 
-        opsobjss.CommitChanges()
+        objSpace.CommitChanges()
         Me.View.ObjectSpace.CommitChanges()
         Dim ops = Application.CreateObjectSpace()
 

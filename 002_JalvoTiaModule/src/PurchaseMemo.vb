@@ -67,9 +67,9 @@ Public Class PurchaseMemo
             ' counter's default cash ledger, or else the ledger named "Cash".
             If ModeOfPaymentInvoices.Count = 0 Then
                 Dim modofpayment As ModeOfPayment = New ModeOfPayment(Session)
-                Dim aa As AccountLedger = returndefaultcash(Employee?.Counter)
-                If aa IsNot Nothing Then
-                    modofpayment.AccountLedger = aa
+                Dim defaultcash As AccountLedger = returndefaultcash(Employee?.Counter)
+                If defaultcash IsNot Nothing Then
+                    modofpayment.AccountLedger = defaultcash
                 Else
                     modofpayment.AccountLedger = Session.FindObject(Of AccountLedger)(New BinaryOperator("AccountName", "Cash"))
                 End If
@@ -355,11 +355,11 @@ Public Class PurchaseMemo
             Return _loadProductsFrom
         End Get
         Set(ByVal value As Dealer)
-            Dim vv As Boolean = SetPropertyValue(NameOf(LoadProductsFrom), _loadProductsFrom, value)
+            Dim changed As Boolean = SetPropertyValue(NameOf(LoadProductsFrom), _loadProductsFrom, value)
             ' A dealer picked in the view is copied to Dealer. This does not happen while the
             ' object loads or saves, so stored values are not overwritten.
             If Not (IsLoading OrElse IsSaving) Then
-                If vv AndAlso value IsNot Nothing Then
+                If changed AndAlso value IsNot Nothing Then
                     Dealer = value
 
                 End If

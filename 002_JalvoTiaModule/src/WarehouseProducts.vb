@@ -87,8 +87,8 @@ Public Class WarehouseProducts
             ' Purchases into this warehouse count as incoming stock, so TotalTransferIn is
             ' purchases plus transfers received.
             Dim totalBuy = Evaluate(CriteriaOperator.Parse("ProductName.BuyRecords[PurchaseMemo.WareHouseName=?].SUM(Quantity)", WareHouseName))
-            Dim totalTrnsferIn = Evaluate(CriteriaOperator.Parse("ProductName.TransferredProducts[StoreTransferRecord.TransferTo=?].SUM(Quantity)", WareHouseName))
-            Return totalBuy + totalTrnsferIn
+            Dim totalTransferredIn = Evaluate(CriteriaOperator.Parse("ProductName.TransferredProducts[StoreTransferRecord.TransferTo=?].SUM(Quantity)", WareHouseName))
+            Return totalBuy + totalTransferredIn
         End Get
     End Property
     Public ReadOnly Property TotalTransferOut As Double
