@@ -5,15 +5,10 @@ Imports DevExpress.Data.Filtering
 Partial Public Class ReturnSelected
     Inherits ViewController
 
-    ' Methods
     Public Sub New()
         InitializeComponent()
     End Sub
 
-    ''' <summary>
-    ''' Opens a new object space for the return, so nothing is added to the purchase memo's object
-    ''' space and nothing is saved until the user saves the return view.
-    ''' </summary>
     Protected Overrides Sub OnActivated()
         MyBase.OnActivated()
     End Sub
@@ -28,7 +23,9 @@ Partial Public Class ReturnSelected
 
     ''' <summary>
     ''' Each selected purchase line becomes a return line with the same quantity, discount and rate.
-    ''' Dealer and memo ID come from the first selected line only.
+    ''' Dealer and memo ID come from the first selected line only. Opens a new object space for the
+    ''' return, so nothing is added to the purchase memo's object space and nothing is saved until
+    ''' the user saves the return view.
     ''' </summary>
     Private Sub ReturnSelectedItem_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles ReturnSelectedItem.Execute
         If (e.SelectedObjects.Count = 0) Then
