@@ -96,7 +96,7 @@ Public Class ReportTests
 
     ''' <summary>With what they rest on: parameters in a criterion and a date range, calculated fields, footer sums.</summary>
     <Fact>
-    Public Sub FirstCommitReportsFilterCalculateAndSum()
+    Public Sub ReportsFilterByParametersCalculateAndSum()
         Check(New Expected From {{GetType(CashHandOverList), "COUNT | 2 | SUM | " & 750D.ToString("C")},
             {GetType(DepartmentWiseSale), "Grand Total | " & 220D.ToString("C")},
             {GetType(IOUCoupon), "Name: | Karim" & vbLf & "Mobile: | 017" & vbLf & "Value: | " & 150D.ToString("C")},
