@@ -40,7 +40,7 @@ Partial Public Class ShowProductLists
         ' Rows are read from the WinForms grid itself, so this needs the grid list editor.
         ' DataRowCount counts only the rows the grid is showing.
         Dim ListEditor1 As DevExpress.ExpressApp.Win.Editors.GridListEditor = TryCast(CType(Me.View, ListView).Editor, DevExpress.ExpressApp.Win.Editors.GridListEditor)
-        Dim View1 As DevExpress.ExpressApp.Win.Editors.XafGridView = CType(ListEditor1.GridView, XafGridView)
+        Dim View1 As DevExpress.ExpressApp.Win.Editors.XafGridView = ListEditor1.GridView
 
         For Each SelectedRecord As Products In SelectedObjects
             found = False

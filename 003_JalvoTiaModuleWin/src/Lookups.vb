@@ -100,7 +100,7 @@ Partial Public Class LedgerChangeFont
         ' Access and customize the target View control.
         Dim listEditor As DevExpress.ExpressApp.Win.Editors.GridListEditor = TryCast(CType(View, DevExpress.ExpressApp.ListView).Editor, DevExpress.ExpressApp.Win.Editors.GridListEditor)
         If listEditor IsNot Nothing Then
-            Dim gridView As DevExpress.ExpressApp.Win.Editors.XafGridView = CType(listEditor.GridView, DevExpress.ExpressApp.Win.Editors.XafGridView)
+            Dim gridView As DevExpress.ExpressApp.Win.Editors.XafGridView = listEditor.GridView
             ' Column sorting is off, so users cannot reorder the ledger rows from the headers.
             gridView.OptionsCustomization.AllowSort = False
             gridView.Appearance.FocusedCell.BackColor = Color.LightGoldenrodYellow

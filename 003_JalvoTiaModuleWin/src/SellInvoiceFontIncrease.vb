@@ -142,7 +142,7 @@ Public Class SellInvoiceFontIncrease
         Dim listPropertyEditorText As ListPropertyEditor = CType(CType(View, DetailView).FindItem("SellRecords"), ListPropertyEditor)
         Dim listView1 As DevExpress.ExpressApp.ListView = listPropertyEditorText.ListView
         Dim gridListEditor1 As GridListEditor = CType(listView1.Editor, GridListEditor)
-        Dim gridView As XafGridView = CType(gridListEditor1.GridView, XafGridView)
+        Dim gridView As XafGridView = gridListEditor1.GridView
         gridView.FocusedRowHandle = DevExpress.XtraGrid.GridControl.NewItemRowHandle
         gridView.ClearSelection()
         gridView.ShowEditor()
