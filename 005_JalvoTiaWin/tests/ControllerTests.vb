@@ -8,7 +8,7 @@ Imports JalvoTia.Module
 Imports Xunit
 
 ''' <summary>
-''' The actions of 002's controllers, run on the program's application as its
+''' The actions of JalvoTia.Module's controllers, run on the program's application as its
 ''' windows run them: views in windows, selections, popups accepted, choice items, typed values.
 ''' </summary>
 Public Class ControllerTests
