@@ -9,7 +9,7 @@ Imports JalvoTia.Module
 Imports Xunit
 
 ''' <summary>
-''' The actions and the printing after a save of the Windows Forms module (003), run in the
+''' The actions and the printing after a save of the Windows Forms module (JalvoTia.Module.Win), run in the
 ''' program's windows with a user answering the dialogs.
 ''' </summary>
 Public Class WinControllerTests
