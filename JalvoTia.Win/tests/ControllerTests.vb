@@ -104,11 +104,14 @@ Public Class ControllerTests
                     If b IsNot Nothing Then b.PerformClick() Else f.Close()
                 Next
             End Sub
+        ' The timer's ticks keep Idle coming while a dialog waits for its answer.
+        Dim pump As New WinForms.Timer With {.Interval = 100, .Enabled = True}
         AddHandler WinForms.Application.Idle, answer
         Try
             run()
         Finally
             RemoveHandler WinForms.Application.Idle, answer
+            pump.Dispose()
         End Try
         Return texts
     End Function

@@ -50,8 +50,10 @@ Public Class WinControllerTests
                         Dim yes = f.Controls.OfType(Of WinForms.Button)().FirstOrDefault(Function(b) b.Text = "Yes")
                         If yes IsNot Nothing Then yes.PerformClick() : Continue For
                     ElseIf f.AcceptButton IsNot Nothing AndAlso input IsNot Nothing AndAlso queue.Count > 0 Then
-                        input.Text = CStr(queue.Dequeue())
+                        input.Text = CStr(queue.Peek())
                         f.AcceptButton.PerformClick()
+                        ' A dialog that ignores the answer (a file dialog still filling) is answered again on the next tick.
+                        If f.DialogResult <> WinForms.DialogResult.None Then queue.Dequeue()
                         Continue For
                     Else
                         shown.Add(f.GetType().Name & ": " & f.Text & vbLf & String.Join(vbLf, f.Controls.OfType(Of WinForms.TextBox)().Select(Function(t) t.Text)))
@@ -61,11 +63,14 @@ Public Class WinControllerTests
             End Sub
         ' Messages still pending (the quit that an earlier Application.Exit posts among them) go first.
         WinForms.Application.DoEvents()
+        ' The timer's ticks keep Idle coming while a dialog waits for its answer.
+        Dim pump As New WinForms.Timer With {.Interval = 100, .Enabled = True}
         AddHandler WinForms.Application.Idle, answer
         Try
             run()
         Finally
             RemoveHandler WinForms.Application.Idle, answer
+            pump.Dispose()
         End Try
         Return shown
     End Function
