@@ -51,14 +51,14 @@ Public Class AdvanceBooking
             mop.Details = "Advance Booking: " + MemoID
             Transaction.ModeOfPayments.Add(mop)
         Else
-            For Each io As ModeOfPaymentInvoice In ModeOfPaymentInvoices
-                Dim lines As ModeOfPayment = New ModeOfPayment(Me.Session)
+            For Each mpi As ModeOfPaymentInvoice In ModeOfPaymentInvoices
+                Dim payment As ModeOfPayment = New ModeOfPayment(Me.Session)
                 ' The ledger is resolved by AccountName in this session, so ledgers sharing a
                 ' name resolve to whichever one is found.
-                lines.AccountLedger = Me.Session.FindObject(Of AccountLedger)(New BinaryOperator("AccountName", io.AccountLedger.AccountName))
-                lines.Amount = io.Amount
-                lines.Details = io.Details
-                Transaction.ModeOfPayments.Add(lines)
+                payment.AccountLedger = Me.Session.FindObject(Of AccountLedger)(New BinaryOperator("AccountName", mpi.AccountLedger.AccountName))
+                payment.Amount = mpi.Amount
+                payment.Details = mpi.Details
+                Transaction.ModeOfPayments.Add(payment)
             Next
         End If
 

@@ -79,14 +79,14 @@ Public Class PurchaseMemo
                 Transaction.ModeOfPayments.Add(modofpayment)
             Else
 
-                For Each modofpayem As ModeOfPaymentInvoice In ModeOfPaymentInvoices
-                    Dim mm As ModeOfPayment = New ModeOfPayment(Session)
+                For Each mpi As ModeOfPaymentInvoice In ModeOfPaymentInvoices
+                    Dim payment As ModeOfPayment = New ModeOfPayment(Session)
                     ' The ledger is matched by AccountName in this session. If several ledgers
                     ' share a name, the lookup returns just one of them.
-                    mm.AccountLedger = Session.FindObject(Of AccountLedger)(New BinaryOperator("AccountName", modofpayem.AccountLedger.AccountName))
-                    mm.AmountDebit = modofpayem.Amount
-                    mm.Details = modofpayem.Details
-                    Transaction.ModeOfPayments.Add(mm)
+                    payment.AccountLedger = Session.FindObject(Of AccountLedger)(New BinaryOperator("AccountName", mpi.AccountLedger.AccountName))
+                    payment.AmountDebit = mpi.Amount
+                    payment.Details = mpi.Details
+                    Transaction.ModeOfPayments.Add(payment)
                 Next
 
             End If
@@ -104,11 +104,11 @@ Public Class PurchaseMemo
     Protected Overrides Sub OnSaving()
         MyBase.OnSaving()
 
-        Dim ss As SessionObjectLayer = TryCast(Session.ObjectLayer, SessionObjectLayer)
+        Dim objectLayer As SessionObjectLayer = TryCast(Session.ObjectLayer, SessionObjectLayer)
 
         ' A save through a child session returns here, so the transaction is rebuilt only
         ' once, when the outermost session commits.
-        If ss IsNot Nothing AndAlso ss.ParentSession IsNot Nothing Then Return
+        If objectLayer IsNot Nothing AndAlso objectLayer.ParentSession IsNot Nothing Then Return
 
         If TypeOf Session Is NestedUnitOfWork Then Return
         If IsDeleted Then Exit Sub
@@ -456,12 +456,12 @@ Public Class ReturntoDealer
             Transaction.ModeOfPayments.Add(modofpayment)
         Else
 
-            For Each modofpayem As ModeOfPaymentInvoice In ModeOfPaymentInvoices
-                Dim mm As ModeOfPayment = New ModeOfPayment(Session)
-                mm.AccountLedger = Session.FindObject(Of AccountLedger)(New BinaryOperator("AccountName", modofpayem.AccountLedger.AccountName))
-                mm.Amount = modofpayem.Amount
-                mm.Details = modofpayem.Details
-                Transaction.ModeOfPayments.Add(mm)
+            For Each mpi As ModeOfPaymentInvoice In ModeOfPaymentInvoices
+                Dim payment As ModeOfPayment = New ModeOfPayment(Session)
+                payment.AccountLedger = Session.FindObject(Of AccountLedger)(New BinaryOperator("AccountName", mpi.AccountLedger.AccountName))
+                payment.Amount = mpi.Amount
+                payment.Details = mpi.Details
+                Transaction.ModeOfPayments.Add(payment)
             Next
 
         End If
