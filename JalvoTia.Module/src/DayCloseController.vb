@@ -25,34 +25,34 @@ Public Class DayCloseController
         ' Each daily total uses the window from recorddate up to recorddate plus one day. This
         ' covers the whole calendar day only when recorddate is at midnight; CloseDay passes
         ' Today, which is.
-        Dim pres As IList(Of PurchaseMemo) = ospace.GetObjects(Of PurchaseMemo)(CriteriaOperator.Parse("PurchaseDate>=? AND PurchaseDate<?", recorddate, recorddate.AddDays(1)))
+        Dim memos As IList(Of PurchaseMemo) = ospace.GetObjects(Of PurchaseMemo)(CriteriaOperator.Parse("PurchaseDate>=? AND PurchaseDate<?", recorddate, recorddate.AddDays(1)))
         Dim finaltotal As Decimal = 0
-        For Each m In pres
+        For Each m In memos
             finaltotal = finaltotal + m.Total
         Next
         Return finaltotal
     End Function
     Public Function invoicetotal(ospace As IObjectSpace, recorddate As Date) As Decimal
-        Dim pres As IList(Of SellInvoice) = ospace.GetObjects(Of SellInvoice)(CriteriaOperator.Parse("SellDate>=? AND SellDate<?", recorddate, recorddate.AddDays(1)))
+        Dim invoices As IList(Of SellInvoice) = ospace.GetObjects(Of SellInvoice)(CriteriaOperator.Parse("SellDate>=? AND SellDate<?", recorddate, recorddate.AddDays(1)))
         Dim finaltotal As Decimal = 0
-        For Each m In pres
+        For Each m In invoices
             ' Sales are totalled including VAT.
             finaltotal = finaltotal + m.TotalWithVAT
         Next
         Return finaltotal
     End Function
     Public Function totalapprprofit(ospace As IObjectSpace, recorddate As Date) As Decimal
-        Dim pres As IList(Of SellInvoice) = ospace.GetObjects(Of SellInvoice)(CriteriaOperator.Parse("SellDate>=? AND SellDate<?", recorddate, recorddate.AddDays(1)))
+        Dim invoices As IList(Of SellInvoice) = ospace.GetObjects(Of SellInvoice)(CriteriaOperator.Parse("SellDate>=? AND SellDate<?", recorddate, recorddate.AddDays(1)))
         Dim finaltotal As Decimal = 0
-        For Each m In pres
+        For Each m In invoices
             finaltotal = finaltotal + m.ApprProfit
         Next
         Return finaltotal
     End Function
     Public Function totaldue(ospace As IObjectSpace, recorddate As Date) As Decimal
-        Dim pres As IList(Of SellInvoice) = ospace.GetObjects(Of SellInvoice)(CriteriaOperator.Parse("SellDate>=? AND SellDate<?", recorddate, recorddate.AddDays(1)))
+        Dim invoices As IList(Of SellInvoice) = ospace.GetObjects(Of SellInvoice)(CriteriaOperator.Parse("SellDate>=? AND SellDate<?", recorddate, recorddate.AddDays(1)))
         Dim finaltotal As Decimal = 0
-        For Each m In pres
+        For Each m In invoices
             finaltotal = finaltotal + m.Due
         Next
         Return finaltotal

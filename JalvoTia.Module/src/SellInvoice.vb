@@ -138,11 +138,11 @@ Public Class SellInvoice : Inherits BaseObject
     End Sub
 
     Public Sub setcostrate()
-        Dim setcostrateps As ProgramSettings = Session.FindObject(Of ProgramSettings)(Nothing)
+        Dim settings As ProgramSettings = Session.FindObject(Of ProgramSettings)(Nothing)
         For Each sr As SellRecord In SellRecords
             ' The cost basis comes from the global profit method. A ProgramSettings row must
             ' exist.
-            If setcostrateps.ProfitUpon = ProgramSettings.ProfitCalculationMethod.LPR Then
+            If settings.ProfitUpon = ProgramSettings.ProfitCalculationMethod.LPR Then
                 sr.CostRate = sr.Products.LPR
             Else
                 sr.CostRate = sr.Products.APR
