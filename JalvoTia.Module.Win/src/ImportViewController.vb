@@ -81,8 +81,8 @@ Public Class ImportViewController
                                 ' Lookup-or-create: a unit whose sign is not yet known is created
                                 ' with the name "Auto Created" and the sheet's sign. The lookups
                                 ' (True) also see the objects that earlier rows of this sheet made.
-                                Dim Msrcdoper As New BinaryOperator("MeasurementUnitSign", excelReader(7))
-                                Dim InitialMsrCode As MeasurementUnit = os.FindObject(Of MeasurementUnit)(Msrcdoper, True)
+                                Dim unitCriteria As New BinaryOperator("MeasurementUnitSign", excelReader(7))
+                                Dim InitialMsrCode As MeasurementUnit = os.FindObject(Of MeasurementUnit)(unitCriteria, True)
                                 If Not InitialMsrCode Is Nothing Then
                                     mprod.MeasurementUnit = InitialMsrCode
                                 Else
@@ -96,8 +96,8 @@ Public Class ImportViewController
                                 mprod.updatemeasurecode()
                                 ' Column 7 feeds both the unit sign lookup and Notes.
                                 mprod.Notes = excelReader(7)
-                                Dim Categdoper As New BinaryOperator("CategoryName", excelReader(8))
-                                Dim Category As Category = os.FindObject(Of Category)(Categdoper, True)
+                                Dim categoryCriteria As New BinaryOperator("CategoryName", excelReader(8))
+                                Dim Category As Category = os.FindObject(Of Category)(categoryCriteria, True)
                                 If Not Category Is Nothing Then
                                     mprod.Category = Category
                                 Else
@@ -106,8 +106,8 @@ Public Class ImportViewController
                                     mprod.Category = Category
                                 End If
                                 mprod.DefaultPurchaseRate = excelReader(9)
-                                Dim Deptnamedoper As New BinaryOperator("DepartmentName", excelReader(10))
-                                Dim InitialDeptName As Department = os.FindObject(Of Department)(Deptnamedoper, True)
+                                Dim departmentCriteria As New BinaryOperator("DepartmentName", excelReader(10))
+                                Dim InitialDeptName As Department = os.FindObject(Of Department)(departmentCriteria, True)
                                 If Not InitialDeptName Is Nothing Then
                                     mprod.Department = InitialDeptName
                                 Else
@@ -115,8 +115,8 @@ Public Class ImportViewController
                                     InitialDeptName.DepartmentName = excelReader(10)
                                     mprod.Department = InitialDeptName
                                 End If
-                                Dim Sdeptnamedoper As New BinaryOperator("SubDepartmentName", excelReader(11))
-                                Dim Subdept As SubDepartment = os.FindObject(Of SubDepartment)(Sdeptnamedoper, True)
+                                Dim subDepartmentCriteria As New BinaryOperator("SubDepartmentName", excelReader(11))
+                                Dim Subdept As SubDepartment = os.FindObject(Of SubDepartment)(subDepartmentCriteria, True)
                                 If Not Subdept Is Nothing Then
                                     mprod.SubDepartment = Subdept
                                 Else
@@ -129,8 +129,8 @@ Public Class ImportViewController
                                     Subdept.Department = InitialDeptName
                                     mprod.SubDepartment = Subdept
                                 End If
-                                Dim Branddoper As New BinaryOperator("BrandName", excelReader(12))
-                                Dim Brand As Brand = os.FindObject(Of Brand)(Branddoper, True)
+                                Dim brandCriteria As New BinaryOperator("BrandName", excelReader(12))
+                                Dim Brand As Brand = os.FindObject(Of Brand)(brandCriteria, True)
                                 If Not Brand Is Nothing Then
                                     mprod.Brand = Brand
                                 Else
@@ -180,8 +180,8 @@ Public Class ImportViewController
                         ' would be looked up as a product name and reported as not found.
                         While excelReader.Read()
 
-                            Dim proddoper As New BinaryOperator("Name", excelReader(0))
-                            Dim products As Products = os.FindObject(Of Products)(proddoper)
+                            Dim productCriteria As New BinaryOperator("Name", excelReader(0))
+                            Dim products As Products = os.FindObject(Of Products)(productCriteria)
                             If Not products Is Nothing Then
                                 Dim Whproduct As WarehouseProducts = os.CreateObject(Of WarehouseProducts)()
                                 Whproduct.ProductName = products
@@ -294,8 +294,8 @@ Public Class ImportViewController
                             mprod.BarCodeID = excelReader(4)
                             mprod.SellRate = excelReader(5)
                             mprod.PrimaryStock = excelReader(6)
-                            Dim Msrcdoper As New BinaryOperator("MeasurementUnitSign", excelReader(7))
-                            Dim InitialMsrCode As MeasurementUnit = os.FindObject(Of MeasurementUnit)(Msrcdoper, True)
+                            Dim unitCriteria As New BinaryOperator("MeasurementUnitSign", excelReader(7))
+                            Dim InitialMsrCode As MeasurementUnit = os.FindObject(Of MeasurementUnit)(unitCriteria, True)
                             If Not InitialMsrCode Is Nothing Then
                                 mprod.MeasurementUnit = InitialMsrCode
                             Else
@@ -306,8 +306,8 @@ Public Class ImportViewController
                             End If
                             mprod.updatemeasurecode()
                             mprod.Notes = excelReader(7)
-                            Dim Categdoper As New BinaryOperator("CategoryName", excelReader(8))
-                            Dim Category As Category = os.FindObject(Of Category)(Categdoper, True)
+                            Dim categoryCriteria As New BinaryOperator("CategoryName", excelReader(8))
+                            Dim Category As Category = os.FindObject(Of Category)(categoryCriteria, True)
                             If Not Category Is Nothing Then
                                 mprod.Category = Category
                             Else
@@ -316,8 +316,8 @@ Public Class ImportViewController
                                 mprod.Category = Category
                             End If
                             mprod.DefaultPurchaseRate = excelReader(9)
-                            Dim Deptnamedoper As New BinaryOperator("DepartmentName", excelReader(10))
-                            Dim InitialDeptName As Department = os.FindObject(Of Department)(Deptnamedoper, True)
+                            Dim departmentCriteria As New BinaryOperator("DepartmentName", excelReader(10))
+                            Dim InitialDeptName As Department = os.FindObject(Of Department)(departmentCriteria, True)
                             If Not InitialDeptName Is Nothing Then
                                 mprod.Department = InitialDeptName
                             Else
@@ -325,8 +325,8 @@ Public Class ImportViewController
                                 InitialDeptName.DepartmentName = excelReader(10)
                                 mprod.Department = InitialDeptName
                             End If
-                            Dim Sdeptnamedoper As New BinaryOperator("SubDepartmentName", excelReader(11))
-                            Dim Subdept As SubDepartment = os.FindObject(Of SubDepartment)(Sdeptnamedoper, True)
+                            Dim subDepartmentCriteria As New BinaryOperator("SubDepartmentName", excelReader(11))
+                            Dim Subdept As SubDepartment = os.FindObject(Of SubDepartment)(subDepartmentCriteria, True)
                             If Not Subdept Is Nothing Then
                                 mprod.SubDepartment = Subdept
                             Else
@@ -335,8 +335,8 @@ Public Class ImportViewController
                                 Subdept.Department = InitialDeptName
                                 mprod.SubDepartment = Subdept
                             End If
-                            Dim Branddoper As New BinaryOperator("BrandName", excelReader(12))
-                            Dim Brand As Brand = os.FindObject(Of Brand)(Branddoper, True)
+                            Dim brandCriteria As New BinaryOperator("BrandName", excelReader(12))
+                            Dim Brand As Brand = os.FindObject(Of Brand)(brandCriteria, True)
                             If Not Brand Is Nothing Then
                                 mprod.Brand = Brand
                             Else

@@ -32,13 +32,13 @@ Partial Public Class RewardPoint
             Exit Sub
         End If
 
-        Dim invx As SellInvoice = CType(View.CurrentObject, SellInvoice)
+        Dim invoice As SellInvoice = CType(View.CurrentObject, SellInvoice)
         ' Only amounts above the remaining balance are rejected. An accepted amount replaces
         ' UsedRewardPoint rather than adding to it.
-        If rpto > invx.Customer.RemainingRewardPoint Then
-            MsgBox("Customer has " & invx.Customer.RemainingRewardPoint & " reward point remaining. Try again with a lower value.")
+        If rpto > invoice.Customer.RemainingRewardPoint Then
+            MsgBox("Customer has " & invoice.Customer.RemainingRewardPoint & " reward point remaining. Try again with a lower value.")
         Else
-            invx.UsedRewardPoint = rpto
+            invoice.UsedRewardPoint = rpto
         End If
     End Sub
 End Class

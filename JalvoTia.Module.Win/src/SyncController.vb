@@ -46,73 +46,73 @@ Partial Public Class SyncController
         ' ServerString is read from it for every step.
         Dim ps = objspace.FindObject(Of ProgramSettings)(Nothing)
 
-        Dim loc As String
+        Dim result As String
 
         'All Syncing  ----> 
-        loc = SyncInvoice(ps.ServerString)
+        result = SyncInvoice(ps.ServerString)
         ' The progress value is a step code, not a percentage. It must match the Case in
         ' myworker_ProgressChanged (2 invoice, 3 memo, 5 product return, 6 booking, 10 return to
         ' dealer, 8 expense, 11 ledger transfer, 7 transaction, 12 cash handover), which is why
         ' the codes are not in rising order.
-        myworker.ReportProgress(2, loc)
-        If loc <> "Success" Then
-            e.Result = loc
+        myworker.ReportProgress(2, result)
+        If result <> "Success" Then
+            e.Result = result
             Exit Sub
         End If
 
-        loc = SyncMemo(ps.ServerString)
-        myworker.ReportProgress(3, loc)
-        If loc <> "Success" Then
-            e.Result = loc
+        result = SyncMemo(ps.ServerString)
+        myworker.ReportProgress(3, result)
+        If result <> "Success" Then
+            e.Result = result
             Exit Sub
         End If
 
-        loc = SyncProductReturn(ps.ServerString)
-        myworker.ReportProgress(5, loc)
-        If loc <> "Success" Then
-            e.Result = loc
+        result = SyncProductReturn(ps.ServerString)
+        myworker.ReportProgress(5, result)
+        If result <> "Success" Then
+            e.Result = result
             Exit Sub
         End If
 
-        loc = SyncBooking(ps.ServerString)
-        myworker.ReportProgress(6, loc)
-        If loc <> "Success" Then
-            e.Result = loc
+        result = SyncBooking(ps.ServerString)
+        myworker.ReportProgress(6, result)
+        If result <> "Success" Then
+            e.Result = result
             Exit Sub
         End If
 
-        loc = SyncReturnToDealer(ps.ServerString)
-        myworker.ReportProgress(10, loc)
-        If loc <> "Success" Then
-            e.Result = loc
+        result = SyncReturnToDealer(ps.ServerString)
+        myworker.ReportProgress(10, result)
+        If result <> "Success" Then
+            e.Result = result
             Exit Sub
         End If
 
-        loc = SyncExpense(ps.ServerString)
-        myworker.ReportProgress(8, loc)
-        If loc <> "Success" Then
-            e.Result = loc
+        result = SyncExpense(ps.ServerString)
+        myworker.ReportProgress(8, result)
+        If result <> "Success" Then
+            e.Result = result
             Exit Sub
         End If
 
-        loc = SyncLedgerTransfer(ps.ServerString)
-        myworker.ReportProgress(11, loc)
-        If loc <> "Success" Then
-            e.Result = loc
+        result = SyncLedgerTransfer(ps.ServerString)
+        myworker.ReportProgress(11, result)
+        If result <> "Success" Then
+            e.Result = result
             Exit Sub
         End If
 
-        loc = SyncTransaction(ps.ServerString)
-        myworker.ReportProgress(7, loc)
-        If loc <> "Success" Then
-            e.Result = loc
+        result = SyncTransaction(ps.ServerString)
+        myworker.ReportProgress(7, result)
+        If result <> "Success" Then
+            e.Result = result
             Exit Sub
         End If
 
-        loc = SyncCashHandOver(ps.ServerString)
-        myworker.ReportProgress(12, loc)
-        If loc <> "Success" Then
-            e.Result = loc
+        result = SyncCashHandOver(ps.ServerString)
+        myworker.ReportProgress(12, result)
+        If result <> "Success" Then
+            e.Result = result
             Exit Sub
         End If
 
@@ -124,80 +124,80 @@ Partial Public Class SyncController
     ''' thread. UserState carries either "Success" or the error text returned by the step.
     ''' </summary>
     Private Sub myworker_ProgressChanged(sender As Object, e As System.ComponentModel.ProgressChangedEventArgs) Handles myworker.ProgressChanged
-        Dim loc = e.UserState.ToString
+        Dim result = e.UserState.ToString
         Select Case e.ProgressPercentage
             Case 1 ' Products Sync
-                If loc = "Success" Then
+                If result = "Success" Then
                     Application.ShowViewStrategy.ShowMessage("Products Synced.", InformationType.Success, 3000, InformationPosition.Bottom)
                 Else
-                    Application.ShowViewStrategy.ShowMessage(loc, InformationType.Error, 10000, InformationPosition.Bottom)
+                    Application.ShowViewStrategy.ShowMessage(result, InformationType.Error, 10000, InformationPosition.Bottom)
                 End If
             Case 2 ' Invoice
 
-                If loc = "Success" Then
+                If result = "Success" Then
                     Application.ShowViewStrategy.ShowMessage("Invoice Synced.", InformationType.Success, 3000, InformationPosition.Bottom)
                 Else
-                    Application.ShowViewStrategy.ShowMessage(loc, InformationType.Error, 3000, InformationPosition.Bottom)
+                    Application.ShowViewStrategy.ShowMessage(result, InformationType.Error, 3000, InformationPosition.Bottom)
                 End If
             Case 3 ' Memo
-                If loc = "Success" Then
+                If result = "Success" Then
                     Application.ShowViewStrategy.ShowMessage("Memo Synced.", InformationType.Success, 3000, InformationPosition.Bottom)
                 Else
-                    Application.ShowViewStrategy.ShowMessage(loc, InformationType.Error, 3000, InformationPosition.Bottom)
+                    Application.ShowViewStrategy.ShowMessage(result, InformationType.Error, 3000, InformationPosition.Bottom)
                 End If
             Case 4 ' Transfer
-                If loc = "Success" Then
+                If result = "Success" Then
                     Application.ShowViewStrategy.ShowMessage("Transfer Synced.", InformationType.Success, 3000, InformationPosition.Bottom)
                 Else
-                    Application.ShowViewStrategy.ShowMessage(loc, InformationType.Error, 3000, InformationPosition.Bottom)
+                    Application.ShowViewStrategy.ShowMessage(result, InformationType.Error, 3000, InformationPosition.Bottom)
                 End If
             Case 5 'PR
-                If loc = "Success" Then
+                If result = "Success" Then
                     Application.ShowViewStrategy.ShowMessage("Product Return Synced.", InformationType.Success, 3000, InformationPosition.Bottom)
                 Else
-                    Application.ShowViewStrategy.ShowMessage(loc, InformationType.Error, 3000, InformationPosition.Bottom)
+                    Application.ShowViewStrategy.ShowMessage(result, InformationType.Error, 3000, InformationPosition.Bottom)
                 End If
             Case 6 ' Booking
-                If loc = "Success" Then
+                If result = "Success" Then
                     Application.ShowViewStrategy.ShowMessage("Booking Synced.", InformationType.Success, 3000, InformationPosition.Bottom)
                 Else
-                    Application.ShowViewStrategy.ShowMessage(loc, InformationType.Error, 3000, InformationPosition.Bottom)
+                    Application.ShowViewStrategy.ShowMessage(result, InformationType.Error, 3000, InformationPosition.Bottom)
                 End If
             Case 7 ' txn
-                If loc = "Success" Then
+                If result = "Success" Then
                     Application.ShowViewStrategy.ShowMessage("Transaction Synced.", InformationType.Success, 3000, InformationPosition.Bottom)
                 Else
-                    Application.ShowViewStrategy.ShowMessage(loc, InformationType.Error, 3000, InformationPosition.Bottom)
+                    Application.ShowViewStrategy.ShowMessage(result, InformationType.Error, 3000, InformationPosition.Bottom)
                 End If
             Case 8 ' Expense
-                If loc = "Success" Then
+                If result = "Success" Then
                     Application.ShowViewStrategy.ShowMessage("Expense Synced.", InformationType.Success, 3000, InformationPosition.Bottom)
                 Else
-                    Application.ShowViewStrategy.ShowMessage(loc, InformationType.Error, 3000, InformationPosition.Bottom)
+                    Application.ShowViewStrategy.ShowMessage(result, InformationType.Error, 3000, InformationPosition.Bottom)
                 End If
             Case 9 ' Referral Withdrawal
-                If loc = "Success" Then
+                If result = "Success" Then
                     Application.ShowViewStrategy.ShowMessage("Referral Withdrawal Synced.", InformationType.Success, 3000, InformationPosition.Bottom)
                 Else
-                    Application.ShowViewStrategy.ShowMessage(loc, InformationType.Error, 3000, InformationPosition.Bottom)
+                    Application.ShowViewStrategy.ShowMessage(result, InformationType.Error, 3000, InformationPosition.Bottom)
                 End If
             Case 10 'RD
-                If loc = "Success" Then
+                If result = "Success" Then
                     Application.ShowViewStrategy.ShowMessage("Return to Dealer Synced.", InformationType.Success, 3000, InformationPosition.Bottom)
                 Else
-                    Application.ShowViewStrategy.ShowMessage(loc, InformationType.Error, 3000, InformationPosition.Bottom)
+                    Application.ShowViewStrategy.ShowMessage(result, InformationType.Error, 3000, InformationPosition.Bottom)
                 End If
             Case 11 'Ledger Transfer
-                If loc = "Success" Then
+                If result = "Success" Then
                     Application.ShowViewStrategy.ShowMessage("Ledger Transfers Synced.", InformationType.Success, 3000, InformationPosition.Bottom)
                 Else
-                    Application.ShowViewStrategy.ShowMessage(loc, InformationType.Error, 3000, InformationPosition.Bottom)
+                    Application.ShowViewStrategy.ShowMessage(result, InformationType.Error, 3000, InformationPosition.Bottom)
                 End If
             Case 12
-                If loc = "Success" Then
+                If result = "Success" Then
                     Application.ShowViewStrategy.ShowMessage("Cash HandOver Synced.", InformationType.Success, 3000, InformationPosition.Bottom)
                 Else
-                    Application.ShowViewStrategy.ShowMessage(loc, InformationType.Error, 3000, InformationPosition.Bottom)
+                    Application.ShowViewStrategy.ShowMessage(result, InformationType.Error, 3000, InformationPosition.Bottom)
                 End If
 
         End Select
@@ -269,7 +269,7 @@ Partial Public Class SyncController
     Public Function SyncInvoice(serverstring As String) As String
         Dim objspace = Application.CreateObjectSpace
 
-        Dim loc As String
+        Dim result As String
         ' Registers the persistent type with XAF's types info before a provider for the server
         ' connection string is built, so that provider can map the class.
         XpoTypesInfoHelper.GetXpoTypeInfoSource()
@@ -313,19 +313,19 @@ Partial Public Class SyncController
             ' Writes the synced flags to the local database. This line is reached only after the
             ' remote commit succeeded.
             objspace.CommitChanges()
-            loc = "Success"
+            result = "Success"
         Catch ex As Exception
             MsgBox(ex.Message)
             ' Discards the pending remote changes in this unit of work. The local records keep
             ' InvoiceSynced = False.
             uow.RollbackTransaction()
-            loc = ex.Message
+            result = ex.Message
         End Try
-        Return loc
+        Return result
     End Function
     Public Function SyncMemo(ByVal serverstring As String) As String
         Dim objspace = Application.CreateObjectSpace
-        Dim loc As String
+        Dim result As String
         XpoTypesInfoHelper.GetXpoTypeInfoSource()
         XafTypesInfo.Instance.RegisterEntity(GetType(PurchaseMemo))
 
@@ -353,17 +353,17 @@ Partial Public Class SyncController
             Next
 
             objspace.CommitChanges()
-            loc = "Success"
+            result = "Success"
         Catch ex As Exception
             MsgBox(ex.Message)
             uow.RollbackTransaction()
-            loc = ex.Message
+            result = ex.Message
         End Try
-        Return loc
+        Return result
     End Function
     Public Function SyncProduct(ByVal serverstring As String) As String
         Dim objspace = Application.CreateObjectSpace
-        Dim loc As String
+        Dim result As String
         XpoTypesInfoHelper.GetXpoTypeInfoSource()
         XafTypesInfo.Instance.RegisterEntity(GetType(Products))
 
@@ -381,8 +381,8 @@ Partial Public Class SyncController
         For i = 0 To items.Count - 1
             cachedobject = items(i)
             If cachedobject.ProdID = "" Then
-                loc = "Some products are there with No ID. Can't sync."
-                Return loc
+                result = "Some products are there with No ID. Can't sync."
+                Return result
             End If
         Next
 
@@ -427,18 +427,18 @@ Partial Public Class SyncController
                 items(i).Save()
             Next
             objspace.CommitChanges()
-            loc = "Success"
+            result = "Success"
         Catch ex As Exception
             Dim x = uow.GetObjectsToSave
             uow.RollbackTransaction()
-            loc = ex.Message
+            result = ex.Message
         End Try
-        Return loc
+        Return result
     End Function
 
     Public Function SyncStoreTransfer(ByVal serverstring As String) As String
         Dim objspace = Application.CreateObjectSpace
-        Dim loc As String
+        Dim result As String
         XpoTypesInfoHelper.GetXpoTypeInfoSource()
         XafTypesInfo.Instance.RegisterEntity(GetType(StoreTransfer))
 
@@ -477,8 +477,8 @@ Partial Public Class SyncController
 
                 newtransfer.Save()
             Catch ex As Exception
-                loc = "Error occured :" & transfer(i).ChallanID & " Error:" & ex.Message
-                Return loc
+                result = "Error occured :" & transfer(i).ChallanID & " Error:" & ex.Message
+                Return result
             End Try
 
         Next
@@ -491,19 +491,19 @@ Partial Public Class SyncController
             Next
 
             objspace.CommitChanges()
-            loc = "Success"
+            result = "Success"
         Catch ex As Exception
             Dim x = uow.GetObjectsToSave
             uow.RollbackTransaction()
-            loc = ex.Message
+            result = ex.Message
         End Try
 
-        Return loc
+        Return result
     End Function
 
     Public Function SyncProductReturn(ByVal serverstring As String) As String
         Dim objspace = Application.CreateObjectSpace
-        Dim loc As String
+        Dim result As String
         XpoTypesInfoHelper.GetXpoTypeInfoSource()
         XafTypesInfo.Instance.RegisterEntity(GetType(ProductReturn))
 
@@ -530,18 +530,18 @@ Partial Public Class SyncController
             Next
 
             objspace.CommitChanges()
-            loc = "Success"
+            result = "Success"
         Catch ex As Exception
             MsgBox(ex.Message)
             uow.RollbackTransaction()
-            loc = ex.Message
+            result = ex.Message
         End Try
-        Return loc
+        Return result
     End Function
 
     Public Function SyncBooking(ByVal serverstring As String) As String
         Dim objspace = Application.CreateObjectSpace
-        Dim loc As String
+        Dim result As String
         XpoTypesInfoHelper.GetXpoTypeInfoSource()
         XafTypesInfo.Instance.RegisterEntity(GetType(AdvanceBooking))
 
@@ -569,17 +569,17 @@ Partial Public Class SyncController
             Next
 
             objspace.CommitChanges()
-            loc = "Success"
+            result = "Success"
         Catch ex As Exception
             MsgBox(ex.Message)
             uow.RollbackTransaction()
-            loc = ex.Message
+            result = ex.Message
         End Try
-        Return loc
+        Return result
     End Function
     Public Function SyncReturnToDealer(ByVal serverstring As String) As String
         Dim objspace = Application.CreateObjectSpace
-        Dim loc As String
+        Dim result As String
         XpoTypesInfoHelper.GetXpoTypeInfoSource()
         XafTypesInfo.Instance.RegisterEntity(GetType(ReturntoDealer))
 
@@ -607,18 +607,18 @@ Partial Public Class SyncController
 
 
             objspace.CommitChanges()
-            loc = "Success"
+            result = "Success"
         Catch ex As Exception
             MsgBox(ex.Message)
             uow.RollbackTransaction()
-            loc = ex.Message
+            result = ex.Message
         End Try
-        Return loc
+        Return result
     End Function
 
     Public Function SyncTransaction(ByVal serverstring As String) As String
         Dim objspace = Application.CreateObjectSpace
-        Dim loc As String
+        Dim result As String
         XpoTypesInfoHelper.GetXpoTypeInfoSource()
         XafTypesInfo.Instance.RegisterEntity(GetType(Transaction))
 
@@ -645,17 +645,17 @@ Partial Public Class SyncController
             Next
 
             objspace.CommitChanges()
-            loc = "Success"
+            result = "Success"
         Catch ex As Exception
             MsgBox(ex.Message)
             uow.RollbackTransaction()
-            loc = ex.Message
+            result = ex.Message
         End Try
-        Return loc
+        Return result
     End Function
     Public Function SyncLedgerTransfer(ByVal serverstring As String) As String
         Dim objspace = Application.CreateObjectSpace
-        Dim loc As String
+        Dim result As String
         XpoTypesInfoHelper.GetXpoTypeInfoSource()
         XafTypesInfo.Instance.RegisterEntity(GetType(AccountLedgerTransfer))
 
@@ -680,17 +680,17 @@ Partial Public Class SyncController
             Next
 
             objspace.CommitChanges()
-            loc = "Success"
+            result = "Success"
         Catch ex As Exception
             MsgBox(ex.Message)
             uow.RollbackTransaction()
-            loc = ex.Message
+            result = ex.Message
         End Try
-        Return loc
+        Return result
     End Function
     Public Function SyncCashHandOver(ByVal serverstring As String) As String
         Dim objspace = Application.CreateObjectSpace
-        Dim loc As String
+        Dim result As String
         XpoTypesInfoHelper.GetXpoTypeInfoSource()
         XafTypesInfo.Instance.RegisterEntity(GetType(CashHandOver))
 
@@ -715,17 +715,17 @@ Partial Public Class SyncController
             Next
 
             objspace.CommitChanges()
-            loc = "Success"
+            result = "Success"
         Catch ex As Exception
             MsgBox(ex.Message)
             uow.RollbackTransaction()
-            loc = ex.Message
+            result = ex.Message
         End Try
-        Return loc
+        Return result
     End Function
     Public Function SyncExpense(ByVal serverstring As String) As String
         Dim objspace = Application.CreateObjectSpace
-        Dim loc As String
+        Dim result As String
         XpoTypesInfoHelper.GetXpoTypeInfoSource()
         XafTypesInfo.Instance.RegisterEntity(GetType(PettyCash))
 
@@ -750,18 +750,18 @@ Partial Public Class SyncController
             Next
 
             objspace.CommitChanges()
-            loc = "Success"
+            result = "Success"
         Catch ex As Exception
             MsgBox(ex.Message)
             uow.RollbackTransaction()
-            loc = ex.Message
+            result = ex.Message
         End Try
-        Return loc
+        Return result
     End Function
 
     Public Function SyncReferralPayment(ByVal serverstring As String) As String
         Dim objspace = Application.CreateObjectSpace
-        Dim loc As String
+        Dim result As String
         XpoTypesInfoHelper.GetXpoTypeInfoSource()
         XafTypesInfo.Instance.RegisterEntity(GetType(ReferralWithdraw))
 
@@ -803,14 +803,14 @@ Partial Public Class SyncController
 
             Next
             objspace.CommitChanges()
-            loc = "Success"
+            result = "Success"
         Catch ex As Exception
             uow.RollbackTransaction()
-            loc = ex.Message
+            result = ex.Message
         End Try
 
 
-        Return loc
+        Return result
 
     End Function
 
