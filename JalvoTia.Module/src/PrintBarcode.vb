@@ -110,7 +110,6 @@ Partial Public Class PrintBarcode
         Dim s2 = br.PurchaseMemo.Dealer.DealerID + "-"
 
         s2 = s2 & br.PurchaseMemo.PurchaseDate.Day & br.PurchaseMemo.PurchaseDate.Month & br.PurchaseMemo.PurchaseDate.Year & "-"
-        Dim rand = New Random()
         Dim mytime As Long = DateTime.Now.Subtract(New DateTime(1970, 1, 1).AddDays(daystr - 1)).TotalMilliseconds
         mytime = mytime + daystr
         s2 = s2 & mytime
