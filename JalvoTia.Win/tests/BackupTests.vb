@@ -24,12 +24,7 @@ Public Class BackupTests
                         f.Close()
                     Next
                 End Sub
-            AddHandler WinForms.Application.Idle, answer
-            Try
-                CType(main.Actions.First(Function(a) a.Id = id), SimpleAction).DoExecute()
-            Finally
-                RemoveHandler WinForms.Application.Idle, answer
-            End Try
+            ControllerTests.WhileIdle(answer, Sub() CType(main.Actions.First(Function(a) a.Id = id), SimpleAction).DoExecute())
             Assert.Equal({"You must subscribe to database backup service. Contact 555-0100 for more details."}, shown)
             Assert.Empty(app.ShowViewStrategy.Messages)
         Next

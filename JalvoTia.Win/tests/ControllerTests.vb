@@ -104,7 +104,15 @@ Public Class ControllerTests
                     If b IsNot Nothing Then b.PerformClick() Else f.Close()
                 Next
             End Sub
-        ' The timer's ticks keep Idle coming while a dialog waits for its answer.
+        WhileIdle(answer, run)
+        Return texts
+    End Function
+
+    ''' <summary>
+    ''' Runs code with answer handling Application.Idle; a timer's ticks keep Idle coming while a
+    ''' dialog waits for its answer.
+    ''' </summary>
+    Friend Shared Sub WhileIdle(answer As EventHandler, run As Action)
         Dim pump As New WinForms.Timer With {.Interval = 100, .Enabled = True}
         AddHandler WinForms.Application.Idle, answer
         Try
@@ -113,8 +121,7 @@ Public Class ControllerTests
             RemoveHandler WinForms.Application.Idle, answer
             pump.Dispose()
         End Try
-        Return texts
-    End Function
+    End Sub
 
     Friend Shared Function Controls(c As WinForms.Control) As List(Of WinForms.Control)
         Return c.Controls.Cast(Of WinForms.Control)().SelectMany(Function(x) {x}.Concat(Controls(x))).ToList()

@@ -21,12 +21,7 @@ Public Class FreeTrialTests
                                              form.Close()
                                          Next
                                      End Sub
-        AddHandler Application.Idle, closer
-        Try
-            app.GetType().GetMethod("Timer1_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(app, {Nothing, EventArgs.Empty})
-        Finally
-            RemoveHandler Application.Idle, closer
-        End Try
+        ControllerTests.WhileIdle(closer, Sub() app.GetType().GetMethod("Timer1_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(app, {Nothing, EventArgs.Empty}))
         exited = closed
         mainWindow.Dispose()
         ' The quit message that Application.Exit posts is taken here, so it closes no later dialog.

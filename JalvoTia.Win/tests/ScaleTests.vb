@@ -17,12 +17,7 @@ Public Class ScaleTests
                                              form.Close()
                                          Next
                                      End Sub
-        AddHandler Application.Idle, closer
-        Try
-            Assert.True(action.DoExecute())
-        Finally
-            RemoveHandler Application.Idle, closer
-        End Try
+        ControllerTests.WhileIdle(closer, Sub() Assert.True(action.DoExecute()))
         Assert.StartsWith("plunametest1,100001,100001,40,1000,", app.ShowViewStrategy.Messages.Last().Message)
     End Sub
 End Class

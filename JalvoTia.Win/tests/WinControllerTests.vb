@@ -63,15 +63,7 @@ Public Class WinControllerTests
             End Sub
         ' Messages still pending (the quit that an earlier Application.Exit posts among them) go first.
         WinForms.Application.DoEvents()
-        ' The timer's ticks keep Idle coming while a dialog waits for its answer.
-        Dim pump As New WinForms.Timer With {.Interval = 100, .Enabled = True}
-        AddHandler WinForms.Application.Idle, answer
-        Try
-            run()
-        Finally
-            RemoveHandler WinForms.Application.Idle, answer
-            pump.Dispose()
-        End Try
+        ControllerTests.WhileIdle(answer, run)
         Return shown
     End Function
 
@@ -511,12 +503,7 @@ Public Class WinControllerTests
                 Next
             End Sub
         WinForms.Application.DoEvents()
-        AddHandler WinForms.Application.Idle, answer
-        Try
-            Act(Of SimpleAction)(Show(app.CreateDashboardView(app.CreateObjectSpace(), "SalesDashboard", True)), "ActionShowRegister").DoExecute()
-        Finally
-            RemoveHandler WinForms.Application.Idle, answer
-        End Try
+        ControllerTests.WhileIdle(answer, Sub() Act(Of SimpleAction)(Show(app.CreateDashboardView(app.CreateObjectSpace(), "SalesDashboard", True)), "ActionShowRegister").DoExecute())
         Return shown
     End Function
 
