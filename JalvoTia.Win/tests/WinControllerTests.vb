@@ -35,6 +35,7 @@ Public Class WinControllerTests
     Friend Shared Function Answering(run As Action, ParamArray answers As Object()) As List(Of String)
         Dim shown As New List(Of String)
         Dim queue As New Queue(Of Object)(answers)
+        Dim ignored = 0
         Dim answer As EventHandler =
             Sub()
                 For Each f In WinForms.Application.OpenForms.Cast(Of WinForms.Form)().Where(Function(x) x.Modal).ToList()
@@ -52,8 +53,10 @@ Public Class WinControllerTests
                     ElseIf f.AcceptButton IsNot Nothing AndAlso input IsNot Nothing AndAlso queue.Count > 0 Then
                         input.Text = CStr(queue.Peek())
                         f.AcceptButton.PerformClick()
-                        ' A dialog that ignores the answer (a file dialog still filling) is answered again on the next tick.
-                        If f.DialogResult <> WinForms.DialogResult.None Then queue.Dequeue()
+                        ' A dialog that ignores the answer (a file dialog still filling) is answered again on the next
+                        ' ticks, for two seconds; one that still refuses it is then closed.
+                        ignored += 1
+                        If f.DialogResult <> WinForms.DialogResult.None OrElse ignored = 20 Then queue.Dequeue() : ignored = 0
                         Continue For
                     Else
                         shown.Add(f.GetType().Name & ": " & f.Text & vbLf & String.Join(vbLf, f.Controls.OfType(Of WinForms.TextBox)().Select(Function(t) t.Text)))
